@@ -1,0 +1,5 @@
+namespace AxVSViewPort8Lib
+{
+    /// <summary>Delegate event handler for event</summary>
+    public delegate void _IVSViewPortEvents_MouseUpEventHandler(object sender, AxVSViewPort8Lib._IVSViewPortEvents_MouseUpEvent e);
+}

@@ -1,0 +1,5 @@
+Friend Class GalviTor
+
+    Friend Const fcRegCode As String = "XXXX-XXXX"
+
+End Class

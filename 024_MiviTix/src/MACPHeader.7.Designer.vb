@@ -1,0 +1,49 @@
+Partial Class MACPHeader
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents txtWallWidth As System.Windows.Forms.TextBox
+    Friend WithEvents lblWallWidth As MiviTix.PTLabel
+    Friend WithEvents txtWallDiameter As System.Windows.Forms.TextBox
+    Friend WithEvents lblWallDiameter As MiviTix.PTLabel
+    Friend WithEvents lblExteriorWallCoating As MiviTix.PTLabel
+    Friend WithEvents cboExteriorWallCoating As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents lblInteriorWallCoating As MiviTix.PTLabel
+    Friend WithEvents cboInteriorWallCoating As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents txtWallDepth As System.Windows.Forms.TextBox
+    Friend WithEvents lblWallDepth As MiviTix.PTLabel
+    Friend WithEvents lblWallMaterial As MiviTix.PTLabel
+    Friend WithEvents cboWallMaterial As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents fraCone As System.Windows.Forms.GroupBox
+    Friend WithEvents fraChimney As System.Windows.Forms.GroupBox
+    Friend WithEvents lblExteriorChimneyCoating As MiviTix.PTLabel
+    Friend WithEvents cboExteriorChimneyCoating As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents lblInteriorChimneyCoating As MiviTix.PTLabel
+    Friend WithEvents cboInteriorChimneyCoating As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents lblChimneyMaterial2 As MiviTix.PTLabel
+    Friend WithEvents cboChimneyMaterial2 As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents txtChimneyDepth As System.Windows.Forms.TextBox
+    Friend WithEvents lblChimneyDepth As MiviTix.PTLabel
+    Friend WithEvents txtChimneyClearOpeningDiameter As System.Windows.Forms.TextBox
+    Friend WithEvents lblChimneyClearOpeningDiameter As MiviTix.PTLabel
+    Friend WithEvents lblChimneyII As MiviTix.PTLabel
+    Friend WithEvents cboChimneyII As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents lblChimneyMaterial As MiviTix.PTLabel
+    Friend WithEvents cboChimneyMaterial As PTMACPComboCtl.PTMACPCombo
+    Friend WithEvents tspGPS As System.Windows.Forms.ToolStrip
+    Friend WithEvents tspbConfigureGPS As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tspbGetGPS As System.Windows.Forms.ToolStripButton
+    Friend WithEvents imlGPS As System.Windows.Forms.ImageList
+    Friend WithEvents lblEvidenceSurcharge As MiviTix.PTLabel
+    Friend WithEvents txtPressureValue As System.Windows.Forms.TextBox
+    Friend WithEvents lblPressureValue As MiviTix.PTLabel
+    Friend WithEvents txtDateCleaned As MiviTix.GaldeVio
+    Friend WithEvents tbpProjectInfo As System.Windows.Forms.TabPage
+    Friend WithEvents txtProject As System.Windows.Forms.TextBox
+    Friend WithEvents lblProject As MiviTix.PTLabel
+    Friend WithEvents txtWorkOrder As System.Windows.Forms.TextBox
+    Friend WithEvents lblWorkOrder As MiviTix.PTLabel
+    Friend WithEvents txtPONumber As System.Windows.Forms.TextBox
+    Friend WithEvents lblPONumber As MiviTix.PTLabel
+    Friend WithEvents txtSurveyCustomer As System.Windows.Forms.TextBox
+    Friend WithEvents lblSurveyCustomer As MiviTix.PTLabel
+End Class
