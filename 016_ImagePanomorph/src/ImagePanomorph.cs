@@ -154,16 +154,17 @@ namespace ImagePanomorph
             // Update runs after SetPosition and before outputBufData is copied, so the copy reads
             // the buffer only after both calls.
             cameraInterface.Update();
+            System.Runtime.InteropServices.Marshal.Copy(outPtr, outputBufData, 0, outputBufData.Length);
 
             System.Drawing.Imaging.BitmapData outData = outImage.LockBits(
                     new System.Drawing.Rectangle(0, 0, outImage.Width, outImage.Height), 
                     System.Drawing.Imaging.ImageLockMode.ReadWrite, 
                     System.Drawing.Imaging.PixelFormat.Format24bppRgb);
-            // The whole bitmap is written as one block of Width * Height * 3 bytes, so its rows
-            // are treated as contiguous; a 640x480 view needs 921,600 bytes.
+            // The bitmap is written row by row, Width * 3 bytes each, at the bitmap's stride.
+            for (int y = 0; y < outData.Height; y++)
             System.Runtime.InteropServices.Marshal.Copy(
-                outputBufData, 0, outData.Scan0, 
-                outData.Width * outData.Height * 3);
+                outputBufData, y * outData.Width * 3, outData.Scan0 + y * outData.Stride, 
+                outData.Width * 3);
             outImage.UnlockBits(outData);
         }
         unsafe private void DrawOutput()
@@ -178,6 +179,7 @@ namespace ImagePanomorph
             mTilt = t;
             mZoom = z;
             cameraInterface.Update();
+            System.Runtime.InteropServices.Marshal.Copy(outPtr, outputBufData, 0, outputBufData.Length);
             System.Drawing.Graphics gr =
                     System.Drawing.Graphics.FromImage(outImage);
             // The image is cleared to black before the full copy below overwrites it.
@@ -188,9 +190,10 @@ namespace ImagePanomorph
                     new System.Drawing.Rectangle(0, 0, outImage.Width, outImage.Height), 
                     System.Drawing.Imaging.ImageLockMode.ReadWrite, 
                     System.Drawing.Imaging.PixelFormat.Format24bppRgb);
+            for (int y = 0; y < outData.Height; y++)
             System.Runtime.InteropServices.Marshal.Copy(
-                outputBufData, 0, outData.Scan0, 
-                outData.Width * outData.Height * 3);
+                outputBufData, y * outData.Width * 3, outData.Scan0 + y * outData.Stride, 
+                outData.Width * 3);
             outImage.UnlockBits(outData);
         }
 
@@ -294,17 +297,15 @@ namespace ImagePanomorph
             // The array size assumes three bytes per pixel with rows packed end to end; for
             // 640x480 that is 921,600 bytes.
             byte[] inputData = new byte[bmp.Width * bmp.Height * 3];
+            for (int y = 0; y < bmp.Height; y++)
             System.Runtime.InteropServices.Marshal.Copy(
-                    inData.Scan0, 
+                    inData.Scan0 + y * inData.Stride, 
                     inputData, 
-                    0, 
-                    bmp.Width * bmp.Height * 3);
+                    y * bmp.Width * 3, 
+                    bmp.Width * 3);
             bmp.UnlockBits(inData);
             w = bmp.Width;
             h = bmp.Height;
-            // The bitmap passed in is disposed here, so callers must not use it after this call.
-            bmp.Dispose();
-            bmp = null;
             return inputData;
         }
 
