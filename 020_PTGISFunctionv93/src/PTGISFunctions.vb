@@ -95,6 +95,7 @@ Public Class PTGISFunctions
 
             'Set up the expression and get active view of map
             objAV = Me.mobjMapDocument.FocusMap
+            Me.mobjMapDocument.FocusMap.ClearSelection() 'FeatureSelection below must hold only this call's features
             objAV.ScreenDisplay.DisplayTransformation.ToMapPoint(0, 0).Envelope.Expand(mobjMapDocument.SearchTolerance, mobjMapDocument.SearchTolerance, False)
 
             'loop through each layer name
@@ -122,8 +123,8 @@ Public Class PTGISFunctions
                             objFeatureSelection = pFLayer
 
                             ' If SelectFeatures throws, for example because the layer rejects the
-                            ' where clause, the error is ignored and the loop uses whatever
-                            ' SelectionSet holds.
+                            ' where clause, the error is ignored and the loop finds the
+                            ' SelectionSet empty (the map's selection was cleared above).
                             Try
                                 objFeatureSelection.SelectFeatures(objQFilter, ESRI.ArcGIS.Carto.esriSelectionResultEnum.esriSelectionResultNew, False)
                             Catch ex As Exception
