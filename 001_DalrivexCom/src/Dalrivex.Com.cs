@@ -11,7 +11,7 @@ using System.Runtime.InteropServices;
 
 namespace Dalrivex.Com
 {
-    public class Activator
+    public partial class Activator
     {
         static DllManager m_pManager = null;
 
@@ -67,7 +67,7 @@ namespace Dalrivex.Com
         }
     };
 
-    internal class DllManager
+    internal partial class DllManager
     {
         private ArrayList m_pLibraries;
 
@@ -83,22 +83,22 @@ internal class Module1
     /// <summary>
     /// LoadLibraryW takes a null-terminated UTF-16 path and returns null on failure.
     /// </summary>
-    [SuppressUnmanagedCodeSecurity]
+    [SuppressUnmanagedCodeSecurity, DllImport("kernel32.dll")]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     public static extern unsafe HINSTANCE__* LoadLibraryW(ushort* p0);
 
     /// <summary>
     /// Returns nonzero on success and zero on failure.
     /// </summary>
-    [SuppressUnmanagedCodeSecurity]
+    [SuppressUnmanagedCodeSecurity, DllImport("kernel32.dll")]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     public static extern unsafe int FreeLibrary(HINSTANCE__* p0);
 
-    [SuppressUnmanagedCodeSecurity]
+    [SuppressUnmanagedCodeSecurity, DllImport("msvcrt.dll", EntryPoint = "malloc")]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     public static extern unsafe void* @new(uint p0);
 
-    [SuppressUnmanagedCodeSecurity]
+    [SuppressUnmanagedCodeSecurity, DllImport("msvcrt.dll", EntryPoint = "free")]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     public static extern unsafe void delete(void* p0);
 

@@ -296,8 +296,8 @@ public class clsPPConfigParams
             m_sharpen = Convert.ToBoolean(clsNum.ToInt(temp[7]));
         }
 
-        // The defaults apply whenever there are fewer than nine entries. With eight entries they
-        // overwrite the angle, water width and sharpen values just read from entries 5 to 7.
+        // The language default applies with fewer than nine entries, the angle, water width and
+        // sharpen defaults with fewer than eight.
         if (temp.Length >= 9)
         {
             m_language = temp[8].Trim();
@@ -305,9 +305,12 @@ public class clsPPConfigParams
         else
         {
             // default initialisations
-            m_startangle = 6; //Default angle value.
-            m_waterwidth = 1.5f; //Default angle value
-            m_sharpen = false;
+            if (temp.Length < 8)
+            {
+                m_startangle = 6; //Default angle value.
+                m_waterwidth = 1.5f; //Default angle value
+                m_sharpen = false;
+            }
             m_correctAxialRot = false;
             m_language = "SUISSE_GE"; //Default language
         }

@@ -5,6 +5,7 @@ using System.Drawing;
 using TORLATIX.Core;
 using System.Threading;
 using System.Diagnostics;
+using TORLATIX.ScanExplorer.PostProcess;
 
 public class clsPostProcess
 {
@@ -58,7 +59,7 @@ public class clsPostProcess
     /// <summary>
     /// Every argument is joined with a trailing space and the result is split on ';', so parameters
     /// may span several command-line tokens. At least five fields are required. Any zero or
-    /// negative key setting (a negative compression excepted) leaves initDone false and exit true.
+    /// negative key setting (a zero compression or start hour excepted) leaves initDone false and exit true.
     /// </summary>
     public clsPostProcess(String[] Args)
     {
@@ -75,7 +76,7 @@ public class clsPostProcess
             {
                 m_config = new clsPPConfigParams(args);
                 if ((m_config.path.Length > 0) && (m_config.overlap > 0) && (m_config.pixelPerMM > 0) && (m_config.compression >= 0) &&
-                    (m_config.SSwidth > 0) && (m_config.startangle > 0) && (m_config.waterwidth > 0))
+                    (m_config.SSwidth > 0) && (m_config.startangle >= 0) && (m_config.waterwidth > 0))
                 {
                     m_initDone = true;
                 }
@@ -165,7 +166,7 @@ public class clsPostProcess
             DoEvents();
             // The loop blocks while more than 3 bitmaps wait, which caps memory to a few decoded
             // images. PreprocessingJob throttles the next queue the same way.
-            while (m_queueSA.Lenght > 3) // Not too many bitmaps to save RAM
+            while ((m_queueSA.Lenght > 3) && !m_exit) // Not too many bitmaps to save RAM; a cancel ends the wait
             {
                 Thread.Sleep(1);
             }
@@ -255,16 +256,17 @@ public class clsPostProcess
                     else if (splittedFilename.Length > 6)
                     {
                         splittedFilename[5] = newAngle;
-                        String.Join("_", splittedFilename);
+                        newName = Path.Combine(file.DirectoryName, String.Join("_", splittedFilename));
                     }
-                    else
+                    else if (splittedFilename.Length == 6)
                     {
-                        splittedFilename[5] = newAngle + "." + file.Extension;
+                        splittedFilename[5] = newAngle + file.Extension;
+                        newName = Path.Combine(file.DirectoryName, String.Join("_", splittedFilename));
                     }
 
                     // The copy gets the "tmp" prefix in the same folder. CopyTo throws if that
                     // name already exists.
-                    newName = newName.Insert(newName.LastIndexOf(@"\") + 1, "tmp");
+                    newName = newName.Insert(newName.LastIndexOf(Path.DirectorySeparatorChar) + 1, "tmp");
                     file.CopyTo(newName);
                 }
                 foreach (FileInfo fi in di.GetFiles("tempSS*.*"))
@@ -340,8 +342,8 @@ public class clsPostProcess
                 m_config.WriteToLogfile(lineOffset.ToString() + ";");
                 // The angle is scaled so that a shift of the full height equals 36000. For
                 // example, a shift of 90 on a height of 360 gives 9000.
-                m_angleArray[m_count] = lineOffset * 36000 / edgeImg.height;
-                m_distArray[m_count] = m_config.distMM;
+                m_angleArray[j] = lineOffset * 36000 / edgeImg.height;
+                m_distArray[j] = (float)clsNum.ToDbl(m_filelist[j].Name.Split(("_.").ToCharArray())[1]);
                 img2.Shift(lineOffset, m_config.startangle);
                 // The edge image is rebuilt from the shifted image and filtered only in the
                 // template region (templatesize + 2 wide).
@@ -522,7 +524,7 @@ public class clsPostProcess
         
         // wait for exit of all threads
         #region wait to exit
-        if ((m_SSwritethread != null) && (m_preprocessinghread != null) && (m_SSwritethread != null))
+        if ((m_matchingthread != null) && (m_preprocessinghread != null) && (m_SSwritethread != null))
         {
             // Abort is only requested, so this waits until each thread has actually ended before
             // exit is set.

@@ -3,7 +3,7 @@ Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Runtime.InteropServices.Marshal
 Imports System.Runtime.InteropServices
-Imports System.Data.OleDb
+Imports OleDb
 Imports ElraVik.StringEncrypt
 
 ''' <summary>
@@ -874,6 +874,8 @@ Public Class FrameID
                     ' Leaving early is fine here: Fields is only used when no key column is found,
                     ' in which case the loop visits every column.
                     Exit For
+                ElseIf String.Equals(SchemaRow("ColumnName").ToString, "FrameID", StringComparison.OrdinalIgnoreCase) Then
+                    ' FrameID, which FillFrameID fills next, is still Null here, and a key over Null fails.
                 Else
                     If String.IsNullOrEmpty(Fields) Then
                         Fields &= SchemaRow("ColumnName")

@@ -50,6 +50,21 @@ Public Class clsPanoViewer : Implements IDisposable
     Public Sub New()
     End Sub
 
+    ''' <summary>
+    ''' Creates the viewer for the front view window, drawing in its panorama panel, on the film
+    ''' sIPFFileName. The panel's handle stands for the viewer window until Show returns its own.
+    ''' </summary>
+    Public Sub New(ByVal hWndFrmFront As IntPtr, ByVal hWndPnlPano As IntPtr, ByVal sIPFFileName As String)
+        m_pHWndFrmFront = hWndFrmFront
+        m_pHWndPnlPano = hWndPnlPano
+        m_sIPFFileName = sIPFFileName
+        m_oPanoViewer = New TORLATIX.DrasaRia.PanoramoViewer_biInside()
+        If m_oPanoViewer.CreateUse(hWndFrmFront.ToInt32(), "") Then
+            m_oPanoViewer.SetParent(hWndFrmFront.ToInt32(), hWndPnlPano.ToInt32())
+            m_pHWnd = hWndPnlPano
+        End If
+    End Sub
+
     Public Sub Show(ByVal bDoShow As Boolean, ByVal iDistMM As Integer)
         Log("Show", ">")
 

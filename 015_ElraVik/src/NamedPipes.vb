@@ -20,6 +20,7 @@ Public Class NamedPipes
     Private mbolServer As Boolean = False
     Private mstrName As String = ""
     Private mthdWaitForServerConnections As Thread = Nothing
+    Private mobjListener As NamedPipeServerStream = Nothing ' Mono: keeps the pipe listening between connections
 
     Public Overloads Sub Dispose() Implements IDisposable.Dispose
         ' Do not change this code.  Put cleanup code in Dispose(ByVal disposing As Boolean) below.
@@ -34,6 +35,7 @@ Public Class NamedPipes
         mbolServer = Server
         mstrName = Name
         If Server Then
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then mobjListener = New NamedPipeServerStream(Name, PipeDirection.InOut, 2)
             mthdWaitForServerConnections = New Thread(AddressOf WaitForServerConnection)
             mthdWaitForServerConnections.Start()
         End If
@@ -113,7 +115,8 @@ Public Class NamedPipes
                     AccessRule = Nothing
 
                     Dim NamedPipeServer As NamedPipeServerStream = Nothing
-                    NamedPipeServer = New NamedPipeServerStream(mstrName, PipeDirection.InOut, 1, PipeTransmissionMode.Byte, PipeOptions.None, 0, 0, PipeSecurity)
+                    If Environment.OSVersion.Platform <> PlatformID.Win32NT Then PipeSecurity = Nothing ' Mono takes no pipe ACL
+                    NamedPipeServer = New NamedPipeServerStream(mstrName, PipeDirection.InOut, If(mobjListener Is Nothing, 1, 2), PipeTransmissionMode.Byte, PipeOptions.None, 0, 0, PipeSecurity)
                     PipeSecurity = Nothing
                     If NamedPipeServer Is Nothing = False Then
                         Try
@@ -187,6 +190,7 @@ Public Class NamedPipes
                     Thread.Sleep(250)
                 End If
                 mthdWaitForServerConnections = Nothing
+                If mobjListener Is Nothing = False Then mobjListener.Dispose()
             End If
         Catch ex As Exception
         End Try

@@ -36,11 +36,19 @@ Public Class BelsaLio
         Photo_FrontView
         Photo_3DView
         Photo_PanoView
+        SnapShot
+        GAUGE
+        pnLeftVideoJPG
+        pnRightVideoJPG
+        pnStereoVideoJPG
+        pnFrontViewVideoJPG
+        pnPanoramaVideoJPG
+        pnSideScanVideoJPG
     End Enum
     ''' <summary>
     ''' This array is indexed by the Params value, so its order must match the enum.
     ''' </summary>
-    Private mParamStrings As String() = {"NEXTGRAPHICID", "VERSION", "DISTANCEM", "CLOCKH", "PHOTO1", "PHOTO2", "PHOTO_SIDESCAN", "PHOTO_FRONTVIEW", "PHOTO_3DVIEW", "PHOTO_PANOVIEW"}
+    Private mParamStrings As String() = {"NEXTGRAPHICID", "VERSION", "DISTANCEM", "CLOCKH", "PHOTO1", "PHOTO2", "PHOTO_SIDESCAN", "PHOTO_FRONTVIEW", "PHOTO_3DVIEW", "PHOTO_PANOVIEW", "SNAPSHOT", "GAUGE", "PNLEFTVIDEOJPG", "PNRIGHTVIDEOJPG", "PNSTEREOVIDEOJPG", "PNFRONTVIEWVIDEOJPG", "PNPANORAMAVIDEOJPG", "PNSIDESCANVIDEOJPG"}
 
     Public Enum GraphicTypes
         Point       '0=Point

@@ -5,7 +5,6 @@ Namespace PT.Media
 ''' <summary>
 '''  Represents AAC audio settings.
 ''' </summary>
-<Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None)>
 <ComClass(AACAudio.ClassId, AACAudio.InterfaceId, AACAudio.EventsId)>
 Public Class AACAudio
     Implements IAudioCodec, ICodecInternal
@@ -75,7 +74,7 @@ Public Class AACAudio
 
             ' The filter is released before the handle returned with it is freed. Finally repeats
             ' each step only for what is still set, so nothing is released twice.
-            Runtime.InteropServices.Marshal.ReleaseComObject(pBaseFilter)
+            Marshal.ReleaseComObject(pBaseFilter)
             pBaseFilter = Nothing
 
             FilterUtils.FreeCOMFilter(pnativeAAC)
@@ -83,7 +82,7 @@ Public Class AACAudio
         Catch ex As Exception
         Finally
             If Not pBaseFilter Is Nothing Then
-                Runtime.InteropServices.Marshal.ReleaseComObject(pBaseFilter)
+                Marshal.ReleaseComObject(pBaseFilter)
             End If
 
             pBaseFilter = Nothing

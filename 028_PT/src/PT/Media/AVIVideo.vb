@@ -42,14 +42,14 @@ Public Class AVIVideo
 
             pBaseFilter = CType(New AviDest(), IBaseFilter)
             Call FilterUtils.ShowPropertyPage(pBaseFilter)
-            Runtime.InteropServices.Marshal.ReleaseComObject(pBaseFilter)
+            Marshal.ReleaseComObject(pBaseFilter)
             pBaseFilter = Nothing
         Catch ex As Exception
         Finally
             ' This release runs only when the Try stopped before the release above, for example
             ' when ShowPropertyPage throws.
             If Not pBaseFilter Is Nothing Then
-                Runtime.InteropServices.Marshal.ReleaseComObject(pBaseFilter)
+                Marshal.ReleaseComObject(pBaseFilter)
             End If
             pBaseFilter = Nothing
         End Try

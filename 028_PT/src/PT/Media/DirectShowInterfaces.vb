@@ -153,8 +153,7 @@ Namespace PT.Media
 
         <PreserveSig()> Sub get_SingleThread(<Out()> ByRef pValue As Boolean)
         <PreserveSig()> Sub put_SingleThread(<[In]()> ByVal pValue As Boolean)
-        <PreserveSig()> Sub get_CorrectTiming(<Out()> ByRef pValue As Boolean)
-        <PreserveSig()> Sub put_CorrectTiming(<[In]()> ByVal pValue As Boolean)
+        Property CorrectTiming As Boolean
 
     End Interface
 

@@ -18,5 +18,14 @@ Namespace PT.Media
             Public [Step] As Single
         End Structure
 
+        Property Brightness As Single
+        Property Contrast As Single
+        Property Hue As Single
+        Property Saturation As Single
+        ReadOnly Property BrightnessInfo As ProcAmpInfo
+        ReadOnly Property ContrastInfo As ProcAmpInfo
+        ReadOnly Property HueInfo As ProcAmpInfo
+        ReadOnly Property SaturationInfo As ProcAmpInfo
+
     End Interface
 End Namespace

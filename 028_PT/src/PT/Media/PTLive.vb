@@ -1668,7 +1668,7 @@ Public Class PTLive
     Public Shared ReadOnly Property VideoDevices(ByVal Moniker As String) As PTCaptureDevice
         Get
             ' Returns Nothing when no device has that moniker string.
-            For Each VID As PTCaptureDevice In VideoDevices
+            For Each VID As PTCaptureDevice In PTLive.VideoDevices()
                 If VID.MonikerString = Moniker Then
                     Return VID
                 End If
@@ -1695,7 +1695,7 @@ Public Class PTLive
     End Property
     Public Shared ReadOnly Property AudioDevices(ByVal Moniker As String) As PTCaptureDevice
         Get
-            For Each VID As PTCaptureDevice In AudioDevices
+            For Each VID As PTCaptureDevice In PTLive.AudioDevices()
                 If VID.MonikerString = Moniker Then
                     Return VID
                 End If

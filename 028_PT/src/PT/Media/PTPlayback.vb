@@ -1655,7 +1655,7 @@ Public Class PTPlayback
                 icgbGraphCapture = DirectCast(New CaptureGraphBuilder2, ICaptureGraphBuilder2)
 
                 icgbGraphCapture.SetFiltergraph(migb)
-                icgbGraphCapture.FindInterface(FindDirection.DownstreamOnly, MediaType.Video, mifsSource, GetType(IVideoWindow).GUID, ivwVideoWindow)
+                icgbGraphCapture.FindInterface(FindDirection.DownstreamOnly, DirectShowLib.MediaType.Video, mifsSource, GetType(IVideoWindow).GUID, ivwVideoWindow)
                 icgbGraphCapture.SetFiltergraph(Nothing)
 
                 Marshal.ReleaseComObject(icgbGraphCapture)
@@ -1731,7 +1731,7 @@ Public Class PTPlayback
                     ' The grabber only accepts RGB24 video. If the upstream pin cannot deliver
                     ' that, the direct connect below fails and the converter path is taken.
                     Dim mtOne As New AMMediaType
-                    mtOne.majorType = MediaType.Video
+                    mtOne.majorType = DirectShowLib.MediaType.Video
                     mtOne.subType = MediaSubType.RGB24
                     hrResult = misgSnapshot.SetMediaType(mtOne)
                     DsUtils.FreeAMMediaType(mtOne)

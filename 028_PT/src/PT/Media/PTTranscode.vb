@@ -1,6 +1,4 @@
 Imports PT.Media
-Imports PT.Media.Audio
-Imports PT.Media.Video
 Imports DirectShowLib
 Imports System.Threading
 Imports System.Runtime.InteropServices
@@ -73,13 +71,13 @@ Namespace PT.Media
             Get
                 Dim lstCodecs As New List(Of IVideoCodec)
                 lstCodecs.Add(New AVIVideo)
-                lstCodecs.Add(New Video.ThrivxVideo)
-                lstCodecs.Add(New Video.VitecMPEG1Video)
-                lstCodecs.Add(New Video.VitecMPEG2Video)
-                lstCodecs.Add(New Video.WindowsMediaVideo)
-                lstCodecs.Add(New Video.WebMVideo)
-                lstCodecs.Add(New Video.MJPEGVideo)
-                lstCodecs.Add(New Video.H264Video)
+                lstCodecs.Add(New ThrivxVideo)
+                lstCodecs.Add(New VitecMPEG1Video)
+                lstCodecs.Add(New VitecMPEG2Video)
+                lstCodecs.Add(New WindowsMediaVideo)
+                lstCodecs.Add(New WebMVideo)
+                lstCodecs.Add(New MJPEGVideo)
+                lstCodecs.Add(New H264Video)
                 Return lstCodecs.ToArray()
             End Get
         End Property
@@ -89,12 +87,12 @@ Namespace PT.Media
         Public Shared ReadOnly Property AudioCodecs As IAudioCodec()
             Get
                 Dim lstCodecs As New List(Of IAudioCodec)
-                lstCodecs.Add(New Audio.WavAudio)
-                lstCodecs.Add(New Audio.MP3Audio)
-                lstCodecs.Add(New Audio.ThrivxAudio)
-                lstCodecs.Add(New Audio.VitecAudio)
-                lstCodecs.Add(New Audio.WindowsMediaAudio)
-                lstCodecs.Add(New Audio.VorbisAudio)
+                lstCodecs.Add(New WavAudio)
+                lstCodecs.Add(New MP3Audio)
+                lstCodecs.Add(New ThrivxAudio)
+                lstCodecs.Add(New VitecAudio)
+                lstCodecs.Add(New WindowsMediaAudio)
+                lstCodecs.Add(New VorbisAudio)
                 Return lstCodecs.ToArray()
             End Get
         End Property
@@ -435,9 +433,9 @@ Namespace PT.Media
                                 End Try
                             End If
                         Case GetType(ThrivxVideo).Name
-                            If miacAudioCodec Is Nothing OrElse Not miacAudioCodec.GetType.Equals(GetType(Audio.ThrivxAudio)) Then
+                            If miacAudioCodec Is Nothing OrElse Not miacAudioCodec.GetType.Equals(GetType(ThrivxAudio)) Then
                                 Try
-                                    miacAudioCodec = New Audio.ThrivxAudio
+                                    miacAudioCodec = New ThrivxAudio
                                 Catch ex As Exception
                                     Throw New PriroDorException("Creating 3ivx error", ex, PriroDorException.ExceptionType.Codec)
                                 End Try
@@ -451,7 +449,7 @@ Namespace PT.Media
                                 End Try
                             End If
                         Case GetType(WindowsMediaVideo).Name
-                            If miacAudioCodec Is Nothing OrElse Not miacAudioCodec.GetType.Equals(GetType(Audio.WindowsMediaAudio)) Then
+                            If miacAudioCodec Is Nothing OrElse Not miacAudioCodec.GetType.Equals(GetType(WindowsMediaAudio)) Then
                                 Try
                                     miacAudioCodec = New WindowsMediaAudio
                                 Catch ex As Exception

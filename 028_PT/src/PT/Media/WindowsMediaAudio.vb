@@ -8,7 +8,6 @@ Namespace PT.Media
 ''' Every setter reapplies the audio stream to the filter; the stream takes the chosen codec format
 ''' as it is, with no size or bitrate changes.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(WindowsMediaAudio.ClassId, WindowsMediaAudio.InterfaceId, WindowsMediaAudio.EventsId)> _
 Public Class WindowsMediaAudio
     Implements IAudioCodec
@@ -57,7 +56,7 @@ Public Class WindowsMediaAudio
     ''' SubCodecs holds its format descriptions in index order, the positions
     ''' CurrentCodecFormatIndex selects.
     ''' </summary>
-    Public ReadOnly Property Codecs As ICodec.Codec() Implements ICodec.Codecs
+    Public ReadOnly Property Codecs As ICodec.Codec() Implements IAudioCodec.Codecs
         Get
             Dim imgr As WindowsMediaLib.IWMProfileManager2 = Nothing
             Dim intCodecCount As Integer = 0
@@ -121,7 +120,7 @@ Public Class WindowsMediaAudio
             Return mintCodecIndex
         End Get
     End Property
-    Public ReadOnly Property Format As AudioFormat Implements ICodec.Format
+    Public ReadOnly Property Format As AudioFormat Implements IAudioCodec.Format
         Get
             Return AudioFormat.WindowsMedia
         End Get

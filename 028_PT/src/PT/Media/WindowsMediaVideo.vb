@@ -9,7 +9,6 @@ Namespace PT.Media
 ''' Every setter below reapplies the whole video stream to the filter, so each property change
 ''' rebuilds the filter's profile.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(WindowsMediaVideo.ClassId, WindowsMediaVideo.InterfaceId, WindowsMediaVideo.EventsId)> _
 Public Class WindowsMediaVideo
     Implements IVideoCodec
@@ -99,7 +98,7 @@ Public Class WindowsMediaVideo
     ''' array when no video codec is installed. Video codecs list no formats, so SubCodecs is always
     ''' empty.
     ''' </summary>
-    Public ReadOnly Property Codecs As ICodec.Codec() Implements ICodec.Codecs
+    Public ReadOnly Property Codecs As ICodec.Codec() Implements IVideoCodec.Codecs
         Get
             Dim imgr As WindowsMediaLib.IWMProfileManager2 = Nothing
             Dim intCodecCount As Integer = 0
@@ -150,7 +149,7 @@ Public Class WindowsMediaVideo
             Return mintCodecIndex
         End Get
     End Property
-    Public ReadOnly Property Format As VideoFormat Implements ICodec.Format
+    Public ReadOnly Property Format As VideoFormat Implements IVideoCodec.Format
         Get
             Return VideoFormat.WindowsMedia
         End Get

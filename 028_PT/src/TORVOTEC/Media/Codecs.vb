@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Imports DirectShowLib
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
 #Region "Video codecs (definitions)"
     ''' <summary>
     ''' MJPEG video codec info.
@@ -18,7 +18,7 @@ Namespace TORVOTEC.Media
         Public Const EventsId As String = "da8abd4b-a05d-4b66-aaaa-fb15632aff6d"
 
 #Region "Declarations"
-        Friend Property BaseFilter As IBaseFilter Implements ICodec.BaseFilter
+        Friend Property BaseFilter As IBaseFilter Implements ICodecInternal.BaseFilter
 #End Region
 
         ''' <summary>
@@ -119,7 +119,7 @@ Namespace TORVOTEC.Media
         ''' Assigning the filter pushes the stored settings into it at once, so a Bitrate set before
         ''' the filter existed still takes effect.
         ''' </summary>
-        Friend Property BaseFilter As IBaseFilter Implements ICodec.BaseFilter
+        Friend Property BaseFilter As IBaseFilter Implements ICodecInternal.BaseFilter
             Get
                 Return mibf
             End Get
@@ -289,7 +289,7 @@ Namespace TORVOTEC.Media
         Private mmodMode As IAudioCodec.AudioMode = IAudioCodec.AudioMode.Stereo
 
         Private mibf As IBaseFilter = Nothing
-        Friend Property BaseFilter As IBaseFilter Implements ICodec.BaseFilter
+        Friend Property BaseFilter As IBaseFilter Implements ICodecInternal.BaseFilter
             Get
                 Return mibf
             End Get

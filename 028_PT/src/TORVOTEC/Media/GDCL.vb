@@ -1,4 +1,4 @@
-Namespace TORVOTEC.Media
+Namespace PT.Media
 ''' <summary>
 ''' Bare file name with no directory.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports System
 Imports System.Windows.Forms
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
 ''' <summary>
 ''' Shows the wait cursor across the application while an instance lives. Wrap long work in a Using
 ''' block so Dispose turns the cursor off again.

@@ -1,4 +1,4 @@
-Namespace TORVOTEC.Media
+Namespace PT.Media
 ''' <summary>
 ''' Bare file names, one decoder or demuxer per file.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Drawing
 Imports System.ComponentModel
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
     ''' <summary>
     ''' Represents the Media video format.
     ''' <h3>Platform Note: Platform Safe for x86 and x64</h3>
@@ -10,7 +10,7 @@ Namespace TORVOTEC.Media
     ''' <PlatformSafe Cpu="AnyX64; AnyX86">
     ''' Support for x86/x64
     ''' </PlatformSafe>
-    <ComClass(ClassId, InterfaceId, EventsId)>
+    <ComClass(MediaType.ClassId, MediaType.InterfaceId, MediaType.EventsId)>
     Public Class MediaType
         Implements IEquatable(Of MediaType)
 

@@ -1,4 +1,4 @@
-Namespace TORVOTEC.Media
+Namespace PT.Media
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Properties
     Inherits System.Windows.Forms.Form
@@ -38,7 +38,7 @@ Partial Class Properties
         Me.lblVideoFrameRate = New System.Windows.Forms.Label()
         Me.lblVideoBitrate = New System.Windows.Forms.Label()
         Me.cboVideoFormats = New System.Windows.Forms.ComboBox()
-        Me.trkVideoBitrate = New TORVOTEC.Media.PTTrackbar()
+        Me.trkVideoBitrate = New PT.Media.PTTrackbar()
         Me.lblVideoFormats = New System.Windows.Forms.Label()
         Me.cmdVideoShowDialog = New System.Windows.Forms.Button()
         Me.lblVideoCodec = New System.Windows.Forms.Label()
@@ -57,7 +57,7 @@ Partial Class Properties
         Me.cboAudioBitrate = New System.Windows.Forms.ComboBox()
         Me.lblAudioBitrate = New System.Windows.Forms.Label()
         Me.lblAudioCodec = New System.Windows.Forms.Label()
-        Me.trkVolume = New TORVOTEC.Media.PTTrackbar()
+        Me.trkVolume = New PT.Media.PTTrackbar()
         Me.lblVideo = New System.Windows.Forms.Label()
         Me.lblAudio = New System.Windows.Forms.Label()
         Me.lblPins = New System.Windows.Forms.Label()
@@ -65,10 +65,10 @@ Partial Class Properties
         Me.chkAspectRatio = New System.Windows.Forms.CheckBox()
         Me.chkNativeSize = New System.Windows.Forms.CheckBox()
         Me.cmdConditioningDefault = New System.Windows.Forms.Button()
-        Me.trkHue = New TORVOTEC.Media.PTTrackbar()
-        Me.trkSaturation = New TORVOTEC.Media.PTTrackbar()
-        Me.trkContrast = New TORVOTEC.Media.PTTrackbar()
-        Me.trkBrightness = New TORVOTEC.Media.PTTrackbar()
+        Me.trkHue = New PT.Media.PTTrackbar()
+        Me.trkSaturation = New PT.Media.PTTrackbar()
+        Me.trkContrast = New PT.Media.PTTrackbar()
+        Me.trkBrightness = New PT.Media.PTTrackbar()
         Me.tabRecording.SuspendLayout()
         Me.tpgVideo.SuspendLayout()
         Me.tpgAudio.SuspendLayout()
@@ -703,7 +703,7 @@ Partial Class Properties
     Friend WithEvents cboVideoFormats As System.Windows.Forms.ComboBox
     Friend WithEvents lblVideoFormats As System.Windows.Forms.Label
     Friend WithEvents lblVideoBitrate As System.Windows.Forms.Label
-    Friend WithEvents trkVideoBitrate As TORVOTEC.Media.PTTrackbar
+    Friend WithEvents trkVideoBitrate As PT.Media.PTTrackbar
     Friend WithEvents cboVideoFrameRate As System.Windows.Forms.ComboBox
     Friend WithEvents lblVideoFrameRate As System.Windows.Forms.Label
     Friend WithEvents cboMediaTypes As System.Windows.Forms.ComboBox
@@ -715,11 +715,11 @@ Partial Class Properties
     Friend WithEvents chkAspectRatio As System.Windows.Forms.CheckBox
     Friend WithEvents chkNativeSize As System.Windows.Forms.CheckBox
     Friend WithEvents cmdConditioningDefault As System.Windows.Forms.Button
-    Friend WithEvents trkHue As TORVOTEC.Media.PTTrackbar
-    Friend WithEvents trkSaturation As TORVOTEC.Media.PTTrackbar
-    Friend WithEvents trkContrast As TORVOTEC.Media.PTTrackbar
-    Friend WithEvents trkBrightness As TORVOTEC.Media.PTTrackbar
+    Friend WithEvents trkHue As PT.Media.PTTrackbar
+    Friend WithEvents trkSaturation As PT.Media.PTTrackbar
+    Friend WithEvents trkContrast As PT.Media.PTTrackbar
+    Friend WithEvents trkBrightness As PT.Media.PTTrackbar
     Friend WithEvents lblVolume As System.Windows.Forms.Label
-    Friend WithEvents trkVolume As TORVOTEC.Media.PTTrackbar
+    Friend WithEvents trkVolume As PT.Media.PTTrackbar
 End Class
 End Namespace

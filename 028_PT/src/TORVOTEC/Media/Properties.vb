@@ -1,4 +1,4 @@
-Namespace TORVOTEC.Media
+Namespace PT.Media
 Public Class Properties
 
     Private mptlLive As PTLive = Nothing, _
@@ -660,7 +660,7 @@ Public Class Properties
 
                 If Not cboAudioCodecs.SelectedItem Is Nothing Then
                     Select Case True
-                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is TORVOTEC.Media.VorbisAudio
+                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is PT.Media.VorbisAudio
                             cmdAudioShowDialog.Enabled = True
                             cboAudioBitrate.Enabled = False
                             cboAudioFrequency.Enabled = False
@@ -668,12 +668,12 @@ Public Class Properties
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.WebMVideo Then
+                                If TypeOf (c) Is PT.Media.WebMVideo Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is TORVOTEC.Media.WavAudio
+                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is PT.Media.WavAudio
                             cmdAudioShowDialog.Enabled = True
                             cboAudioBitrate.Enabled = False
                             cboAudioFrequency.Enabled = False
@@ -681,12 +681,12 @@ Public Class Properties
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.AVIVideo Then
+                                If TypeOf (c) Is PT.Media.AVIVideo Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is TORVOTEC.Media.ThrivxAudio
+                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is PT.Media.ThrivxAudio
                             cmdAudioShowDialog.Enabled = True
                             cboAudioBitrate.Enabled = False
                             cboAudioFrequency.Enabled = False
@@ -694,12 +694,12 @@ Public Class Properties
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.ThrivxVideo Then
+                                If TypeOf (c) Is PT.Media.ThrivxVideo Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is TORVOTEC.Media.VitecAudio
+                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is PT.Media.VitecAudio
                             cmdAudioShowDialog.Enabled = True
                             cboAudioBitrate.Enabled = True
                             cboAudioFrequency.Enabled = True
@@ -707,13 +707,13 @@ Public Class Properties
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.VitecMPEG1Video Then
+                                If TypeOf (c) Is PT.Media.VitecMPEG1Video Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
                         ' MP3 audio pairs with the same AVI video codec as WAV audio.
-                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is TORVOTEC.Media.MP3Audio
+                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is PT.Media.MP3Audio
                             cmdAudioShowDialog.Enabled = True
                             cboAudioBitrate.Enabled = True
                             cboAudioFrequency.Enabled = True
@@ -721,12 +721,12 @@ Public Class Properties
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.AVIVideo Then
+                                If TypeOf (c) Is PT.Media.AVIVideo Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is TORVOTEC.Media.WindowsMediaAudio
+                        Case TypeOf CType(cboAudioCodecs.SelectedItem, IAudioCodec) Is PT.Media.WindowsMediaAudio
                             cmdAudioShowDialog.Enabled = False
                             cboAudioBitrate.Enabled = False
                             cboAudioFrequency.Enabled = False
@@ -734,7 +734,7 @@ Public Class Properties
                             cboAudioFormats.Enabled = True
                             cboAudioSubFormats.Enabled = True
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.WindowsMediaVideo Then
+                                If TypeOf (c) Is PT.Media.WindowsMediaVideo Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
@@ -831,7 +831,7 @@ Public Class Properties
                     End If
 
                     Select Case True
-                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.WindowsMediaVideo
+                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.WindowsMediaVideo
                             cmdVideoShowDialog.Enabled = False
                             cboVideoFormats.Enabled = True
                             'Select proper format here
@@ -842,54 +842,54 @@ Public Class Properties
                                 End If
                             Next
                             For Each c As IAudioCodec In cboAudioCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.WindowsMediaAudio Then
+                                If TypeOf (c) Is PT.Media.WindowsMediaAudio Then
                                     cboAudioCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.MJPEGVideo
+                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.MJPEGVideo
                             cboVideoFormats.Enabled = False
                             cmdVideoShowDialog.Enabled = True
                             For Each c As IAudioCodec In cboAudioCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.WavAudio Then
+                                If TypeOf (c) Is PT.Media.WavAudio Then
                                     cboAudioCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.WebMVideo
+                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.WebMVideo
                             cboVideoFormats.Enabled = False
                             cmdVideoShowDialog.Enabled = True
                             For Each c As IAudioCodec In cboAudioCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.VorbisAudio Then
+                                If TypeOf (c) Is PT.Media.VorbisAudio Then
                                     cboAudioCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.AVIVideo
+                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.AVIVideo
                             cboVideoFormats.Enabled = False
                             cmdVideoShowDialog.Enabled = True
                             For Each c As IAudioCodec In cboAudioCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.WavAudio Then
+                                If TypeOf (c) Is PT.Media.WavAudio Then
                                     cboAudioCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
-                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.ThrivxVideo
+                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.ThrivxVideo
                             cboVideoFormats.Enabled = False
                             cmdVideoShowDialog.Enabled = True
                             For Each c As IAudioCodec In cboAudioCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.ThrivxAudio Then
+                                If TypeOf (c) Is PT.Media.ThrivxAudio Then
                                     cboAudioCodecs.SelectedItem = c
                                     Exit For
                                 End If
                             Next
                         ' MPEG-1 and MPEG-2 video both pair with the same audio codec.
-                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.VitecMPEG1Video, _
-                             TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is TORVOTEC.Media.VitecMPEG2Video
+                        Case TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.VitecMPEG1Video, _
+                             TypeOf CType(cboVideoCodecs.SelectedItem, IVideoCodec) Is PT.Media.VitecMPEG2Video
                             cboVideoFormats.Enabled = False
                             cmdVideoShowDialog.Enabled = True
                             For Each c As IAudioCodec In cboAudioCodecs.Items
-                                If TypeOf (c) Is TORVOTEC.Media.VitecAudio Then
+                                If TypeOf (c) Is PT.Media.VitecAudio Then
                                     cboAudioCodecs.SelectedItem = c
                                     Exit For
                                 End If

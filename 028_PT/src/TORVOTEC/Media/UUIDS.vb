@@ -1,4 +1,4 @@
-Namespace TORVOTEC.Media
+Namespace PT.Media
 ''' <summary>
 ''' Identifiers matched against the major type, format type and subtype of DirectShow media types.
 ''' </summary>

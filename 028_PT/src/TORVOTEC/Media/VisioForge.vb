@@ -1,4 +1,4 @@
-Namespace TORVOTEC.Media
+Namespace PT.Media
 Friend Module VisioForge
     'Mpeg4 (DivX)
     Friend Const VisioForgeMuxerFilename As String = "VisioForge_MP4_Filters.ax"

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 Imports DirectShowLib
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
 <ComClass(VitecMPEG2Video.ClassId, VitecMPEG2Video.InterfaceId, VitecMPEG2Video.EventsId)> _
 Public Class VitecMPEG2Video
     Implements IVideoCodec, ICodecInternal
@@ -32,7 +32,7 @@ Public Class VitecMPEG2Video
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property Format() As TORVOTEC.Media.VideoFormat Implements TORVOTEC.Media.IVideoCodec.Format
+    Public ReadOnly Property Format() As PT.Media.VideoFormat Implements PT.Media.IVideoCodec.Format
         Get
             Return Media.VideoFormat.VitecMPEG2
         End Get
@@ -46,7 +46,7 @@ Public Class VitecMPEG2Video
     ''' <value>1150</value>
     ''' <returns>Aktuell inställning av codecen.</returns>
     ''' <remarks></remarks>
-    Public Property Bitrate() As Integer Implements TORVOTEC.Media.IVideoCodec.Bitrate
+    Public Property Bitrate() As Integer Implements PT.Media.IVideoCodec.Bitrate
         Get
             Return mintVideoBitrate
         End Get
@@ -65,7 +65,7 @@ Public Class VitecMPEG2Video
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property BitrateMaximum() As Integer Implements TORVOTEC.Media.IVideoCodec.BitrateMaximum
+    Public ReadOnly Property BitrateMaximum() As Integer Implements PT.Media.IVideoCodec.BitrateMaximum
         Get
             Return 8000
         End Get
@@ -77,7 +77,7 @@ Public Class VitecMPEG2Video
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property BitrateMinimum() As Integer Implements TORVOTEC.Media.IVideoCodec.BitrateMinimum
+    Public ReadOnly Property BitrateMinimum() As Integer Implements PT.Media.IVideoCodec.BitrateMinimum
         Get
             Return 300
         End Get
@@ -191,7 +191,7 @@ Public Class VitecMPEG2Video
     ''' satisfy it and are never sent to the encoder.
     ''' </summary>
     <Obsolete()> _
-    Private Property FrameRate() As Single Implements TORVOTEC.Media.IVideoCodec.FrameRate
+    Private Property FrameRate() As Single Implements PT.Media.IVideoCodec.FrameRate
         Get
             Return Me._FrameRate
         End Get
@@ -206,7 +206,7 @@ Public Class VitecMPEG2Video
     Private _FrameRate As Single = 29.97
 
     <Obsolete()> _
-    Private ReadOnly Property Codecs() As ICodec.Codec() Implements TORVOTEC.Media.IVideoCodec.Codecs
+    Private ReadOnly Property Codecs() As ICodec.Codec() Implements PT.Media.IVideoCodec.Codecs
         Get
             Return Nothing
         End Get

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 Imports DirectShowLib
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
 <ComClass(VorbisAudio.ClassId, VorbisAudio.InterfaceId, VorbisAudio.EventsId)> _
 Public Class VorbisAudio
     Implements IAudioCodec, ICodecInternal
@@ -43,7 +43,7 @@ Public Class VorbisAudio
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property Format() As TORVOTEC.Media.AudioFormat Implements TORVOTEC.Media.IAudioCodec.Format
+    Public ReadOnly Property Format() As PT.Media.AudioFormat Implements PT.Media.IAudioCodec.Format
         Get
             Return Media.AudioFormat.Vorbis
         End Get
@@ -67,7 +67,7 @@ Public Class VorbisAudio
     ''' here passes them to a filter.
     ''' </summary>
     <Obsolete()> _
-    Private Property Bitrate() As IAudioCodec.AudioBitrate Implements TORVOTEC.Media.IAudioCodec.Bitrate
+    Private Property Bitrate() As IAudioCodec.AudioBitrate Implements PT.Media.IAudioCodec.Bitrate
         Get
             Return Me._Bitrate
         End Get
@@ -82,7 +82,7 @@ Public Class VorbisAudio
     Private _Bitrate As IAudioCodec.AudioBitrate = Media.IAudioCodec.AudioBitrate.OneNintyTwo
 
     <Obsolete()> _
-    Private ReadOnly Property Codecs() As ICodec.Codec() Implements TORVOTEC.Media.IAudioCodec.Codecs
+    Private ReadOnly Property Codecs() As ICodec.Codec() Implements PT.Media.IAudioCodec.Codecs
         Get
             Return Nothing
         End Get
@@ -119,7 +119,7 @@ Public Class VorbisAudio
     Private _CurrentCodecFormatIndex As Integer = 0
 
     <Obsolete()> _
-    Private Property Frequency() As IAudioCodec.AudioFrequency Implements TORVOTEC.Media.IAudioCodec.Frequency
+    Private Property Frequency() As IAudioCodec.AudioFrequency Implements PT.Media.IAudioCodec.Frequency
         Get
             Return Me._Frequency
         End Get
@@ -134,7 +134,7 @@ Public Class VorbisAudio
     Private _Frequency As IAudioCodec.AudioFrequency = IAudioCodec.AudioFrequency.FortyFour
 
     <Obsolete()> _
-    Private Property Mode() As IAudioCodec.AudioMode Implements TORVOTEC.Media.IAudioCodec.Mode
+    Private Property Mode() As IAudioCodec.AudioMode Implements PT.Media.IAudioCodec.Mode
         Get
             Return Me._Mode
         End Get

@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 Imports DirectShowLib
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
 <ComClass(WavAudio.ClassId, WavAudio.InterfaceId, WavAudio.EventsId)> _
 Public Class WavAudio
     Implements IAudioCodec, ICodecInternal
@@ -22,7 +22,7 @@ Public Class WavAudio
                 FilterUtils.ShowPropertyPage(iBase)
                 ' Clearing right after release keeps the Finally block from releasing the same
                 ' object again.
-                Runtime.InteropServices.Marshal.ReleaseComObject(iBase)
+                Marshal.ReleaseComObject(iBase)
                 iBase = Nothing
             End If
 
@@ -30,7 +30,7 @@ Public Class WavAudio
         Finally
             ' Holds an object only when the page call threw before the release above.
             If iBase IsNot Nothing Then
-                Runtime.InteropServices.Marshal.ReleaseComObject(iBase)
+                Marshal.ReleaseComObject(iBase)
             End If
             iBase = Nothing
         End Try
@@ -46,9 +46,9 @@ Public Class WavAudio
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property Format() As TORVOTEC.Media.AudioFormat Implements TORVOTEC.Media.IAudioCodec.Format
+    Public ReadOnly Property Format() As PT.Media.AudioFormat Implements PT.Media.IAudioCodec.Format
         Get
-            Return TORVOTEC.Media.AudioFormat.WAV
+            Return PT.Media.AudioFormat.WAV
         End Get
     End Property
 

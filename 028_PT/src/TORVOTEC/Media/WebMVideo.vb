@@ -1,7 +1,7 @@
 Imports DirectShowLib
 Imports System.Runtime.InteropServices
 
-Namespace TORVOTEC.Media
+Namespace PT.Media
 <ComClass(WebMVideo.ClassId, WebMVideo.InterfaceId, WebMVideo.EventsId)> _
 Public Class WebMVideo
     Implements IVideoCodec, ICodecInternal
@@ -44,7 +44,7 @@ Public Class WebMVideo
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property Format() As TORVOTEC.Media.VideoFormat Implements TORVOTEC.Media.IVideoCodec.Format
+    Public ReadOnly Property Format() As PT.Media.VideoFormat Implements PT.Media.IVideoCodec.Format
         Get
             Return Media.VideoFormat.WebMVP8
         End Get
@@ -64,7 +64,7 @@ Public Class WebMVideo
     Friend Property BaseFilter As IBaseFilter Implements ICodecInternal.BaseFilter
 
     <Obsolete()> _
-    Private Property FrameRate() As Single Implements TORVOTEC.Media.IVideoCodec.FrameRate
+    Private Property FrameRate() As Single Implements PT.Media.IVideoCodec.FrameRate
         Get
             Return Me._FrameRate
         End Get
@@ -82,7 +82,7 @@ Public Class WebMVideo
     ''' The bitrate is only stored here. No code passes it to the encoder.
     ''' </summary>
     <Obsolete()> _
-    Private Property Bitrate() As Integer Implements TORVOTEC.Media.IVideoCodec.Bitrate
+    Private Property Bitrate() As Integer Implements PT.Media.IVideoCodec.Bitrate
         Get
             Return Me._Bitrate
         End Get
@@ -100,21 +100,21 @@ Public Class WebMVideo
     ''' Nothing converts to 0 for Integer, so both the maximum and the minimum report 0.
     ''' </summary>
     <Obsolete()> _
-        Private ReadOnly Property BitrateMaximum() As Integer Implements TORVOTEC.Media.IVideoCodec.BitrateMaximum
+        Private ReadOnly Property BitrateMaximum() As Integer Implements PT.Media.IVideoCodec.BitrateMaximum
         Get
             Return Nothing
         End Get
     End Property
 
     <Obsolete()> _
-        Private ReadOnly Property BitrateMinimum() As Integer Implements TORVOTEC.Media.IVideoCodec.BitrateMinimum
+        Private ReadOnly Property BitrateMinimum() As Integer Implements PT.Media.IVideoCodec.BitrateMinimum
         Get
             Return Nothing
         End Get
     End Property
 
     <Obsolete()> _
-    Private ReadOnly Property Codecs() As ICodec.Codec() Implements TORVOTEC.Media.IVideoCodec.Codecs
+    Private ReadOnly Property Codecs() As ICodec.Codec() Implements PT.Media.IVideoCodec.Codecs
         Get
             Return Nothing
         End Get

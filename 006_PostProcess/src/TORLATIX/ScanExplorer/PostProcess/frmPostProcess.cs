@@ -326,7 +326,8 @@ namespace TORLATIX.ScanExplorer.PostProcess
 			m_PP.NotEnoughSA += new clsPostProcess.NotEnoughSADelegate(NotEnoughSA);
 
 			//Localisation code
-			this.m_Translator.SetCurrentLanguage(this.m_Translator.WinCanName2EnmLanguages(m_PP.config.language));
+			if (m_PP.config != null) // no config without enough arguments: Load then shows "Wrong Parameters"
+				this.m_Translator.SetCurrentLanguage(this.m_Translator.WinCanName2EnmLanguages(m_PP.config.language));
 			// The "Translated Strings" group sits below the client area (top at 336, client height
 			// 217), so its labels are never seen; Translate is given the whole form, and their
 			// texts serve as the message strings.
@@ -357,7 +358,8 @@ namespace TORLATIX.ScanExplorer.PostProcess
 		/// </summary>
 		private bool Finished()
 		{
-			// Shows the last quality text posted by UpdateQuality.
+			// Shows the last quality text posted by UpdateQuality, once the posted updates have run.
+			Application.DoEvents();
 			MessageBox.Show(this, strQuality.Text + lblvQuality.Text, m_AppTitle, MessageBoxButtons.OK, MessageBoxIcon.Information);
 			return true;
 		}
@@ -440,6 +442,9 @@ namespace TORLATIX.ScanExplorer.PostProcess
 					MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) == DialogResult.Yes)
 				{
 					m_PP.FormClosedEvent();
+					// During a run this is inside OpenFolder's DoEvents; the window closes when
+					// btnStart_Click goes on, since closing it in that nested loop ends no run loop under Mono.
+					e.Cancel = !btnStart.Enabled;
 				}
 				else
 				{

@@ -3,10 +3,9 @@ Imports System.Runtime.InteropServices
 Namespace ADODB
 
     ''' <summary>
-    ''' The TypeIdentifier scope and name let this local declaration stand in for the library type,
-    ''' so both must stay exactly as written.
+    ''' These declarations are the Jet stand-in's own ADODB types (no COM library stands behind
+    ''' them); the classes in ADODBClasses.vb implement the interfaces.
     ''' </summary>
-    <TypeIdentifier("b691e011-1797-432e-907a-4d8c69339129", "ADODB.BookmarkEnum")> _
     Public Enum BookmarkEnum
         adBookmarkCurrent = 0 'Default. Bookmark of the current record
         adBookmarkFirst = 1   'Bookmark of the first record
@@ -16,13 +15,13 @@ Namespace ADODB
     ''' <summary>
     ''' DispId values must match the type library; DispId(0) is the member that DefaultMember names.
     ''' </summary>
-    <ComImport()> <System.Reflection.DefaultMember("Parameters")> <Guid("00000508-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface Command15
+    <ComImport()> <System.Reflection.DefaultMember("Parameters")> <Guid("00000508-0000-0010-8000-00AA006D2EA4")> Public Interface Command15
         Inherits _ADO
 
         <DispId(0)> ReadOnly Property Parameters() As Parameters
     End Interface
 
-    <ComImport()> <System.Reflection.DefaultMember("Parameters")> <Guid("0000054E-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface Command25
+    <ComImport()> <System.Reflection.DefaultMember("Parameters")> <Guid("0000054E-0000-0010-8000-00AA006D2EA4")> Public Interface Command25
         Inherits Command15
         ''' <summary>
         ''' Shadows redeclares the inherited member, so calls made through a Command25 reference
@@ -32,7 +31,7 @@ Namespace ADODB
 
     End Interface
 
-    <TypeIdentifier("b691e011-1797-432e-907a-4d8c69339129", "ADODB.ConnectModeEnum")> <Guid("00000521-0000-0010-8000-00AA006D2EA4")> _
+    <Guid("00000521-0000-0010-8000-00AA006D2EA4")> _
     Public Enum ConnectModeEnum
         adModeUnknown = 0                                         '//Indicates that the permissions have not yet been set or cannot be determined.
         adModeRead = 1                                            '//Indicates read-only permissions.
@@ -52,12 +51,12 @@ Namespace ADODB
         adModeRecursive = 4194304                                 '//Used with adModeShareDeny to propagate sharing restrictions to all sub-records of the current Record.
     End Enum
 
-    <ComImport()> <TypeIdentifier()> <Guid("00000515-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("ConnectionString")> Public Interface Connection15
+    <ComImport()> <Guid("00000515-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("ConnectionString")> Public Interface Connection15
         Inherits _ADO
         <DispId(0)> Property ConnectionString() As String
     End Interface
 
-    <TypeIdentifier("b691e011-1797-432e-907a-4d8c69339129", "ADODB.CursorTypeEnum")> <Guid("0000051B-0000-0010-8000-00AA006D2EA4")> _
+    <Guid("0000051B-0000-0010-8000-00AA006D2EA4")> _
     Public Enum CursorTypeEnum
         adOpenUnspecified = -1 'Does not specify the type of cursor
         adOpenForwardOnly = 0  'Default. Uses a forward-only cursor
@@ -70,12 +69,12 @@ Namespace ADODB
     ''' Brackets are needed because Error is a Visual Basic keyword; [Property] below uses them for
     ''' the same reason.
     ''' </summary>
-    <ComImport()> <TypeIdentifier()> <Guid("00000500-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("Description")> Public Interface [Error]
+    <ComImport()> <Guid("00000500-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("Description")> Public Interface [Error]
         <DispId(0)> ReadOnly Property Description() As String
 
     End Interface
 
-    <ComImport()> <System.Reflection.DefaultMember("Value")> <Guid("00000569-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> _
+    <ComImport()> <System.Reflection.DefaultMember("Value")> <Guid("00000569-0000-0010-8000-00AA006D2EA4")> _
     Public Interface Field
         Inherits Field20
         ''' <summary>
@@ -89,15 +88,18 @@ Namespace ADODB
         ''' .Value explicitly.
         ''' </summary>
         <DispId(0)> Shadows Property Value() As Object
+        ReadOnly Property Type() As DataTypeEnum
+        ReadOnly Property DefinedSize() As Integer
+        ReadOnly Property Attributes() As Integer
 
     End Interface
 
-    <ComImport()> <System.Reflection.DefaultMember("Value")> <Guid("0000054C-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface Field20
+    <ComImport()> <System.Reflection.DefaultMember("Value")> <Guid("0000054C-0000-0010-8000-00AA006D2EA4")> Public Interface Field20
         Inherits _ADO
         <DispId(0)> Shadows Property Value() As Object
     End Interface
 
-    <ComImport()> <Guid("00000564-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> _
+    <ComImport()> <Guid("00000564-0000-0010-8000-00AA006D2EA4")> _
     Public Interface Fields
         Inherits Fields20
         ''' <summary>
@@ -110,12 +112,12 @@ Namespace ADODB
     ''' Each level of the Fields chain redeclares Item so that indexing through any of these
     ''' interfaces returns a Field.
     ''' </summary>
-    <ComImport()> <TypeIdentifier()> <Guid("00000506-0000-0010-8000-00AA006D2EA4")> Public Interface Fields15
+    <ComImport()> <Guid("00000506-0000-0010-8000-00AA006D2EA4")> Public Interface Fields15
         Inherits _Collection
         <DispId(0)> Default Shadows ReadOnly Property Item(<[In]()> <MarshalAs(System.Runtime.InteropServices.UnmanagedType.Struct)> ByVal Index As Object) As Field
 
     End Interface
-    <ComImport()> <TypeIdentifier()> <Guid("0000054D-0000-0010-8000-00AA006D2EA4")> Public Interface Fields20
+    <ComImport()> <Guid("0000054D-0000-0010-8000-00AA006D2EA4")> Public Interface Fields20
         Inherits Fields15
         <DispId(0)> Default Shadows ReadOnly Property Item(<[In]()> <MarshalAs(System.Runtime.InteropServices.UnmanagedType.Struct)> ByVal Index As Object) As Field
 
@@ -125,7 +127,7 @@ Namespace ADODB
     ''' No member has the value 0; adLockReadOnly starts at 1, and -1 leaves the choice to the
     ''' provider.
     ''' </summary>
-    <TypeIdentifier("b691e011-1797-432e-907a-4d8c69339129", "ADODB.LockTypeEnum")> <Guid("0000051D-0000-0010-8000-00AA006D2EA4")> _
+    <Guid("0000051D-0000-0010-8000-00AA006D2EA4")> _
     Public Enum LockTypeEnum
         adLockUnspecified = -1     'Does not specify a lock
         adLockReadOnly = 1         'Read-only records
@@ -140,22 +142,22 @@ Namespace ADODB
         adLockBatchOptimistic = 4
     End Enum
 
-    <ComImport()> <Guid("0000050D-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface Parameters
+    <ComImport()> <Guid("0000050D-0000-0010-8000-00AA006D2EA4")> Public Interface Parameters
 
         Inherits _DynaCollection
         <DispId(0)> Default Shadows ReadOnly Property Item(<[In]()> <MarshalAs(System.Runtime.InteropServices.UnmanagedType.Struct)> ByVal Index As Object) As Parameter
 
     End Interface
-    <ComImport()> <Guid("00000504-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface Properties
+    <ComImport()> <Guid("00000504-0000-0010-8000-00AA006D2EA4")> Public Interface Properties
         Inherits _Collection
         <DispId(0)> Default Shadows ReadOnly Property Item(<[In]()> <MarshalAs(System.Runtime.InteropServices.UnmanagedType.Struct)> ByVal Index As Object) As [Property]
     End Interface
 
-    <ComImport()> <Guid("00000503-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> <System.Reflection.DefaultMember("Value")> Public Interface [Property]
+    <ComImport()> <Guid("00000503-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("Value")> Public Interface [Property]
         <DispId(0)> Property Value() As Object
     End Interface
 
-    <ComImport()> <System.Reflection.DefaultMember("Fields")> <Guid("0000050E-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface Recordset15
+    <ComImport()> <System.Reflection.DefaultMember("Fields")> <Guid("0000050E-0000-0010-8000-00AA006D2EA4")> Public Interface Recordset15
         Inherits _ADO
 
         ''' <summary>
@@ -165,14 +167,14 @@ Namespace ADODB
         <DispId(0)> ReadOnly Property Fields() As Fields
     End Interface
 
-    <ComImport()> <System.Reflection.DefaultMember("Fields")> <Guid("0000054F-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> _
+    <ComImport()> <System.Reflection.DefaultMember("Fields")> <Guid("0000054F-0000-0010-8000-00AA006D2EA4")> _
    Public Interface Recordset20
 
         Inherits Recordset15
         <DispId(0)> Shadows ReadOnly Property Fields() As Fields
 
     End Interface
-    <ComImport()> <Guid("00000555-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("Fields")> <TypeIdentifier()> Public Interface Recordset21
+    <ComImport()> <Guid("00000555-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("Fields")> Public Interface Recordset21
         Inherits Recordset20
 
         <DispId(0)> Shadows ReadOnly Property Fields() As Fields
@@ -182,7 +184,7 @@ Namespace ADODB
     ''' <summary>
     ''' The values are signs; Find defaults to adSearchForward when no direction is passed.
     ''' </summary>
-    <Guid("00000547-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier("b691e011-1797-432e-907a-4d8c69339129", "ADODB.SearchDirectionEnum")> _
+    <Guid("00000547-0000-0010-8000-00AA006D2EA4")> _
     Public Enum SearchDirectionEnum
         adSearchForward = 1   'Search forward from the current record
         adSearchBackward = -1 'Search backward from the current record
@@ -192,13 +194,15 @@ Namespace ADODB
     ''' Execute returns the Recordset, and RecordsAffected is filled only when a variable is
     ''' supplied; Options of -1 leaves command evaluation to the provider.
     ''' </summary>
-    <ComImport()> <TypeIdentifier()> <System.Reflection.DefaultMember("Parameters")> <Guid("B08400BD-F9D1-4D02-B856-71D5DBA123E9")> Public Interface _Command
+    <ComImport()> <System.Reflection.DefaultMember("Parameters")> <Guid("B08400BD-F9D1-4D02-B856-71D5DBA123E9")> Public Interface _Command
         Inherits Command25
 
         '//Identifies the active Connection object.
         <DispId(1)> Shadows Property ActiveConnection() As Connection
         '//Defines the text of the command you wish to execute.
         <DispId(2)> Shadows Property CommandText() As String
+        Property CommandType() As CommandTypeEnum
+        Function CreateParameter(Optional Name As String = "", Optional Type As DataTypeEnum = DataTypeEnum.adEmpty, Optional Direction As ParameterDirectionEnum = ParameterDirectionEnum.adParamInput, Optional Size As Integer = 0, Optional Value As Object = Nothing) As Parameter
 
 
         '[(optional, out) Variant * RecordsAffected,  (optional,in) Variant * Parameters,  (optional,in) long Options]Recordset* Execute();
@@ -212,7 +216,7 @@ Namespace ADODB
     ''' ConnectionString is redeclared at DispId 0 here as well, matching the DefaultMember
     ''' attribute on this interface.
     ''' </summary>
-    <ComImport()> <System.Reflection.DefaultMember("ConnectionString")> <Guid("00000550-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> Public Interface _Connection
+    <ComImport()> <System.Reflection.DefaultMember("ConnectionString")> <Guid("00000550-0000-0010-8000-00AA006D2EA4")> Public Interface _Connection
         Inherits Connection15
         <DispId(500)> ReadOnly Property Properties() As Properties
 
@@ -245,16 +249,25 @@ Namespace ADODB
         ''' State is a bitmask of object-state flags, so test it with And rather than equality.
         ''' </summary>
         <DispId(18)> ReadOnly Property State() As Integer
+        Function Execute(CommandText As String, <[Optional]()> ByRef RecordsAffected As Object, Optional Options As Integer = -1) As Recordset
     End Interface
 
     ''' <summary>
     ''' RecordCount can return -1 when the cursor cannot count, for example adOpenForwardOnly, so
     ''' loops should test EOF instead.
     ''' </summary>
-    <ComImport()> <Guid("00000556-0000-0010-8000-00AA006D2EA4")> <TypeIdentifier()> <System.Reflection.DefaultMember("Fields")> Public Interface _Recordset
+    <ComImport()> <Guid("00000556-0000-0010-8000-00AA006D2EA4")> <System.Reflection.DefaultMember("Fields")> Public Interface _Recordset
         Inherits Recordset21
         '//Indicates whether or not the current record pointer is at the end of the Recordset.
         <DispId(1006)> ReadOnly Property EOF() As Boolean
+        ReadOnly Property BOF() As Boolean
+        ReadOnly Property State() As Integer
+        ReadOnly Property EditMode() As EditModeEnum
+        Property ActiveConnection() As Object
+        Sub MoveNext()
+        Sub MovePrevious()
+        Sub Delete(Optional AffectRecords As AffectEnum = AffectEnum.adAffectCurrent)
+        Sub UpdateBatch(Optional AffectRecords As AffectEnum = AffectEnum.adAffectAll)
         '//Returns the Fields collection for the Recordset.
         <DispId(0)> Shadows ReadOnly Property Fields() As Fields
         '//Returns the number of records in a Recordset object.

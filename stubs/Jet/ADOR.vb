@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 
 Namespace ADOR
 
-    <Guid("00000543-0000-0010-8000-00AA006D2EA4"), TypeIdentifier("00000300-0000-0010-8000-00aa006d2ea4", "ADOR.AffectEnum")> _
+    <Guid("00000543-0000-0010-8000-00AA006D2EA4")> _
     Public Enum AffectEnum
         adAffectCurrent = &H1
         adAffectGroup = &H2
@@ -11,10 +11,10 @@ Namespace ADOR
     End Enum
 
     ''' <summary>
-    ''' This shares its GUID with ADODB.CursorTypeEnum, but the TypeIdentifier scope differs, so the
-    ''' two are distinct .NET types and need a conversion through Integer.
+    ''' This shares its GUID with ADODB.CursorTypeEnum, but the two are distinct .NET types and need
+    ''' a conversion through Integer.
     ''' </summary>
-    <TypeIdentifier("00000300-0000-0010-8000-00aa006d2ea4", "ADOR.CursorTypeEnum"), Guid("0000051B-0000-0010-8000-00AA006D2EA4")> _
+    <Guid("0000051B-0000-0010-8000-00AA006D2EA4")> _
     Public Enum CursorTypeEnum
         adOpenUnspecified = -1
         adOpenForwardOnly = 0
@@ -23,7 +23,7 @@ Namespace ADOR
         adOpenStatic = 3
     End Enum
 
-    <TypeIdentifier("00000300-0000-0010-8000-00aa006d2ea4", "ADOR.DataTypeEnum"), Guid("0000051F-0000-0010-8000-00AA006D2EA4")> _
+    <Guid("0000051F-0000-0010-8000-00AA006D2EA4")> _
     Public Enum DataTypeEnum
         adEmpty = &H0
         adTinyInt = &H10

@@ -1,0 +1,81 @@
+Imports System.IO
+Imports System.Threading
+
+Public Class MediaTests
+    Private Shared Function TestVideo() As String
+        Dim p As String = Path.Combine(Path.GetTempPath(), "ptmedia_test_src.mp4")
+        If Not File.Exists(p) Then
+            Dim psi As New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i testsrc2=size=160x120:rate=25 -f lavfi -i sine -t 2 -c:v mpeg4 -c:a aac -shortest " & p) With {.UseShellExecute = False}
+            Process.Start(psi).WaitForExit()
+        End If
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub Transcode_WritesFileInChosenCodec()
+        Dim dst As String = Path.Combine(Path.GetTempPath(), "ptmedia_test_out.avi")
+        Dim done As New ManualResetEvent(False)
+        Dim result As Boolean = False
+        Using tc As New PTTranscode
+            AddHandler tc.Complete, Sub(ok)
+                                        If Not done.WaitOne(0) Then result = ok
+                                        done.Set()
+                                    End Sub
+            tc.SourcePath = TestVideo()
+            tc.DestinationPath = dst
+            tc.VideoCodec = New MJPEGVideo
+            Assert.True(tc.StartTranscode())
+            Assert.True(done.WaitOne(TimeSpan.FromSeconds(60)))
+            Assert.True(tc.CompleteTranscode())
+        End Using
+        Assert.True(result)
+        Dim psi As New ProcessStartInfo("ffprobe", "-v error -show_entries stream=codec_name -of csv=p=0 " & dst) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim probe = Process.Start(psi)
+        Dim codecs As String = probe.StandardOutput.ReadToEnd()
+        probe.WaitForExit()
+        Assert.Contains("mjpeg", codecs)
+    End Sub
+
+    <Fact>
+    Public Sub Transcode_MissingSourceFails()
+        Using tc As New PTTranscode
+            tc.SourcePath = Path.Combine(Path.GetTempPath(), "no_such_file.mp4")
+            tc.DestinationPath = Path.Combine(Path.GetTempPath(), "x.avi")
+            tc.VideoCodec = New MJPEGVideo
+            Assert.False(tc.StartTranscode())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VideoCodecSettings_RoundTrip()
+        Dim c As IVideoCodec = New H264Video
+        c.Bitrate = 2000
+        Dim s As String = HelperFunctions.IVideoCodecToString(c)
+        Dim back As IVideoCodec = HelperFunctions.IVideoCodecFromString(s)
+        Assert.IsType(Of H264Video)(back)
+        Assert.Equal(2000, back.Bitrate)
+        Assert.Null(HelperFunctions.IVideoCodecFromString("1:2:3"))
+        Assert.Null(HelperFunctions.IVideoCodecFromString("1:2:3:99:25"))
+    End Sub
+
+    <Fact>
+    Public Sub AudioCodecSettings_RoundTripKeepsFormat()
+        For Each c As IAudioCodec In PTLive.AudioCodecs
+            Dim back As IAudioCodec = HelperFunctions.IAudioCodecFromString(HelperFunctions.IAudioCodecToString(c))
+            Assert.NotNull(back)
+            Assert.Equal(c.Format, back.Format)
+        Next
+        Dim mp3 As New MP3Audio With {.Bitrate = IAudioCodec.AudioBitrate.OneTwentyEight, .Mode = IAudioCodec.AudioMode.Mono}
+        Dim m As IAudioCodec = HelperFunctions.IAudioCodecFromString(HelperFunctions.IAudioCodecToString(mp3))
+        Assert.Equal(IAudioCodec.AudioBitrate.OneTwentyEight, m.Bitrate)
+        Assert.Equal(IAudioCodec.AudioMode.Mono, m.Mode)
+    End Sub
+
+    <Fact>
+    Public Sub MediaType_StringRoundTrip()
+        Dim mt As New MediaType(MediaType.DSMediaSubType.YUY2, 640, 480, MediaType.DSAnalogVideoStandard.NTSC_M, 15, 30)
+        Assert.Equal("3:1:640:480:15:30", mt.ToString)
+        Assert.True(New MediaType(mt.ToString).Equals(mt))
+        Assert.True(New MediaType("").IsEmpty)
+    End Sub
+End Class
