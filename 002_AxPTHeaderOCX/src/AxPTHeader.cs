@@ -2,6 +2,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
+using AxHost = AxHosting.AxHost;
 
 namespace AxPTHeaderOCX
 {
@@ -18,7 +19,7 @@ namespace AxPTHeaderOCX
        /// This stays null until AttachInterfaces succeeds. Every member checks it before calling
        /// through.
        /// </summary>
-       private PTHeaderOCX._PTHeader ocx;
+       private PTHeaderOCX.PTHeader___v0 ocx;
        /// <summary>
        /// This holds the sink object for the life of the connection so that the control keeps
        /// calling into a live object.
@@ -412,22 +413,25 @@ namespace AxPTHeaderOCX
        }
   
        /// <summary>
-       /// These get_ methods expose read-only control properties as methods. There are no matching
-       /// setters except set_Runs.
+       /// InspectionType, ConnData, Runs and SortOrder are properties, as the host reads them; the
+       /// other get_ methods expose read-only control properties as methods.
        /// </summary>
-       public virtual  PTHeaderOCX.enuInspectionType get_InspectionType()
-       {
+       public virtual  PTHeaderOCX.enuInspectionType InspectionType
+       { get {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_InspectionType", AxHost.ActiveXInvokeKind.MethodInvoke);
           PTHeaderOCX.enuInspectionType ret = 
-              this.ocx.InspectionType;
+              this.ocx.get_InspectionType();
           return ret;
-       }
+       } set {
+          if (ocx == null) throw new AxHost.InvalidActiveXStateException("InspectionType", AxHost.ActiveXInvokeKind.PropertySet);
+          this.ocx.set_InspectionType(ref value);
+       } }
   
        public virtual  bool get_GradingEnabled()
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_GradingEnabled", AxHost.ActiveXInvokeKind.MethodInvoke);
           bool ret = 
-              this.ocx.GradingEnabled;
+              this.ocx.get_GradingEnabled();
           return ret;
        }
   
@@ -435,7 +439,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_DiscNumber", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.DiscNumber;
+              this.ocx.get_DiscNumber();
           return ret;
        }
   
@@ -443,13 +447,16 @@ namespace AxPTHeaderOCX
        /// This returns the control's own connection object. ReleaseConnection below operates on the
        /// control, so a reference obtained here may refer to a connection the control has released.
        /// </summary>
-       public virtual  ADODB.Connection get_ConnData()
-       {
+       public virtual  ADODB.Connection ConnData
+       { get {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_ConnData", AxHost.ActiveXInvokeKind.MethodInvoke);
           ADODB.Connection ret = 
-              this.ocx.ConnData;
+              this.ocx.get_ConnData();
           return ret;
-       }
+       } set {
+          if (ocx == null) throw new AxHost.InvalidActiveXStateException("ConnData", AxHost.ActiveXInvokeKind.PropertySet);
+          this.ocx.set_ConnData(ref value);
+       } }
   
        public virtual  void RefreshBoxes()
        {
@@ -467,7 +474,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_FieldValuesDB", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.FieldValuesDB;
+              this.ocx.get_FieldValuesDB();
           return ret;
        }
   
@@ -481,7 +488,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_CurrentDateField", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.CurrentDateField;
+              this.ocx.get_CurrentDateField();
           return ret;
        }
   
@@ -489,7 +496,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_DateFormat", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.DateFormat;
+              this.ocx.get_DateFormat();
           return ret;
        }
   
@@ -497,7 +504,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_CurrentTimeField", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.CurrentTimeField;
+              this.ocx.get_CurrentTimeField();
           return ret;
        }
   
@@ -505,7 +512,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_TimeFormat", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.TimeFormat;
+              this.ocx.get_TimeFormat();
           return ret;
        }
   
@@ -519,24 +526,24 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_AutoValidate", AxHost.ActiveXInvokeKind.MethodInvoke);
           bool ret = 
-              this.ocx.AutoValidate;
+              this.ocx.get_AutoValidate();
           return ret;
        }
   
-       public virtual  PTHeaderOCX.clsRun get_Runs()
-       {
+       public virtual  PTHeaderOCX.clsRun Runs
+       { get {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_Runs", AxHost.ActiveXInvokeKind.MethodInvoke);
           PTHeaderOCX.clsRun ret = 
-              this.ocx.Runs;
+              this.ocx.get_Runs();
           return ret;
-       }
+       } }
   
        public virtual  void set_Runs(object param0)
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("set_Runs", AxHost.ActiveXInvokeKind.MethodInvoke);
           // Runs is read as a clsRun but written as an untyped object, so the assignment type is
           // checked only by the control at run time.
-          this.ocx.Runs=param0;
+          this.ocx.set_Runs(param0);
        }
   
        public virtual  bool SaveData()
@@ -565,13 +572,16 @@ namespace AxPTHeaderOCX
           return ret;
        }
   
-       public virtual  string get_SortOrder()
-       {
+       public virtual  string SortOrder
+       { get {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_SortOrder", AxHost.ActiveXInvokeKind.MethodInvoke);
           string ret = 
-              this.ocx.SortOrder;
+              this.ocx.get_SortOrder();
           return ret;
-       }
+       } set {
+          if (ocx == null) throw new AxHost.InvalidActiveXStateException("SortOrder", AxHost.ActiveXInvokeKind.PropertySet);
+          this.ocx.set_SortOrder(ref value);
+       } }
   
        public virtual  bool ChangeSortOrder()
        {
@@ -626,7 +636,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_IsImperial", AxHost.ActiveXInvokeKind.MethodInvoke);
           bool ret = 
-              this.ocx.IsImperial;
+              this.ocx.get_IsImperial();
           return ret;
        }
   
@@ -634,7 +644,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_MACPInspectionLevel", AxHost.ActiveXInvokeKind.MethodInvoke);
           int ret = 
-              this.ocx.MACPInspectionLevel;
+              this.ocx.get_MACPInspectionLevel();
           return ret;
        }
   
@@ -642,7 +652,7 @@ namespace AxPTHeaderOCX
        {
           if (ocx == null) throw new AxHost.InvalidActiveXStateException("get_SkipFocusonValidate", AxHost.ActiveXInvokeKind.MethodInvoke);
           bool ret = 
-              this.ocx.SkipFocusonValidate;
+              this.ocx.get_SkipFocusonValidate();
           return ret;
        }
   
@@ -688,7 +698,7 @@ namespace AxPTHeaderOCX
           {
              // If the cast fails, the exception is swallowed and ocx stays null. Every guarded
              // member below then throws InvalidActiveXStateException instead of failing here.
-             this.ocx = (PTHeaderOCX._PTHeader) this.GetOcx();
+             this.ocx = (PTHeaderOCX.PTHeader___v0) this.GetOcx();
           }
           catch (System.Exception ignore) 
           {

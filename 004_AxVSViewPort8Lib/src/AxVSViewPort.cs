@@ -8,6 +8,7 @@ namespace AxVSViewPort8Lib
     using System.Threading;
     using System.Windows.Forms;
     using VSViewPort8Lib;
+    using AxHost = AxHosting.AxHost;
 
     /// <summary>
     /// Представляет элемент управления Windows Form, который включает элемент управления ActiveX.

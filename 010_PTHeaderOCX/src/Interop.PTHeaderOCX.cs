@@ -154,5 +154,13 @@ namespace PTHeaderOCX
         public virtual extern bool get_SkipFocusonValidate();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), System.Runtime.CompilerServices.SpecialName, DispId(0x68030044)]
         public virtual extern void set_SkipFocusonValidate([Out, In] ref bool p0);
+        public virtual extern event __PTHeader_MouseDownEventHandler MouseDown;
+        public virtual extern event __PTHeader_MouseUpEventHandler MouseUp;
+        public virtual extern event __PTHeader_MouseMoveEventHandler MouseMove;
+        public virtual extern event __PTHeader_KeyDownEventHandler KeyDown;
+        public virtual extern event __PTHeader_KeyPressEventHandler KeyPress;
+        public virtual extern event __PTHeader_KeyUpEventHandler KeyUp;
+        public virtual extern event __PTHeader_HeaderChangedEventEventHandler HeaderChangedEvent;
+        public virtual extern event __PTHeader_FieldFocusChangedEventHandler FieldFocusChanged;
     }
 }

@@ -49,6 +49,8 @@ namespace PTHeaderOCX
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(0x68030000)]
         public virtual extern enuInspectionType3 get_InspectionType();
+        public virtual extern int RunID { get; }
+        public virtual extern Microsoft.VisualBasic.Collection Fields { get; }
     }
 
     [Guid("53549503-F267-4410-B19E-B40B5F2A24C0")]
@@ -76,7 +78,14 @@ namespace PTHeaderOCX
         Mainline = 2,
         Connection = 4,
         Grout = 8,
-        MHRuns = 16
+        MHRuns = 16,
+        // The names the host program (026) uses for the same values.
+        ptManhole = Manhole,
+        ptMainline = Mainline,
+        TypeManhole = Manhole,
+        TypeConnection = Connection,
+        Manhole_Inspection = Manhole,
+        InletOutlet = MHRuns
     }
 
     [Guid("B2E5F02F-B60F-4741-8F5E-BD767C6760D1")]

@@ -571,7 +571,7 @@ namespace PTHeaderOCX
         /// </summary>
         public void Dispose()
         {
-            this.Finalize();
+            this.Release();
             System.GC.SuppressFinalize(this);
         }
     }

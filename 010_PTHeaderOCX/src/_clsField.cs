@@ -10,10 +10,14 @@ namespace PTHeaderOCX
 	public interface _clsField
 	{
 		/// <summary>
-		/// Write-only Data property. It is set as a VARIANT through a let call, so any value type
+		/// The let half of the Data property. It is set as a VARIANT through a let call, so any value type
 		/// is accepted.
 		/// </summary>
 		[DispId(1745027074)]
 		void let_Data([MarshalAs(UnmanagedType.Struct)] [In] object p0);
+
+		string FieldName { get; }
+
+		object Data { get; set; }
 	}
 }

@@ -39,5 +39,16 @@ namespace PTHeaderOCX
 
 		[DispId(1745027072)]
 		enuInspectionType3 get_InspectionType();
+
+		/// <summary>
+		/// Key of the header's record (RunID, or MHID, ConnectionID, MHRunID by inspection type);
+		/// 0 while the record is not saved yet.
+		/// </summary>
+		int RunID { get; }
+
+		/// <summary>
+		/// The header's clsField items in table order, indexed from 1 or by field name.
+		/// </summary>
+		Microsoft.VisualBasic.Collection Fields { get; }
 	}
 }

@@ -16,5 +16,7 @@ namespace PTHeaderOCX
 		/// </summary>
 		[DispId(1745027074)]
 		public extern virtual void let_Data([In] [MarshalAs(UnmanagedType.Struct)] object p0);
+		public extern virtual string FieldName { get; }
+		public extern virtual object Data { get; set; }
 	}
 }
