@@ -230,6 +230,11 @@ Friend Module JetSql
             If t.Kind = Tk.Sym AndAlso t.Text = ")" Then depth -= 1
             If t.Kind = Tk.Sym AndAlso t.Text = "&" Then
                 outp.Add(New Token(Tk.Sym, "||"))
+            ElseIf t.Kind = Tk.Sym AndAlso t.Text = "\" Then
+                ' Jet's integer division; SQLite divides integers as integers.
+                outp.Add(New Token(Tk.Sym, "/"))
+            ElseIf t.IsWord("MOD") Then
+                outp.Add(New Token(Tk.Sym, "%"))
             ElseIf t.IsWord("DISTINCTROW") Then
                 outp.Add(New Token(Tk.Word, "DISTINCT"))
             ElseIf t.IsWord("TOP") AndAlso limit Is Nothing AndAlso depth = 0 AndAlso (prev.IsWord("SELECT") OrElse prev.IsWord("DISTINCT")) Then

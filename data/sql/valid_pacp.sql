@@ -1,0 +1,24 @@
+-- The pipeline code lists of a PACP exchange file (NASSCOValueValidate: WHERE Value = …;
+-- Valid_Codes: WHERE Code = …).
+CREATE TABLE Valid_Codes (Code TEXT(10) PRIMARY KEY NOT NULL, Description TEXT(255));
+INSERT INTO Valid_Codes SELECT Code, Description FROM _codes;
+CREATE TABLE Valid_Materials (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Shapes (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Sewer_Uses (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Flow_Controls (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Lining_Methods (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Locations (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE [Valid_Pre-Cleaning] (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Purposes (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Survey_Directions (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Weather (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+INSERT INTO Valid_Materials SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Materials';
+INSERT INTO Valid_Shapes SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Shapes';
+INSERT INTO Valid_Sewer_Uses SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Sewer_Uses';
+INSERT INTO Valid_Flow_Controls SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Flow_Controls';
+INSERT INTO Valid_Lining_Methods SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Lining_Methods';
+INSERT INTO Valid_Locations SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Locations';
+INSERT INTO [Valid_Pre-Cleaning] SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Pre-Cleaning';
+INSERT INTO Valid_Purposes SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Purposes';
+INSERT INTO Valid_Survey_Directions SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Survey_Directions';
+INSERT INTO Valid_Weather SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Weather';
