@@ -44,6 +44,8 @@ Namespace My
         End Property
         
         Protected Overrides Sub OnSettingsSaving(ByVal sender As Object, ByVal e As Global.System.ComponentModel.CancelEventArgs)
+            ' Mono writes a list changed in place only once it has been assigned.
+            Me("CustomerSettings") = Me("CustomerSettings")
             MyBase.OnSettingsSaving(sender, e)
         End Sub
         
@@ -117,9 +119,9 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property Settings() As Global.My.MySettings
+        Friend ReadOnly Property Settings() As Global.VelmeNix.My.MySettings
             Get
-                Return Global.My.MySettings.Default
+                Return Global.VelmeNix.My.MySettings.Default
             End Get
         End Property
     End Module

@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.esriSystem
 Imports System.IO

@@ -107,7 +107,7 @@ Friend Class GISMap
                                 End If
                                 ' Restores the customer's saved field. Items without a match fall
                                 ' back to the first entry, "<All Fields>".
-                                If strFieldName.ToUpper = cs.DefaultGISField.ToUpper Then cboFieldName.SelectedIndex = cboFieldName.Items.Count - 1
+                                If CStr(cboFieldName.Items(cboFieldName.Items.Count - 1)).ToUpper = cs.DefaultGISField.ToUpper Then cboFieldName.SelectedIndex = cboFieldName.Items.Count - 1
                             Next
                         End If
                     End If
@@ -388,7 +388,7 @@ Friend Class GISMap
             'This loads a customer esri mxd file and updates the database.
             Try
                 mstrMXDFile = value
-                stsGISMap.Text = mstrMXDFile
+                tsplblMapPath.Text = mstrMXDFile
                 If File.Exists(mstrMXDFile) Then
                     ctlESRIMap.BackColor = Color.White
                     ' Reloads only when the path differs, case-insensitively, from the open
@@ -910,10 +910,11 @@ Friend Class GISMap
                         If Not String.IsNullOrEmpty(ds.Name) Then strFieldName = ds.Name & "."
                         strFieldName += flyr.FeatureClass.Fields.Field(idx).Name
                         ' Index 0 is "<All Fields>", which FieldsPopulate adds first. Any other
-                        ' entry limits the search to the field whose dataset-qualified name equals
-                        ' the combo text.
+                        ' entry limits the search to the field whose dataset-qualified name, with its
+                        ' alias as FieldsPopulate shows it, equals the combo text.
                         If cboFieldName.SelectedIndex = 0 OrElse _
-                          strFieldName.ToUpper = cboFieldName.Text.ToUpper Then
+                          strFieldName.ToUpper = cboFieldName.Text.ToUpper OrElse _
+                          (strFieldName & " (" & flyr.FeatureClass.Fields.Field(idx).AliasName & ")").ToUpper = cboFieldName.Text.ToUpper Then
                             Dim qf As IQueryFilter = New QueryFilter
                             qf.WhereClause = ""
                             'only certain fields look for likes.

@@ -1,7 +1,7 @@
 Imports System
 Imports System.Runtime.InteropServices
 Imports System.Drawing.Graphics
-Imports System.Data.OleDb
+Imports OleDb
 
 ''' <summary>
 ''' The fixed GUID is the interface ID that COM clients bind to. Keep it, and keep the member order,

@@ -11,7 +11,6 @@ namespace ESRI.ArcGIS.ArcMapUI
 {
     internal sealed class MxWindow : Form
     {
-        private static readonly Color[] Palette = { Color.SaddleBrown, Color.SteelBlue, Color.OliveDrab, Color.DarkOrchid, Color.Gray };
         private readonly MapView view = new MapView();
         private readonly ToolStripStatusLabel scale = new ToolStripStatusLabel();
         private Map map;
@@ -46,44 +45,7 @@ namespace ESRI.ArcGIS.ArcMapUI
         {
             e.Graphics.Clear(Color.White);
             scale.Text = "1:" + map.MapScale.ToString("N0");
-            var t = map.Transformation;
-            int index = 0;
-            foreach (FeatureLayer layer in map.AllLayers(true).OfType<FeatureLayer>())
-            {
-                Color colour = Palette[index++ % Palette.Length];
-                if (!layer.Visible) continue;
-                var selected = layer.Selected.ToList();
-                foreach (var feature in layer.Data.Features)
-                {
-                    bool isSelected = selected.Contains(feature);
-                    using (var pen = new Pen(isSelected ? Color.Cyan : colour, isSelected ? 3 : 1.5f))
-                        Draw(e.Graphics, t, feature.Shape, pen, Color.FromArgb(60, colour));
-                }
-            }
-        }
-
-        private static void Draw(Graphics g, Display.DisplayTransformation t, IGeometry shape, Pen pen, Color fill)
-        {
-            var point = shape as IPoint;
-            if (point != null)
-            {
-                PointF p = t.FromMapPoint(point);
-                g.DrawEllipse(pen, p.X - 4, p.Y - 4, 8, 8);
-                return;
-            }
-            var parts = ((PartsGeometry)shape).Parts.Select(part => part.Select(t.FromMapPoint).ToArray()).ToList();
-            if (shape is Polygon)
-            {
-                using (var path = new System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Alternate))
-                using (var brush = new SolidBrush(fill))
-                {
-                    foreach (var ring in parts) path.AddPolygon(ring);
-                    g.FillPath(brush, path);
-                    g.DrawPath(pen, path);
-                }
-            }
-            else
-                foreach (var line in parts) g.DrawLines(pen, line);
+            MapPainter.Paint(e.Graphics, map);
         }
 
         private sealed class MapView : Control

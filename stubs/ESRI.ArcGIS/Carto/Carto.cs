@@ -12,7 +12,8 @@ namespace ESRI.ArcGIS.Carto
 {
     public enum esriSelectionResultEnum
     {
-        esriSelectionResultNew
+        esriSelectionResultNew,
+        esriSelectionResultAdd
     }
 
     public enum esriViewDrawPhase
@@ -32,6 +33,7 @@ namespace ESRI.ArcGIS.Carto
     public interface IFeatureLayer : ILayer
     {
         bool Selectable { get; set; }
+        IFeatureClass FeatureClass { get; }
     }
 
     [Guid("605e13bb-7421-4826-96d7-d925ba3ec622")]
@@ -61,6 +63,7 @@ namespace ESRI.ArcGIS.Carto
         /// <summary>The selected features of every feature layer, in layer order; also an IEnumFeature.</summary>
         ISelection FeatureSelection { get; }
         void ClearSelection();
+        int SelectionCount { get; }
         double MapScale { get; set; }
     }
 
@@ -72,6 +75,10 @@ namespace ESRI.ArcGIS.Carto
         void PartialRefresh(esriViewDrawPhase phase, object data, IEnvelope envelope);
         IEnvelope Extent { get; set; }
         void Refresh();
+        /// <summary>Empties the view: removes its layers.</summary>
+        void Clear();
+        /// <summary>Detaches the view from its window, which then draws nothing of it.</summary>
+        void Deactivate();
     }
 
     [Guid("4d5ef5e5-ac0a-4ad3-aff2-7ca2f8c9f954")]
@@ -92,21 +99,32 @@ namespace ESRI.ArcGIS.Carto
     public class FeatureLayer : IFeatureLayer, IFeatureSelection
     {
         internal readonly FeatureTable Data = new FeatureTable();
-        private SelectionSet selection = new SelectionSet(new Feature[0]);
+        private SelectionSet selection;
+
+        public FeatureLayer() { ClearSelection(); }
 
         public string Name { get; set; }
         public bool Visible { get; set; } = true;
         public bool Selectable { get; set; } = true;
         public ISelectionSet SelectionSet { get { return selection; } }
+        public IFeatureClass FeatureClass { get { return Data; } }
         internal IEnumerable<Feature> Selected { get { return selection.Features; } }
 
         public void SelectFeatures(IQueryFilter filter, esriSelectionResultEnum method, bool justOne)
         {
             var found = Data.Search(filter == null ? null : filter.WhereClause);
-            selection = new SelectionSet(justOne ? found.Take(1) : found);
+            Select(justOne ? found.Take(1) : found, method == esriSelectionResultEnum.esriSelectionResultAdd);
         }
 
-        internal void ClearSelection() { selection = new SelectionSet(new Feature[0]); }
+        /// <summary>Replaces the selection, or adds to it (in table order).</summary>
+        internal void Select(IEnumerable<Feature> features, bool add)
+        {
+            var chosen = new HashSet<Feature>(features);
+            if (add) chosen.UnionWith(selection.Features);
+            selection = new SelectionSet(Data, Data.Features.Where(chosen.Contains));
+        }
+
+        internal void ClearSelection() { selection = new SelectionSet(Data, new Feature[0]); }
     }
 
     internal sealed class LayerEnum : IEnumLayer
@@ -138,6 +156,8 @@ namespace ESRI.ArcGIS.Carto
         internal DisplayTransformation Transformation { get { return (DisplayTransformation)display.DisplayTransformation; } }
         public int LayerCount { get { return TopLayers.Count; } }
         public IMap FocusMap { get { return this; } }
+        /// <summary>False once deactivated.</summary>
+        internal bool Active { get; private set; } = true;
         public IScreenDisplay ScreenDisplay { get { return display; } }
         public IEnvelope Extent { get { return Transformation.VisibleBounds; } set { Transformation.VisibleBounds = value; } }
         public double MapScale { get { return Transformation.ScaleRatio; } set { Transformation.ScaleRatio = value; } }
@@ -173,6 +193,16 @@ namespace ESRI.ArcGIS.Carto
             return new LayerEnum(layers);
         }
 
+        /// <summary>The envelope around the given features (default: all); null when there are none.</summary>
+        internal IEnvelope FullExtent(IEnumerable<Feature> features = null)
+        {
+            var envelopes = (features ?? AllLayers(true).OfType<FeatureLayer>().SelectMany(l => l.Data.Features))
+                               .Select(f => f.Shape.Envelope).ToList();
+            if (envelopes.Count == 0) return null;
+            return new Envelope(envelopes.Min(e => e.XMin), envelopes.Min(e => e.YMin),
+                                envelopes.Max(e => e.XMax), envelopes.Max(e => e.YMax));
+        }
+
         public ISelection FeatureSelection
         {
             get { return new MapSelection(AllLayers(true).OfType<FeatureLayer>().SelectMany(l => l.Selected)); }
@@ -181,6 +211,20 @@ namespace ESRI.ArcGIS.Carto
         public void ClearSelection()
         {
             foreach (FeatureLayer layer in AllLayers(true).OfType<FeatureLayer>()) layer.ClearSelection();
+        }
+
+        public int SelectionCount { get { return AllLayers(true).OfType<FeatureLayer>().Sum(l => l.SelectionSet.Count); } }
+
+        public void Clear()
+        {
+            TopLayers.Clear();
+            Refresh();
+        }
+
+        public void Deactivate()
+        {
+            Active = false;
+            Refresh();
         }
 
         public void PartialRefresh(esriViewDrawPhase phase, object data, IEnvelope envelope) { Refresh(); }

@@ -2,8 +2,8 @@
 //   <MapDocument>
 //     <Map extent="xmin ymin xmax ymax">                 (extent optional: all features)
 //       <GroupLayer name="…" visible="true">…layers…</GroupLayer>
-//       <FeatureLayer name="…" visible="true" selectable="true">
-//         <Field name="MHID" type="String|Integer|Double|Date"/>
+//       <FeatureLayer name="…" visible="true" selectable="true" dataset="…" alias="…">  (dataset: the layer name)
+//         <Field name="MHID" type="String|Integer|Double|Date" alias="…" domain="code=description;…"/>
 //         <Feature MHID="…" shape="x y, x y; x y, …"/>   (';' separates parts or rings)
 //       </FeatureLayer>
 //     </Map>
@@ -13,6 +13,7 @@ using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
 using System.Xml.Linq;
+using ESRI.ArcGIS.Geodatabase;
 using ESRI.ArcGIS.Geometry;
 
 namespace ESRI.ArcGIS.Carto
@@ -28,14 +29,8 @@ namespace ESRI.ArcGIS.Carto
             double[] extent = Numbers((string)mapElement.Attribute("extent"));
             if (extent.Length == 4)
                 map.Extent = new Envelope(extent[0], extent[1], extent[2], extent[3]);
-            else
-            {
-                var envelopes = map.AllLayers(true).OfType<FeatureLayer>().SelectMany(l => l.Data.Features)
-                                   .Select(f => f.Shape.Envelope).ToList();
-                if (envelopes.Count > 0)
-                    map.Extent = new Envelope(envelopes.Min(e => e.XMin), envelopes.Min(e => e.YMin),
-                                              envelopes.Max(e => e.XMax), envelopes.Max(e => e.YMax));
-            }
+            else if (map.FullExtent() != null)
+                map.Extent = map.FullExtent();
             return map;
         }
 
@@ -55,8 +50,14 @@ namespace ESRI.ArcGIS.Carto
                 Visible = visible,
                 Selectable = (bool?)e.Attribute("selectable") ?? true
             };
+            layer.Data.Name = (string)e.Attribute("dataset") ?? layer.Name;
+            layer.Data.Alias = (string)e.Attribute("alias");
             foreach (XElement field in e.Elements("Field"))
-                layer.Data.Table.Columns.Add((string)field.Attribute("name"), FieldType((string)field.Attribute("type")));
+            {
+                var column = layer.Data.Table.Columns.Add((string)field.Attribute("name"), FieldType((string)field.Attribute("type")));
+                column.Caption = (string)field.Attribute("alias") ?? column.ColumnName;
+                if (field.Attribute("domain") != null) column.ExtendedProperties[Field.DomainKey] = Domain((string)field.Attribute("domain"), column.DataType);
+            }
             foreach (XElement feature in e.Elements("Feature"))
             {
                 var values = feature.Attributes().Where(a => a.Name != "shape")
@@ -64,6 +65,14 @@ namespace ESRI.ArcGIS.Carto
                 layer.Data.Add(values, Shape((string)feature.Attribute("shape")));
             }
             return layer;
+        }
+
+        private static CodedValueDomain Domain(string text, Type type)
+        {
+            var domain = new CodedValueDomain();
+            foreach (string[] code in text.Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Select(c => c.Split(new[] { '=' }, 2)))
+                domain.Add(Convert.ChangeType(code[0].Trim(), type, CultureInfo.InvariantCulture), code.Length > 1 ? code[1].Trim() : code[0].Trim());
+            return domain;
         }
 
         private static Type FieldType(string name)

@@ -100,6 +100,57 @@ namespace ESRI.ArcGIS.Geometry
         public IEnvelope Envelope { get { return Geometry.Envelope.Around(Parts.SelectMany(p => p)); } }
     }
 
+    /// <summary>Whether a shape touches a box: a point inside it, a path or ring crossing or inside it,
+    /// or a polygon around it.</summary>
+    internal static class Relation
+    {
+        internal static bool Hits(IGeometry shape, Envelope box)
+        {
+            var point = shape as Point;
+            if (point != null) return Inside(point.X, point.Y, box);
+            var parts = ((PartsGeometry)shape).Parts;
+            foreach (var part in parts)
+            {
+                if (part.Any(p => Inside(p.X, p.Y, box))) return true;
+                for (int i = 1; i < part.Count; i++)
+                    if (Crosses(part[i - 1], part[i], box)) return true;
+            }
+            if (!(shape is Polygon)) return false;
+            double cx = (box.XMin + box.XMax) / 2, cy = (box.YMin + box.YMax) / 2;
+            bool inside = false;
+            foreach (var ring in parts)
+                for (int i = 0, j = ring.Count - 1; i < ring.Count; j = i++)
+                    if ((ring[i].Y > cy) != (ring[j].Y > cy) &&
+                        cx < (ring[j].X - ring[i].X) * (cy - ring[i].Y) / (ring[j].Y - ring[i].Y) + ring[i].X)
+                        inside = !inside;
+            return inside;
+        }
+
+        private static bool Inside(double x, double y, Envelope box)
+        {
+            return x >= box.XMin && x <= box.XMax && y >= box.YMin && y <= box.YMax;
+        }
+
+        private static bool Crosses(Point a, Point b, Envelope box)
+        {
+            var corners = new[] { new Point(box.XMin, box.YMin), new Point(box.XMax, box.YMin), new Point(box.XMax, box.YMax), new Point(box.XMin, box.YMax) };
+            for (int i = 0; i < 4; i++)
+                if (Intersect(a, b, corners[i], corners[(i + 1) % 4])) return true;
+            return false;
+        }
+
+        private static bool Intersect(Point p1, Point p2, Point q1, Point q2)
+        {
+            double d1 = Side(q1, q2, p1), d2 = Side(q1, q2, p2), d3 = Side(p1, p2, q1), d4 = Side(p1, p2, q2);
+            return d1 * d2 <= 0 && d3 * d4 <= 0;
+        }
+
+        private static double Side(Point a, Point b, Point c)
+        {
+            return (b.X - a.X) * (c.Y - a.Y) - (b.Y - a.Y) * (c.X - a.X);
+        }
+    }
+
     public class Polyline : PartsGeometry { }
 
     /// <summary>Rings: the first outer, those that follow holes.</summary>
