@@ -60,5 +60,12 @@ namespace PTClockOCX {
         [DispId(1610809361)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void Refresh();
+        public virtual extern event __PTClock_SelectAllEventHandler SelectAll;
+        public virtual extern event __PTClock_MouseUpEventHandler MouseUp;
+        public virtual extern event __PTClock_MouseMoveEventHandler MouseMove;
+        public virtual extern event __PTClock_MouseDownEventHandler MouseDown;
+        public virtual extern event __PTClock_ChangeEventHandler Change;
+        public virtual extern event __PTClock_KeyDownEventHandler KeyDown;
+        public virtual extern event __PTClock_KeyUpEventHandler KeyUp;
     }
 }

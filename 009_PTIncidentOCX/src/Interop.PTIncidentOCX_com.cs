@@ -215,6 +215,10 @@ global::System.Runtime.CompilerServices.SpecialName]
 global::System.Runtime.CompilerServices.SpecialName, 
 global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
     public virtual extern void set_iMeasuredFromUp([global::System.Runtime.InteropServices.In, global::System.Runtime.InteropServices.Out] ref bool p0);
+    [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall), global::System.Runtime.InteropServices.DispId(0x68030033)]
+    public virtual extern ADODB.Connection get_Connection();
+    [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall), global::System.Runtime.InteropServices.DispId(0x68030033)]
+    public virtual extern void set_Connection(ref ADODB.Connection p0);
     /// <summary>
     /// ReleaseConnection is a plain method call with no arguments. Calling other members afterwards
     /// depends on the control's own state handling.
@@ -652,5 +656,12 @@ global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.Compil
     [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall), 
 global::System.Runtime.InteropServices.DispId(0x60030106)]
     public virtual extern void CancelEnableStatus([global::System.Runtime.InteropServices.In, global::System.Runtime.InteropServices.Out] ref bool Status);
+    public virtual extern event __PTIncident_BeforeSaveEventHandler BeforeSave;
+    public virtual extern event __PTIncident_AfterSaveEventHandler AfterSave;
+    public virtual extern event __PTIncident_CancelEventHandler CancelEvent;
+    public virtual extern event __PTIncident_MouseDownEventHandler MouseDown;
+    public virtual extern event __PTIncident_MouseUpEventHandler MouseUp;
+    public virtual extern event __PTIncident_LogIncidentEventHandler LogIncident;
+    public virtual extern event __PTIncident_FieldFocusChangedEventHandler FieldFocusChanged;
 }
 }

@@ -224,6 +224,15 @@ namespace PTIncidentOCX
       void set_iMeasuredFromUp([System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OutAttribute()] ref bool p0);
       
       /// <summary>
+      /// The ADODB connection to the inspection's data file, which the host hands in and later closes;
+      /// ReleaseConnection lets go of it. (An object property: its declaration was lost in conversion.)
+      /// </summary>
+      [System.Runtime.InteropServices.DispIdAttribute(1745027123)]
+      [return: System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)]
+      ADODB.Connection get_Connection();
+      [System.Runtime.InteropServices.DispIdAttribute(1745027123)]
+      void set_Connection([System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OutAttribute()] [System.Runtime.InteropServices.MarshalAsAttribute(System.Runtime.InteropServices.UnmanagedType.Interface)] ref ADODB.Connection p0);
+      /// <summary>
       /// A method DispId (1610809432) sits between property DispIds here. Methods and properties
       /// use separate id ranges, and the position in this list still follows the vtable.
       /// </summary>

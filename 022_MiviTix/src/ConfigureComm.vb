@@ -91,11 +91,11 @@ Public Class ConfigureComm
             My.Settings.COMPortParity = CType(cboParity.SelectedItem, Parity)
             My.Settings.COMPortStopBits = CType(cboStopBits.SelectedItem, StopBits)
             My.Settings.Save()
+            ' cmdOK has no DialogResult of its own, so setting it here is what closes the dialog.
+            Me.DialogResult = Windows.Forms.DialogResult.OK
         Catch ex As Exception
             MessageBox.Show("Saving settings failed." + ControlChars.NewLine + ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-        ' cmdOK has no DialogResult of its own, so setting it here is what closes the dialog.
-        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
     <DebuggerStepThrough()> _

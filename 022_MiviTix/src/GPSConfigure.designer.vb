@@ -23,6 +23,7 @@ Partial Class GPSConfigure
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(GPSConfigure))
         Me.cmdOK = New System.Windows.Forms.Button
         Me.fraNMEAStream = New System.Windows.Forms.GroupBox
         Me.txtDataStream = New System.Windows.Forms.TextBox
@@ -37,7 +38,7 @@ Partial Class GPSConfigure
         Me.optAltitudeUnitsFeet = New System.Windows.Forms.RadioButton
         Me.optAltitudeUnitsMeters = New System.Windows.Forms.RadioButton
         Me.fraRounding = New System.Windows.Forms.GroupBox
-        Me.txtDecimals = New Global.MiviTix.PT.CommonClasses.PTTextBox
+        Me.txtDecimals = New PT.BRAREZA.PTTextBox
         Me.lblDecimals = New System.Windows.Forms.Label
         Me.lblCOMPorts = New System.Windows.Forms.Label
         Me.cboCOMPorts = New System.Windows.Forms.ComboBox
@@ -296,6 +297,9 @@ Partial Class GPSConfigure
         Me.imlGPSConfig.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
         Me.imlGPSConfig.ImageSize = New System.Drawing.Size(16, 16)
         Me.imlGPSConfig.TransparentColor = System.Drawing.Color.Transparent
+        Me.imlGPSConfig.Images.Add("SEARCH", CType(resources.GetObject("SEARCH"), System.Drawing.Image))
+        Me.imlGPSConfig.Images.Add("EXCLAM", CType(resources.GetObject("EXCLAM"), System.Drawing.Image))
+        Me.imlGPSConfig.Images.Add("GPS", CType(resources.GetObject("GPS"), System.Drawing.Image))
         '
         'Timer1
         '
@@ -386,6 +390,6 @@ Partial Class GPSConfigure
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents mnuPopup As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents mnuAbout As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents txtDecimals As Global.MiviTix.PT.CommonClasses.PTTextBox
+    Friend WithEvents txtDecimals As PT.BRAREZA.PTTextBox
     Friend WithEvents cmdConfigureComm As System.Windows.Forms.Button
 End Class

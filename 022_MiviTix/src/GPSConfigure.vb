@@ -414,7 +414,6 @@ Friend Class GPSConfigure
         Dim strDescription As String
 
         strAncillaryVersion = gobjPTGPS.Version
-        strAncillaryVersion = "1.0.25"
         strDescription = "GPS Hardware Configuration Interface"
 
         '   Display About

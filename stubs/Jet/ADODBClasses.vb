@@ -778,6 +778,17 @@ Namespace ADODB
             _rows.Add(row)
             _pos = _rows.Count - 1 : _deletedHere = False
             _edit = EditModeEnum.adEditAdd
+            ' Jet gives an AutoNumber its value at AddNew, before Update.
+            For Each f As FieldClass In Me.FieldList.Where(Function(x) x.IsAutoIncrement AndAlso String.Equals(x.BaseTable, _baseTable, StringComparison.OrdinalIgnoreCase))
+                Using cmd As New SQLiteCommand("SELECT MAX(IFNULL((SELECT seq FROM sqlite_sequence WHERE name = ?), 0), IFNULL((SELECT MAX([" & f.BaseColumn & "]) FROM [" & _baseTable & "]), 0))", _conn.Db, _conn.Transaction)
+                    cmd.Parameters.Add(New SQLiteParameter() With {.Value = _baseTable})
+                    Dim nextId As Long = Convert.ToInt64(cmd.ExecuteScalar())
+                    For Each r As DataRow In _rows
+                        If Not IsDBNull(r(f.Column)) Then nextId = Math.Max(nextId, Convert.ToInt64(r(f.Column)))
+                    Next
+                    row(f.Column) = nextId + 1
+                End Using
+            Next
             If FieldList IsNot Nothing AndAlso Not TypeOf FieldList Is Reflection.Missing Then Update(FieldList, Values)
         End Sub
 

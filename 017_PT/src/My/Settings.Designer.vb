@@ -42,6 +42,18 @@ Namespace My
         
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("6")>  _
+        Public Property VersionToSupportPartialExchange() As Single
+            Get
+                Return CType(Me("VersionToSupportPartialExchange"),Single)
+            End Get
+            Set
+                Me("VersionToSupportPartialExchange") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("0")>  _
         Public Property CurrentTab() As Integer
             Get

@@ -10,8 +10,8 @@ Imports NASCCOGeneral.General
 
 Imports OblaVan.General
 
-Namespace PT.BRAREZA
-Partial Public Class BRAREZAValidate
+Namespace PT.NASSCO
+Partial Public Class NASSCOValidate
 
 #Region "Validation"
 
@@ -22,7 +22,7 @@ Partial Public Class BRAREZAValidate
     ''' problem against the inspection. The checks cover distance, dimensions, clocks, joint,
     ''' continuous flag, percentage, remarks and material. Inspection-wide checks follow the loop.
     ''' </summary>
-    Private Sub ValidateBRAREZAIncidentsProc(ByVal conPACPData As ADODB.Connection, _
+    Private Sub ValidateNASSCOIncidentsProc(ByVal conPACPData As ADODB.Connection, _
                                             ByVal conPACPLogic As ADODB.Connection, _
                                             ByVal InspectionID As Long, ByVal bMetric As Boolean)
 
@@ -62,7 +62,7 @@ Partial Public Class BRAREZAValidate
         Dim bExpectedJoint As Boolean
 
         ' The logic version is formatted to one decimal, so 6 becomes "6.0" for manual references.
-        strLogicVersion = Format(mPACPLogicVersion, "0.0")
+        strLogicVersion = Strings.Format(mPACPLogicVersion, "0.0")
 
         ' LorriLia data keeps all inspection types in one Details table, keyed by a different ID
         ' column per type and using Footage for distance. PACP data uses a separate table per
@@ -128,10 +128,10 @@ Partial Public Class BRAREZAValidate
                         strCurrentError = DetailErrorPrefix(ValCodes)
                         ' The units flag passed here comes from mbIsMetric, not from the bMetric
                         ' parameter used to format distances.
-                        BRAREZAMinMaxValidate(udfDimension.Value.ToString(), mCurrentInspectionTypeProc, udfDimension.Name, Not mbIsMetric, strCurrentError, InspectionID)
+                        NASSCOMinMaxValidate(udfDimension.Value.ToString(), mCurrentInspectionTypeProc, udfDimension.Name, Not mbIsMetric, strCurrentError, InspectionID)
                     ElseIf (udfDimension.Name = "Dimension1" Or udfDimension.Name = "Dimension2") And IsNumeric(udfDimension.Value) Then
                         strCurrentError = DetailErrorPrefix(ValCodes)
-                        BRAREZAMinMaxValidate(udfDimension.Value.ToString(), mCurrentInspectionTypeProc, udfDimension.Name, Not mbIsMetric, strCurrentError, InspectionID)
+                        NASSCOMinMaxValidate(udfDimension.Value.ToString(), mCurrentInspectionTypeProc, udfDimension.Name, Not mbIsMetric, strCurrentError, InspectionID)
                     End If
 
                 Next
@@ -167,10 +167,10 @@ Partial Public Class BRAREZAValidate
                         If bMetric Then
                             ' Distances are shown to one decimal, so 12.34 becomes "12.3 meters"
                             ' in metric or "12.3′" otherwise.
-                            strUnitsText = Format((ValueSingle), "0.0") & " meters"
+                            strUnitsText = Strings.Format((ValueSingle), "0.0") & " meters"
                             strConstraint = "The code [" & CondCode & "] at " & strUnitsText & " "
                         Else
-                            strUnitsText = Format((ValueSingle), "0.0") & "′"
+                            strUnitsText = Strings.Format((ValueSingle), "0.0") & "′"
                             strConstraint = "The code [" & CondCode & "] at " & strUnitsText & " "
                         End If
 

@@ -105,12 +105,12 @@ Public Class ImportInspectionSelect
             ' throws, which returns Retry.
             Select Case Me.InspectionType
                 Case NASSCOExchange.InspectionTypes.itMainline
-                    da = New Data.OleDb.OleDbDataAdapter("SELECT * FROM Inspections", oConn)
+                    da = New OleDb.OleDbDataAdapter("SELECT * FROM Inspections", oConn)
                 Case NASSCOExchange.InspectionTypes.itLateral
                     ' Only laterals whose PACPInspectionID is null or 0 are listed.
-                    da = New Data.OleDb.OleDbDataAdapter("SELECT * FROM LACP_Inspections WHERE (PACPInspectionID IS NULL) OR PACPInspectionID = 0", oConn)
+                    da = New OleDb.OleDbDataAdapter("SELECT * FROM LACP_Inspections WHERE (PACPInspectionID IS NULL) OR PACPInspectionID = 0", oConn)
                 Case NASSCOExchange.InspectionTypes.itManhole
-                    da = New Data.OleDb.OleDbDataAdapter("SELECT * FROM MH_Inspections", oConn)
+                    da = New OleDb.OleDbDataAdapter("SELECT * FROM MH_Inspections", oConn)
             End Select
 
             dt = New DataTable

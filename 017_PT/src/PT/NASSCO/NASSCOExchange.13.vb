@@ -13,8 +13,6 @@ Imports System.IO
 Namespace PT.NASSCO
 Partial Public Class NASSCOExchange
 
-    Public Property ExportVersionTarget As Single
-    Public Property FrameRate As Single
 
 #Region "Manholes"
 

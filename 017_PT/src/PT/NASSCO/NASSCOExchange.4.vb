@@ -16,11 +16,6 @@ Partial Public Class NASSCOExchange
 #Region "NASSCO PACP Functions"
 
 
-    ''' <summary>
-    ''' A target of 4.4 or lower downgrades observation codes. A target of 4 or higher writes photos
-    ''' and videos to separate media tables.
-    ''' </summary>
-    Public Property ExportVersionTarget As Single
 
     ''' <summary>
     ''' Only OBJ and the RFJ, RBJ, RMJ and RTJ codes return True. Every other code, including the

@@ -5,7 +5,6 @@ Namespace PT.NASSCO
 Partial Public Class NASSCOExchange
     Implements IDisposable
 
-    Private Const FILE_ATTRIBUTE_DIRECTORY As Long = &H10
 
 
 

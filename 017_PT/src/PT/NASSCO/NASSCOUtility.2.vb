@@ -216,6 +216,7 @@ Partial Public Class NASSCOUtility
         ' position, so saving it would restore the window in the wrong place.
         If Me.DialogResult <> System.Windows.Forms.DialogResult.OK AndAlso Me.WindowState = FormWindowState.Normal Then
             My.Settings.WindowLocation = Me.Location
+            My.Settings.CurrentTab = c1Tab.SelectedIndex
             My.Settings.Save()
         End If
     End Sub
@@ -226,6 +227,7 @@ Partial Public Class NASSCOUtility
         pnlStatus.Text = "Importing pipeline data…"
         ' The wait icon and text stay until the result branch below replaces them.
         pnlStatus.Image = imlNU.Images.Item("wait16.png")
+        pnlCancelExchange.Visible = True
 
         Try
             ' The checkbox has the opposite meaning: strict import means non-compliant data is not

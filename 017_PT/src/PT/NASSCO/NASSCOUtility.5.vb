@@ -238,6 +238,7 @@ Partial Public Class NASSCOUtility
         mNX = New NASSCOExchange
         mNX.LorriLiaDBPath = ptfilepath
         mNX.ExportTimeCode = My.Settings.XTC
+        mNX.ExportVideoToConditions = My.Settings.ExportVideoToConditions
 
         ' Select Case True takes the first checked option. If none is checked, DuplicateBehavior
         ' is not set here.

@@ -268,6 +268,7 @@ Partial Public Class NASSCOUtility
 
             pgbValidateProc.Visible = True
             pgbValidateProc.Value = 0
+            pnlCancelValidation.Visible = True
 
             ' In procedural-only runs the structural progress bar stays hidden.
             pgbValiateStruct.Visible = Not bProcOnly
@@ -393,9 +394,9 @@ Partial Public Class NASSCOUtility
                 End If
 
                 If Not mNX Is Nothing Then
-                    mNX.InspectionState(1) = mNV.InvalidInspections(1)
-                    mNX.InspectionState(2) = mNV.InvalidInspections(2)
-                    mNX.InspectionState(4) = mNV.InvalidInspections(4)
+                    mNX.InspectionListSkip(1) = mNV.InvalidInspections(1)
+                    mNX.InspectionListSkip(2) = mNV.InvalidInspections(2)
+                    mNX.InspectionListSkip(4) = mNV.InvalidInspections(4)
                 End If
 
                 pgbValiateStruct.Visible = False
@@ -478,6 +479,7 @@ Partial Public Class NASSCOUtility
                     ' this method is caught and ignored below.
                     mNX.ExportVersionTarget = My.Settings.ExportVersionTarget
                     pgbExchange.Visible = True
+                    pnlCancelExchange.Visible = True
                     pnlStatus.Image = imlNU.Images("wait16.png")
 
                     If optMH.Checked Then

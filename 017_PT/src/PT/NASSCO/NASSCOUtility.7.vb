@@ -50,9 +50,9 @@ Partial Public Class NASSCOUtility
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 My.Settings.MRUProjectParent = .SelectedPath : My.Settings.Save()
 
-                Dim conv As New PT.PACP.NASSCO.PTPACPUpgrade
-                Dim exch As New PT.PACP.NASSCO.NASSCOExchange
-                Dim vald As New PT.PACP.NASSCO.NASSCOValidate
+                Dim conv As New PT.NASSCO.PTPACPUpgrade
+                Dim exch As New PT.NASSCO.NASSCOExchange
+                Dim vald As New PT.NASSCO.NASSCOValidate
                 Dim files As String() = _
                     Directory.GetFiles(.SelectedPath, "*.ptd", SearchOption.AllDirectories)
                 Dim exportpath As String

@@ -8,7 +8,6 @@ Imports ADODB
 Imports System.Runtime.InteropServices
 Namespace PT.NASSCO
 Partial Public Class NASSCOValidate
-    Public Property ValidationMajorVersion() As Single
 
     ''' <summary>
     ''' Copies every condition row of one source inspection into the destination conditions table,

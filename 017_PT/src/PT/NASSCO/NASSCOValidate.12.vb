@@ -186,6 +186,7 @@ Partial Public Class NASSCOValidate
             mptCurrent.X = mPrintableArea.Left
 
             Call Text2PDF()
+            Call ValidationLogWrite()
 
             ' With nothing non-compliant no file is written, and the empty mPDFPath signals that
             ' no report exists.

@@ -80,10 +80,10 @@ Partial Public Class NASSCOValidate
 
 #Region "Events"
     Public Delegate Sub FileValidatedEventHandler(ByVal dataFile As String, ByVal aborted As Boolean)
-    Friend Delegate Sub InspectionAnalyzedEventHandler(ByVal SegmentID As String)
+    Public Delegate Sub InspectionAnalyzedEventHandler(ByVal SegmentID As String)
     Public Delegate Sub InvalidInspectionDetectedEventHandler(ByVal inspectionType As Integer, ByVal InspectionID As Long)
-    Friend Delegate Sub InvalidSourceDetectedEventHandler()
-    Friend Delegate Sub NonCompliantSourceDetectedEventHandler()
+    Public Delegate Sub InvalidSourceDetectedEventHandler()
+    Public Delegate Sub NonCompliantSourceDetectedEventHandler()
     Public Delegate Sub ProgressChangedProcEventHandler(ByVal percentage As Integer)
     Public Delegate Sub ProgressChangedStructEventHandler(ByVal percentage As Integer)
 

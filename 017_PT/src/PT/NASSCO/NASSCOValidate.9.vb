@@ -248,13 +248,13 @@ Partial Public Class NASSCOValidate
                     Select Case CType(drProblem("InspectionType"), MHLatMain)
                         Case MHLatMain.Main
                             If Not mlstInvalidInspectionsMain.Contains(drProblem("InspectionID")) Then _
-                                mlstInvalidInspectionsMain.Add(drProblem("InspectionID"))
+                                mlstInvalidInspectionsMain.Add(drProblem("InspectionID")) : RaiseEvent InvalidInspectionDetected(CInt(drProblem("InspectionType")), CLng(drProblem("InspectionID")))
                         Case MHLatMain.Lateral
                             If Not mlstInvalidInpsectionsLat.Contains(drProblem("InspectionID")) Then _
-                                mlstInvalidInpsectionsLat.Add(drProblem("InspectionID"))
+                                mlstInvalidInpsectionsLat.Add(drProblem("InspectionID")) : RaiseEvent InvalidInspectionDetected(CInt(drProblem("InspectionType")), CLng(drProblem("InspectionID")))
                         Case MHLatMain.MH
                             If Not mlstInvalidInspectionsMH.Contains(drProblem("InspectionID")) Then _
-                                mlstInvalidInspectionsMH.Add(drProblem("InspectionID"))
+                                mlstInvalidInspectionsMH.Add(drProblem("InspectionID")) : RaiseEvent InvalidInspectionDetected(CInt(drProblem("InspectionType")), CLng(drProblem("InspectionID")))
                     End Select
                 End If
             Next

@@ -312,9 +312,9 @@ Public Class PACPGrade
                 If m_bWriteScores = True Then
                     ' Keyset cursor with pessimistic locking when rows are updated below; static
                     ' and read-only otherwise.
-                    .Open(strSQL, mconSource, 1, 2)
+                    .Open(strSQL, mconSource, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
                 Else
-                    .Open(strSQL, mconSource, 3, 1)
+                    .Open(strSQL, mconSource, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
                 End If
 
                 Do Until .EOF
@@ -371,7 +371,7 @@ Public Class PACPGrade
                         End If
                         ' Static cursor (3) so RecordCount is a real count; a forward-only cursor
                         ' would report -1.
-                        r_tmp.Open(strSQL, mconSource, 3, 1)
+                        r_tmp.Open(strSQL, mconSource, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
 
                         ' to handle reduced PACP methods
                         If r_tmp.RecordCount = 1 Then
@@ -518,7 +518,7 @@ gradeError:
         Try
             rsInspection = New ADOR.Recordset
             strSQL = "SELECT * FROM Runs WHERE RunID = " & m_InspectionID
-            rsInspection.Open(strSQL, mconSource, 1, 2)
+            rsInspection.Open(strSQL, mconSource, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
             With rsInspection
                 Dim iIndex As Integer
                 For iIndex = 1 To 5

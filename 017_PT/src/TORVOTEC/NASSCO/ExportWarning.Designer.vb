@@ -1,4 +1,4 @@
-Namespace TORVOTEC.NASSCO
+Namespace PT.NASSCO
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ExportWarning
     Inherits System.Windows.Forms.Form

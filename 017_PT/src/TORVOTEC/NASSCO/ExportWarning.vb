@@ -1,7 +1,7 @@
 Imports C1.Win.C1List
 Imports System.IO
 
-Namespace TORVOTEC.NASSCO
+Namespace PT.NASSCO
 ''' <summary>
 ''' Modal warning before a partial or legacy export; the title-bar close also returns Cancel.
 ''' </summary>

@@ -8,85 +8,10 @@ Imports TORVOTEC.DriveBayPanel.ueBayFrontal
 Imports System.Math
 Imports TORVOTEC.CaptureButtonType
 
-Namespace TORVOTEC.NASSCO
+Namespace PT.NASSCO
 Partial Public Class NASSCOUtility
     Inherits System.Windows.Forms.Form
 
-#Region "Declarations"
-
-
-    ''' <summary>
-    ''' Returns true if NASSCO validations and conversions are disabled
-    ''' </summary>
-    Private m_ScanMode As Boolean
-
-    ''' <summary>
-    ''' Returns true if the grading module is enabled
-    ''' </summary>
-    Private m_GradingModule As Boolean
-
-    ''' <summary>
-    ''' Returns true if the import module is enabled
-    ''' </summary>
-    Private m_ImportModule As Boolean
-
-    ''' <summary>
-    ''' Returns true if the manhole 5 module is enabled
-    ''' </summary>
-    Private m_ManholeModule As Boolean
-
-    ''' <summary>
-    ''' When True, prevents changing of Pipeline/Manhole options from forcing validation logic to run.
-    ''' </summary>
-    Private mbInspectionTypeChanging As Boolean
-
-    ''' <summary>
-    ''' used for logging errors and other information
-    ''' </summary>
-    Private mstrMessageFile As String
-
-    ''' <summary>
-    ''' Set from NASSCOCertifications= in the /config file. A present but unparsable value becomes
-    ''' 7.
-    ''' </summary>
-    Private m_NASSCOCertifications As Integer
-#End Region
-#Region "Controls"
-    Friend WithEvents c1Tab As C1.Win.C1Command.C1DockingTab
-    Friend WithEvents tpDataExchange As C1.Win.C1Command.C1DockingTabPage
-    Public WithEvents optPipeline As System.Windows.Forms.RadioButton
-    Public WithEvents optMH As System.Windows.Forms.RadioButton
-    Private WithEvents optExport As System.Windows.Forms.RadioButton
-    Private WithEvents optImport As System.Windows.Forms.RadioButton
-    Private WithEvents txtFile_NASSCOExchange As System.Windows.Forms.TextBox
-    Public WithEvents cmdExport As System.Windows.Forms.Button
-    Friend WithEvents tpGrading As C1.Win.C1Command.C1DockingTabPage
-    Public WithEvents fraGradeOptions As System.Windows.Forms.GroupBox
-    Private WithEvents optGrade_PT As System.Windows.Forms.RadioButton
-    Private WithEvents optGrade_NASSCO As System.Windows.Forms.RadioButton
-    Private WithEvents optGrade_Both As System.Windows.Forms.RadioButton
-    Private WithEvents txtFile_NASSCOGrade As System.Windows.Forms.TextBox
-    Public WithEvents cmdGrade As System.Windows.Forms.Button
-    Private WithEvents txtFile_PTGrade As System.Windows.Forms.TextBox
-    Friend WithEvents tpMedia As C1.Win.C1Command.C1DockingTabPage
-    Private WithEvents txtFolder_SnapshotArchive As System.Windows.Forms.TextBox
-    Private WithEvents optMedia_Copy As System.Windows.Forms.RadioButton
-    Private WithEvents optMedia_Leave As System.Windows.Forms.RadioButton
-    Private WithEvents txtFolder_VideoArchive As System.Windows.Forms.TextBox
-    Public WithEvents lblSnapshotArchive As System.Windows.Forms.Label
-    Public WithEvents fraAutomationOptions As System.Windows.Forms.GroupBox
-    Public WithEvents fraImportOptions As System.Windows.Forms.GroupBox
-    Friend WithEvents sbrMain As System.Windows.Forms.StatusStrip
-    Friend WithEvents pnlStatus As System.Windows.Forms.ToolStripStatusLabel
-    Public WithEvents imlNU As System.Windows.Forms.ImageList
-    Public WithEvents cmdClose As System.Windows.Forms.Button
-    Private WithEvents txtFile_PTExchange As System.Windows.Forms.TextBox
-    Friend WithEvents mnuPopupDebug As System.Windows.Forms.ContextMenuStrip
-    Friend WithEvents cmdValidatePT As System.Windows.Forms.Button
-    Friend WithEvents cmdValidateNASSCO As System.Windows.Forms.Button
-    Friend WithEvents pnlCancelExchange As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents pnlCancelValidation As System.Windows.Forms.ToolStripStatusLabel
-#End Region
 #Region "Events"
 #Region "Private"
     ''' <summary>
@@ -96,6 +21,7 @@ Partial Public Class NASSCOUtility
         ' The status panel shows a wait icon until the import returns.
         pnlStatus.Text = "Importing manhole data…"
         pnlStatus.Image = imlNU.Images("wait16.png")
+        pnlCancelExchange.Visible = True
         Try
             ' RelativePaths is copied from settings before every import, so the saved setting
             ' always applies.
@@ -574,11 +500,11 @@ Partial Public Class NASSCOUtility
 
             ' An unrecognised saved GradeScope falls back to the TORVOTEC option.
             Select Case My.Settings.GradeScope
-                Case TORVOTEC.NASSCO.GradeScope.PTScope
+                Case GradeScopeConstants.gsPT
                     optGrade_PT.Checked = True
-                Case TORVOTEC.NASSCO.GradeScope.NASSCOScope
+                Case GradeScopeConstants.gsNASSCO
                     optGrade_NASSCO.Checked = True
-                Case TORVOTEC.NASSCO.GradeScope.BothScope
+                Case GradeScopeConstants.gsBoth
                     optGrade_Both.Checked = True
                 Case Else
                     optGrade_PT.Checked = True
@@ -693,13 +619,6 @@ Partial Public Class NASSCOUtility
 
 
 #End Region
-#End Region
-#Region "Designer Incompatible Controls"
-    ''' <summary>
-    ''' The exchange object used by the interactive import. Its events are handled through
-    ''' WithEvents.
-    ''' </summary>
-    Private WithEvents mNX As NASSCOExchange
 #End Region
 End Class
 End Namespace

@@ -2,26 +2,12 @@ Option Strict Off
 Option Explicit On
 Imports System.IO
 Imports System.ComponentModel
-Imports System.Data.OleDb
+Imports OleDb
 
-Namespace TORVOTEC.NASSCO
+Namespace PT.NASSCO
 Partial Public Class NASSCOValidate
     Implements IDisposable
 
-    Private mProvider As String
-    Private mstrLorriLiaDB As String
-    Private mbValidateLorriLia As Boolean
-    Private mCurrentInspectionNameProc As String
-    Private msngValidationMajorVersion As Single
-    Private mfntBody As Drawing.Font
-    Private mptCurrent As System.Drawing.PointF
-    Private mComplianceReport As C1.C1Pdf.C1PdfDocument
-    Private mPrintableArea As RectangleF
-    Private mlstInvalidInspectionsMain As List(Of Long)
-    Private mlstInvalidInpsectionsLat As List(Of Long)
-    Private mlstInvalidInspectionsMH As List(Of Long)
-    Private mbIsMetric As Boolean
-    Private mCurrentInspectionTypeProc As InspectionTypes
 
     ''' <summary>
     ''' Writes one report entry per problem and records each inspection's ID in the list for its

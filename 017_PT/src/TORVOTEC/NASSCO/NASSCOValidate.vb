@@ -1,4 +1,4 @@
-Namespace TORVOTEC.NASSCO
+Namespace PT.NASSCO
 Partial Public Class NASSCOValidate
 
 #Region " Background Workers "

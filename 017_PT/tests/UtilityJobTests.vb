@@ -1,0 +1,130 @@
+Imports System.Reflection
+Imports PT.NASSCO
+
+''' <summary>The interactive jobs of the NASSCO Utility, driven through its main form.</summary>
+Public Class UtilityJobTests
+
+    Private Shared Function Ctl(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Private Shared Function Invoke(f As Form, method As String, ParamArray args As Object()) As Object
+        Return GetType(NASSCOUtility).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, args)
+    End Function
+
+    Private Shared Function Started() As NASSCOUtility
+        Dim f As New NASSCOUtility
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ' NU-1: an interactive start lays out the tabs and leaves the modules off until /config or
+    ' the admin codes switch them on.
+    <Fact>
+    Public Sub Start_lays_out_the_form_with_the_modules_off()
+        Using f = Started()
+            Assert.False(Ctl(Of RadioButton)(f, "optImport").Enabled)
+            Assert.False(Ctl(Of RadioButton)(f, "optMH").Enabled)
+            Assert.Equal(6, Ctl(Of TabControl)(f, "c1Tab").TabPages.Count)
+            Assert.Equal(760, f.Width)
+            Assert.False(Ctl(Of Panel)(f, "pnlClose").Controls.OfType(Of LinkLabel).Single().Visible)
+        End Using
+    End Sub
+
+    ' NU-6: a LorriLia file name that does not exist yet is made from the NASSCOv6.src template.
+    <Fact>
+    Public Sub New_LorriLia_file_is_made_from_the_template()
+        RegisterTemplate()
+        Dim ptd = Path.Combine(NewFolder("nu6"), "New.ptd")
+        Using f = Started()
+            Invoke(f, "NewLibrary", ptd)
+        End Using
+        Assert.True(File.Exists(ptd))
+        Assert.Equal(0L, CLng(Scalar(ptd, "SELECT COUNT(*) FROM Runs")))
+    End Sub
+
+    ' NU-7: picking an exchange file reads its version, lists its custom fields and keeps it in
+    ' the MRU setting of the current mode.
+    <Fact>
+    Public Sub Picking_an_exchange_file_reads_version_custom_fields_and_saves_the_MRU()
+        Dim dir = NewFolder("nu7")
+        Dim mdb = Path.Combine(dir, "Exchange.mdb")
+        File.Copy(ExchangeTemplate, mdb, True)
+        Exec(mdb, "UPDATE Custom_Labels SET Label = 'Pipe Owner' WHERE Field_Name = 'Custom_Field_One';" &
+                  "INSERT INTO Custom_Fields (InspectionID, Custom_Field_One) VALUES (1, 'City');")
+        Using f = Started()
+            Ctl(Of RadioButton)(f, "optExport").Checked = True
+            Ctl(Of RadioButton)(f, "optPipeline").Checked = True
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Assert.True(Ctl(Of RadioButton)(f, "optV6").Checked)
+            Dim items = Ctl(Of ListView)(f, "lvwPACPCustomFields").Items
+            Assert.Equal({"Pipe Owner"}, items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+            Assert.Equal("Custom_Field_One", items(0).SubItems("CustomID").Text)
+            Assert.Equal(mdb, f.NASSCOFileExport)
+        End Using
+    End Sub
+
+    ' NU-14: each option is saved as it is changed and read back by the properties the headless
+    ' runs and /getsettings use.
+    <Fact>
+    Public Sub Options_are_saved_when_changed()
+        Using f = Started()
+            Ctl(Of RadioButton)(f, "optSkip").Checked = True
+            Assert.Equal(0, f.DuplicateBehavior)
+            Ctl(Of RadioButton)(f, "optDuplicate").Checked = True
+            Assert.Equal(2, f.DuplicateBehavior)
+            Ctl(Of RadioButton)(f, "optMedia_Copy").Checked = True
+            Assert.Equal(2, f.MediaHandling)
+            Ctl(Of RadioButton)(f, "optMedia_Move").Checked = True
+            Assert.Equal(1, f.MediaHandling)
+            Dim rel = Ctl(Of CheckBox)(f, "chkRelativePaths")
+            rel.Checked = Not rel.Checked
+            Assert.Equal(rel.Checked, f.RelativePaths)
+            Dim log = Ctl(Of CheckBox)(f, "chkPACPAutoLog")
+            log.Checked = Not log.Checked
+            Assert.Equal(log.Checked, f.PACPAutoLog)
+        End Using
+        ' A new form starts from the saved options.
+        Using f = Started()
+            Assert.True(Ctl(Of RadioButton)(f, "optDuplicate").Checked)
+            Assert.True(Ctl(Of RadioButton)(f, "optMedia_Move").Checked)
+        End Using
+    End Sub
+
+    ' NU-13 and NU-15: admin codes typed in the activation dialog switch features, which the About
+    ' tab then lists; a leading "-" switches one off again.
+    <Fact>
+    Public Sub Admin_codes_switch_features_listed_on_the_About_tab()
+        Using f = Started()
+            EnterAdminCodes(f, "XTC;M_IM2;SW")
+            Assert.True(Ctl(Of RadioButton)(f, "optImport").Enabled)
+            Dim tab = Ctl(Of TabControl)(f, "c1Tab")
+            tab.SelectedTab = tab.TabPages("tpOptions")
+            tab.SelectedTab = tab.TabPages("tpAbout")
+            Dim powers = Ctl(Of Label)(f, "lblPowers").Text
+            Assert.Contains("Export Time Code", powers)
+            Assert.Contains("Suppress Warnings", powers)
+            EnterAdminCodes(f, "-XTC;-SW")
+            tab.SelectedTab = tab.TabPages("tpOptions")
+            tab.SelectedTab = tab.TabPages("tpAbout")
+            Assert.DoesNotContain("Export Time Code", Ctl(Of Label)(f, "lblPowers").Text)
+        End Using
+    End Sub
+
+    ''' <summary>Double-clicks the logo and answers the activation dialog with the codes.</summary>
+    Private Shared Sub EnterAdminCodes(f As Form, codes As String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.OfType(Of PT.BRAREZA.PTAdminCode)().FirstOrDefault(Function(d) d.Visible)
+                               If dlg Is Nothing Then Return
+                               t.Stop()
+                               dlg.ToolCodes = codes.Split(";"c)
+                               CType(dlg.Controls.Find("cmdApply", True).Single(), Button).PerformClick()
+                           End Sub
+        t.Start()
+        Invoke(f, "imgPTLogo_DoubleClick", f, EventArgs.Empty)
+        t.Dispose()
+    End Sub
+
+End Class

@@ -1,0 +1,72 @@
+Imports System.Data
+Imports PT.NASSCO
+
+''' <summary>NU-8: validation of a LorriLia file, its compliance report and log, and its rules.</summary>
+Public Class ValidationTests
+
+    Private Class Result
+        Public Validator As NASSCOValidate
+        Public Problems As DataTable
+    End Class
+
+    ''' <summary>Runs the procedural validation the utility starts and waits for FileValidated.</summary>
+    Private Shared Function Validate(ptd As String) As Result
+        Dim done As New Threading.ManualResetEvent(False)
+        Dim v As New NASSCOValidate
+        AddHandler v.FileValidated, Sub(f, a) done.Set()
+        v.LorriLiaNative = True
+        v.FileToValidate = ptd
+        v.ValidationMajorVersion = 6
+        v.NoMessages = True
+        v.ProceduralOnly = True
+        v.ValidateNASSCOData(False)
+        Dim t = Now
+        While Not done.WaitOne(50) AndAlso (Now - t).TotalSeconds < 60
+            Application.DoEvents()
+        End While
+        Assert.True(done.WaitOne(0), "validation did not finish")
+        Dim dt = CType(GetType(NASSCOValidate).GetField("mdtDataProblems", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(v), DataTable)
+        Return New Result With {.Validator = v, .Problems = dt}
+    End Function
+
+    Private Shared Function ProblemsOf(r As Result, inspectionId As Long) As String()
+        Return r.Problems.Rows.Cast(Of DataRow).Where(Function(d) CLng(d("InspectionID")) = inspectionId).Select(Function(d) d("Description").ToString).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Validation_marks_the_faulty_inspection_and_writes_report_and_log()
+        Dim ptd = LorriLiaFile(NewFolder("nu8"))
+        Dim r = Validate(ptd)
+        Assert.True(r.Validator.InvalidSource)
+        Assert.Equal("|2|", r.Validator.InvalidInspections(2))
+        Assert.True(File.Exists(r.Validator.ComplianceReportPath))
+        Assert.StartsWith("%PDF", File.ReadAllText(r.Validator.ComplianceReportPath).Substring(0, 4))
+        Dim log = File.ReadAllText(r.Validator.ValidationLogFileName)
+        Assert.Contains("MH2-MH3 on 02-May-2020", log)
+        Assert.DoesNotContain("MH1-MH2", log)
+    End Sub
+
+    <Fact>
+    Public Sub Procedural_rules_on_good_and_bad_rows()
+        Dim ptd = LorriLiaFile(NewFolder("rules"))
+        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, [Date], Upstream_MH, Downstream_MH, [Height_(Diameter)], Width, Shape, Material) VALUES (3,'Cy','2020-05-03','MH3','MH4',12,12,'C','VCP');" &
+                  "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage) VALUES (10,3,'AMH',0),(12,3,'AMH',50),(13,3,'OBR',60);INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Percentage) VALUES (11,3,'MWL',0,5);")
+        Dim r = Validate(ptd)
+        Assert.Empty(ProblemsOf(r, 1))
+        Dim bad = ProblemsOf(r, 2)
+        Assert.Contains(bad, Function(p) p.Contains("start with an Access Point"))
+        Assert.Contains(bad, Function(p) p.Contains("[CC]") AndAlso p.Contains("clock position"))
+        Assert.Contains(bad, Function(p) p.Contains("non-zero Pipe Width"))
+        Assert.Contains(ProblemsOf(r, 3), Function(p) p.Contains("beyond the ending access point"))
+    End Sub
+
+    <Fact>
+    Public Sub A_clean_file_reports_no_problems_and_no_report()
+        Dim ptd = LorriLiaFile(NewFolder("clean"))
+        Exec(ptd, "DELETE FROM Details WHERE RunID = 2; DELETE FROM Runs WHERE RunID = 2;")
+        Dim r = Validate(ptd)
+        Assert.False(r.Validator.InvalidSource)
+        Assert.Equal("", r.Validator.ComplianceReportPath)
+        Assert.Null(r.Validator.InvalidInspections(2))
+    End Sub
+End Class
