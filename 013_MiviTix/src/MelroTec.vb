@@ -32,15 +32,16 @@ Public Class MelroTec
 
 #Region "Class Constructor"
     Public Sub New()
-        DefaultSMTPHost = "mail.tigertech.net"
+        ' The server comes from the settings (My.Settings, the host's .config).
+        DefaultSMTPHost = My.Settings.SMTPHost
         DefaultUsername = "mailer@example.com"
         DefaultPassword = "YOUR_SMTP_PASSWORD"
-        DefaultSMTPPort = 25
+        DefaultSMTPPort = My.Settings.SMTPPort
         FromDisplayName = ""
-        SMTPHost = "mail.tigertech.net"
+        SMTPHost = My.Settings.SMTPHost
         Username = "mailer@example.com"
         Password = "YOUR_SMTP_PASSWORD"
-        SMTPPort = 25
+        SMTPPort = My.Settings.SMTPPort
         SMTPServerRequiresAuthentication = True
         EnableSSL = False
         PlainText = False

@@ -20,6 +20,8 @@ Public Class PTSerial
         ' member below assumes this field is set, and after Dispose it is Nothing, so they then
         ' throw.
         mobjPort = New SerialPort
+        ' Mono's SerialPort never raises DataReceived: a poll raises Receive instead.
+        If mbolMono Then mobjPoll = New Threading.Timer(AddressOf PollReceived, Nothing, 50, Threading.Timeout.Infinite)
     End Sub
 #End Region
 
@@ -29,6 +31,12 @@ Public Class PTSerial
     '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
     Private WithEvents mobjPort As System.IO.Ports.SerialPort = Nothing
     Private disposedValue As Boolean = False        ' To detect redundant calls
+    ' Mono's SerialPort has no ReceivedBytesThreshold or DiscardNull (they throw), so both are kept here.
+    Private ReadOnly mbolMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private mobjPoll As Threading.Timer = Nothing
+    Private mintThreshold As Integer = 1
+    Private mintPolled As Integer = 0
+    Private mbolNullDiscard As Boolean = False
 #End Region
 
 #Region "Com Props/Methods"
@@ -110,16 +118,19 @@ Public Class PTSerial
     ''' </summary>
     Public ReadOnly Property Input() As String
         Get
+            ' Mono's ReadExisting waits (ReadTimeout, by default for ever) when nothing has arrived.
+            If mobjPort.BytesToRead = 0 Then Return ""
+            If mbolNullDiscard Then Return mobjPort.ReadExisting().Replace(vbNullChar, "")
             Return mobjPort.ReadExisting()
         End Get
     End Property
 
     Public Property NullDiscard() As Boolean
         Get
-            Return mobjPort.DiscardNull()
+            Return mbolNullDiscard
         End Get
         Set(ByVal value As Boolean)
-            mobjPort.DiscardNull = value
+            mbolNullDiscard = value
         End Set
     End Property
 
@@ -160,16 +171,17 @@ Public Class PTSerial
 
     Public Property RThreshold() As Integer
         Get
-            Return mobjPort.ReceivedBytesThreshold()
+            Return mintThreshold
         End Get
         Set(ByVal value As Integer)
             ' SerialPort rejects a threshold of zero or less, so such values become 1, and Receive
             ' then fires once at least one byte is waiting.
             If value > 0 Then
-                mobjPort.ReceivedBytesThreshold = value
+                mintThreshold = value
             Else
-                mobjPort.ReceivedBytesThreshold = 1
+                mintThreshold = 1
             End If
+            If Not mbolMono Then mobjPort.ReceivedBytesThreshold = mintThreshold
         End Set
     End Property
 
@@ -300,6 +312,7 @@ Public Class PTSerial
             ' Only the managed pass does work. The port is closed before it is disposed and the
             ' field is cleared, and any exception is swallowed so disposal never throws.
             If bolManaged Then
+                If Not mobjPoll Is Nothing Then mobjPoll.Dispose()
                 If Not mobjPort Is Nothing Then
                     If mobjPort.IsOpen Then
                         mobjPort.Close()
@@ -319,6 +332,24 @@ Public Class PTSerial
     ''' </summary>
     Private Sub mobjPort_DataReceived(ByVal sender As Object, ByVal e As SerialDataReceivedEventArgs) Handles mobjPort.DataReceived
         RaiseEvent Receive()
+    End Sub
+
+    ''' <summary>
+    ''' On Mono: raises Receive once more bytes are waiting than at the last poll and at least
+    ''' RThreshold of them.
+    ''' </summary>
+    Private Sub PollReceived(ByVal state As Object)
+        Try
+            Dim intWaiting As Integer = 0
+            If Not mobjPort Is Nothing AndAlso mobjPort.IsOpen Then intWaiting = mobjPort.BytesToRead
+            If intWaiting >= mintThreshold AndAlso intWaiting > mintPolled Then mobjPort_DataReceived(mobjPort, Nothing)
+            If Not mobjPort Is Nothing AndAlso mobjPort.IsOpen Then mintPolled = mobjPort.BytesToRead Else mintPolled = 0
+        Catch ex As Exception
+        End Try
+        Try
+            mobjPoll.Change(50, Threading.Timeout.Infinite)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub mobjPort_ErrorReceived(ByVal sender As Object, ByVal e As SerialErrorReceivedEventArgs) Handles mobjPort.ErrorReceived

@@ -103,7 +103,8 @@ Public Class MainForm
             With mobjPort
                 .BaudRate = 57600
                 .DataBits = 8
-                .DiscardNull = False
+                ' DiscardNull (False) and ReceivedBytesThreshold (1) keep their defaults: Mono's SerialPort
+                ' throws NotImplementedException on setting them.
                 .DtrEnable = True
                 ' Under XOn/XOff the bytes 0x11 and 0x13 act as flow control, which matters for
                 ' the binary compensation and checksum bytes.
@@ -112,7 +113,6 @@ Public Class MainForm
                 .ReadBufferSize = 1024
                 .ReadTimeout = 1500
                 .WriteTimeout = 2000
-                .ReceivedBytesThreshold = 1
                 .RtsEnable = True
                 .StopBits = IO.Ports.StopBits.One
                 ' Write encodes strings through this code page. The byte-carrying strings built
