@@ -387,7 +387,7 @@ Partial Module NASSCOv6Pipe
                 mTopViewPipeProperties.DistanceInMMLast = mTopViewPipeProperties.PipeLengthInMM
             Else
                 mTopViewPipeProperties.DistanceInMMFirst = CInt(ObsGrid.Rows(0).Cells("DisplayDistance").Value)
-                mTopViewPipeProperties.DistanceInMMLast = CInt(ObsGrid.Rows(ObsGrid.Rows.GetLastRow(DataGridViewElementStates.None)).Cells("DisplayDistance").Value)
+                mTopViewPipeProperties.DistanceInMMLast = CInt(ObsGrid.Rows(ObsGrid.Rows.Count - 1).Cells("DisplayDistance").Value)
             End If
 
             ' in case the last observation has a distance greater than the expected pipe length adjust it to be at the end of the pipe

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Windows.Forms
 Imports System.Data
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Printing
 Imports System.Drawing.Text
@@ -27,12 +27,6 @@ Module NASSCOv6Pipe
     Private mInspectionFolderAux As String
     Private mInspectionFolderPrimary As String
     Private mTopViewPipeProperties As PipeLine
-    Private mLinearDisplayUnitsBig As Units
-    Private mFooterHeight As Integer
-
-    Private mAxisH As Axis
-    Private mAxisVangle As Axis
-    Private mAxisVdepth As Axis
 
 
 #Region "Top View drawing"

@@ -41,7 +41,7 @@ Partial Module NASSCOv6Pipe
     ''' <summary>
     ''' ANSI entry point. lpResult must be a preallocated buffer that the call fills in.
     ''' </summary>
-    Private Declare Ansi Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal lpFile As String, ByVal lpDirectory As String, ByVal lpResult As String) As Long
+    Private Declare Ansi Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal lpFile As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDirectory As String, ByVal lpResult As String) As Long
 
     Private mTableFont As New Font("Calibri", 10, FontStyle.Regular, GraphicsUnit.Point)
     Private mFontColumnHeaders As New Font("Calibri", 12)
@@ -96,11 +96,6 @@ Partial Module NASSCOv6Pipe
             mReportName = value
         End Set
     End Property
-    Public Enum InspectionType
-        itMainline = 1
-        itLateral = 2
-        itManhole = 3
-    End Enum
     ''' <summary>
     ''' The database folder is where the report is saved and the base for lateral folders. If
     ''' GetDirectoryName throws, mInspectionFolderPrimary keeps its earlier value.
@@ -327,9 +322,9 @@ Partial Module NASSCOv6Pipe
         Dim dtInspection As New DataTable
         mInspectionType = it
         If it = InspectionType.itMainline Then
-            dtInspection = GetDataSQLite("SELECT * FROM Inspections", mInspectionGUID)
+            dtInspection = GetDataSQLite("SELECT * FROM Inspections WHERE InspectionGUID = @InspectionGUID", mInspectionGUID)
         ElseIf it = InspectionType.itLateral Then
-            dtInspection = GetDataSQLite("SELECT * FROM LateralInspections", mInspectionGUID)
+            dtInspection = GetDataSQLite("SELECT * FROM LateralInspections WHERE LateralInspectionGUID = @InspectionGUID", mInspectionGUID)
         Else
             UCMSG()
         End If
@@ -353,6 +348,8 @@ Partial Module NASSCOv6Pipe
         If mDateFormatNC.Length = 0 Then mDateFormatNC = "yyMMdd"
         If mTimeFormatNC.Length = 0 Then mTimeFormatNC = "HHmm"
 
+        ' Lateral snapshots sit in a folder named by the lateral video naming convention.
+        If mLateralNC Is Nothing Then NamingConventionLat = VariableGet("Lateral MPEG Filter")
         mbPACP = VariableGetBoolean("PACP")
         mbWSA = VariableGetBoolean("WSA")
 

@@ -386,6 +386,13 @@ Partial Public Class ReportPrinter6
 
     End Sub
 
+    ''' <summary>
+    ''' NASSCOv6Pipe's arrowhead, drawn into this report's document.
+    ''' </summary>
+    Private Sub DrawArrow(ByVal x As Single, ByVal y As Single, ByVal strDirection As String, ByVal fill As Brush)
+        NASSCOv6Pipe.DrawArrow(x, y, strDirection, fill, gC1PDF)
+    End Sub
+
     Private Sub DrawPipe(ByVal centerpoint As PointF, ByVal endpoint As PointF, ByVal bOutlet As Boolean)
 
         Dim pStart As PointF
@@ -414,6 +421,7 @@ Partial Public Class ReportPrinter6
         pipe.EndCap = Drawing.Drawing2D.LineCap.ArrowAnchor
         pipe.StartCap = Drawing.Drawing2D.LineCap.Round
         pipe.SetLineCap(Drawing.Drawing2D.LineCap.ArrowAnchor, Drawing.Drawing2D.LineCap.Round, Drawing.Drawing2D.DashCap.Flat)
+        gC1PDF.DrawLine(pipe, pStart, endpoint)
 
         pipe.Dispose()
 

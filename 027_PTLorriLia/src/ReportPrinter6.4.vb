@@ -157,6 +157,8 @@ Partial Public Class ReportPrinter6
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("Dimension", fntHeader, Brushes.White, rec, sFormatCenter)
 
+        ' The header's Depth text is not carried into the first data cells.
+        ts = ""
         ' The ORDER BY lists the rows by depth, with component and video frame breaking ties.
         Dim sql As String = "SELECT * FROM Details WHERE MHID = " & mCurrentMHID & " ORDER BY Footage, Component, VideoFrameNumber"
         Try

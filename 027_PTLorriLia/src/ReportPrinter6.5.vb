@@ -255,7 +255,7 @@ Partial Public Class ReportPrinter6
         If mrsInspection.Fields("GPS_Accuracy").Value.ToString().Length > 0 Then
             strTemp = strTemp & " [" & mrsInspection.Fields("GPS_Accuracy").Value.ToString() & "]"
         End If
-        gC1PDF.DrawString(mrsInspection.Fields("Coordinate_System").Value.ToString(), mTableFont, Brushes.Black, RectangleF.Inflate(recData, -2, 0), str2Left)
+        gC1PDF.DrawString(strTemp, mTableFont, Brushes.Black, RectangleF.Inflate(recData, -2, 0), str2Left)
 
 
         recLabel.Y = recLabel.Y + recLabel.Height + 4
@@ -300,7 +300,7 @@ Partial Public Class ReportPrinter6
             strTemp = GPSFormat(mrsInspection.Fields("Elevation").Value, CoordType.ctElevation, degreeConversion, directionalConversion, linearConversion, decimalPlaces)
             ' Only meters gets its own suffix. Every other linear unit setting is labelled as
             ' feet.
-            If linearConversion = Linear_Units.lu_meters Then
+            If linearConversion = Linear_Units.luMeters Then
                 strTemp = strTemp & " meters"
             Else
                 strTemp = strTemp & " feet"

@@ -66,7 +66,7 @@ Partial Public Class ReportPrinter6
     ''' <summary>
     ''' The ANSI entry point needs a caller-allocated buffer for the result.
     ''' </summary>
-    Private Declare Ansi Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal lpFile As String, ByVal lpDirectory As String, ByVal lpResult As String) As Long
+    Private Declare Ansi Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal lpFile As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal lpDirectory As String, ByVal lpResult As String) As Long
 
     Public Property DebugLevel() As Integer
         Get
@@ -107,6 +107,7 @@ Partial Public Class ReportPrinter6
         End Get
         Set(ByVal Value As String)
             mstrDBPath = Value
+            gstrDBPath = Value
         End Set
     End Property
 
@@ -129,6 +130,10 @@ Partial Public Class ReportPrinter6
             ' added to it.
             If mlngInspectionType = ReportPrinter6.InspectionTypes.itManhole Then
                 mCurrentMHID = mstrInspectionID
+            ElseIf mlngInspectionType = InspectionTypes.itLateral Then
+                mCurrentLateralID = Val(mstrInspectionID)
+            Else
+                mCurrentRunID = Val(mstrInspectionID)
             End If
             If mlstInspectionIDs Is Nothing Then
                 mlstInspectionIDs = New List(Of String)
@@ -234,15 +239,26 @@ Partial Public Class ReportPrinter6
 
     ''' <summary>
     ''' Pipeline reports are produced by NASSCOv6Pipe, which always gets ShellOutput True whatever
-    ''' this class's ShellOutput is.
+    ''' this class's ShellOutput is. InspectionID is the inspection's GUID, DetailGrid its
+    ''' observations, and an IsImperial column of InspectionRow picks the units.
     ''' </summary>
     Private Sub PipeReportC1()
         NASSCOv6Pipe.DBPath = mstrDBPath
         NASSCOv6Pipe.ShellOutput = True
+        NASSCOv6Pipe.InspectionGUID = New Guid(mstrInspectionID)
+        NASSCOv6Pipe.ObsGrid = gDetailsGrid
+        If gInspectionRow IsNot Nothing AndAlso gInspectionRow.Table.Columns.Contains("IsImperial") Then NASSCOv6Pipe.IsMetric = Not CBool(gInspectionRow("IsImperial"))
         NASSCOv6Pipe.StandardReport(mlngInspectionType)
     End Sub
 
+    ''' <summary>
+    ''' Turns a stored VB6-style format into a .NET one: in a date format "m" is the month, and a
+    ''' time format without AM/PM counts hours 0 to 23. "mm/dd/yyyy" gives "MM/dd/yyyy", "hh:mm" gives
+    ''' "HH:mm".
+    ''' </summary>
     Private Function DateFormatUpgrade(ByVal dateFormat As String) As String
+        If dateFormat.IndexOf("h", StringComparison.OrdinalIgnoreCase) < 0 Then dateFormat = dateFormat.Replace("m", "M")
+        If dateFormat.IndexOf("AM/PM", StringComparison.OrdinalIgnoreCase) < 0 AndAlso dateFormat.IndexOf("t") < 0 Then dateFormat = dateFormat.Replace("h", "H")
         Return dateFormat
     End Function
 
@@ -281,7 +297,7 @@ Partial Public Class ReportPrinter6
         ' mlstInspectionIDs must be set first, through InspectionID, InspectionIDAdd or
         ' InspectionIDs. For Each over Nothing throws.
         For Each InspectionID1 As String In mlstInspectionIDs
-
+            noError = False
             ' Option Strict Off converts the ID to Long, so IDs must be numeric.
             mCurrentMHID = InspectionID1
             'Open the inspection and store in mrsInspection.
@@ -336,7 +352,7 @@ Partial Public Class ReportPrinter6
             End If
             ' All inspections are drawn into the one gC1PDF document, and each recordset is closed
             ' before the next opens.
-            mrsInspection.Close()
+            If mrsInspection.State = ADODB.ObjectStateEnum.adStateOpen Then mrsInspection.Close()
             mrsInspection = Nothing
 
         Next
@@ -372,6 +388,7 @@ Partial Public Class ReportPrinter6
         ' On an IOException, if the first Adobe Reader process shows this file, its window is
         ' closed and the save retried once. A successful retry loops back and saves again. Any
         ' other failure ends the loop without a file.
+        noError = False
         Do While Not noError
             Try
                 gC1PDF.Save(saveFilePath)
@@ -460,12 +477,12 @@ Partial Public Class ReportPrinter6
                 ' own format variables. VariableGet queries the database on every call, so each
                 ' field costs up to three lookups.
                 If fld.Name = VariableGet("ManholeDateField") Then
-                    strFieldValue = CType(fld.Value, String)
-                    strFieldValue = Format(fld.Value, VariableGet("ManholeDateFormat"))
+                    strFieldValue = fld.Value.ToString
+                    strFieldValue = Format(fld.Value, DateFormatUpgrade(VariableGet("ManholeDateFormat")))
                 ElseIf fld.Name = VariableGet("ManholeTimeField") Then
-                    strFieldValue = Format(fld.Value, VariableGet("ManholeTimeFormat"))
+                    strFieldValue = Format(fld.Value, DateFormatUpgrade(VariableGet("ManholeTimeFormat")))
                 Else
-                    strFieldValue = CType(fld.Value, String)
+                    strFieldValue = fld.Value.ToString
                 End If
                 ' Tokens for these fields are never substituted and stay in the name as written.
                 Select Case fld.Name.ToUpper

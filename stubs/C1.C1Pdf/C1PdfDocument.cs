@@ -106,7 +106,9 @@ namespace C1.C1Pdf
             return new XFont(font.FontFamily.Name, size > 0 ? size : 10, style);
         }
 
-        private static XColor ToXColor(Color c) => XColor.FromArgb(c.A, c.R, c.G, c.B);
+        // The PDF document draws colours opaque: callers hand in colours whose alpha is 0
+        // (Color.Empty, FromArgb(0, r, g, b)) and expect them to print.
+        private static XColor ToXColor(Color c) => XColor.FromArgb(255, c.R, c.G, c.B);
 
         private static XBrush ToXBrush(Brush brush)
         {

@@ -184,7 +184,8 @@ Public Class PTDetailGrid
         End Get
         Set(ByVal value As DataTable)
             If Not IsNothing(value) Then
-                dgvDetails.RowTemplate.Height = dgvDetails.Font.Height + 2
+                ' Mono's grid draws no cell text in rows lower than the font height plus 4.
+                dgvDetails.RowTemplate.Height = dgvDetails.Font.Height + 4
                 ' The flag keeps SelectionChanged from raising RowSelected while the grid rebinds.
                 ' Listeners see only the SelectionCleared raised below.
                 mbIgnoreSelection = True

@@ -5,37 +5,16 @@ Imports PT.LorriLia
 Imports C1.C1Pdf
 Imports System.Drawing.Drawing2D
 
-Namespace Global.TORVOTEC.LorriLia
+Namespace Global.PT.LorriLia
 Partial Module NASSCOv6Pipe
 
-#Region " Module Variables "
-
-    ''' <summary>
-    ''' This must be set before PipeGradeScore runs, because every score is read from this row.
-    ''' </summary>
-    Private mInspectionRow As DataRow
-    Private mPrintRect As RectangleF
-
-    Public C1PDF As C1PdfDocument
-
-    Private mFonts As System.Drawing.Text.PrivateFontCollection
-    Private mReportProperties As Report
-    Private mTopViewPipeProperties As PipeLine
-
-    Private mTableFont As Font
-    Private mFrameFont As Font
-    Private mcolPTRed As Color
-    Private mDataBoxPen As Pen
-
-
-#End Region
 
 
 #Region " Drawing Methods "
 
-    Private Sub DrawArrow(ByVal x As Single, ByVal y As Single, ByVal strDirection As String, ByVal fill As Brush)
+    Friend Sub DrawArrow(ByVal x As Single, ByVal y As Single, ByVal strDirection As String, ByVal fill As Brush, Optional ByVal doc As C1PdfDocument = Nothing)
         Dim points(3) As PointF
-        With C1PDF
+        With If(doc, C1PDF)
             points(0).X = x
             points(0).Y = y
             Select Case strDirection.ToUpper

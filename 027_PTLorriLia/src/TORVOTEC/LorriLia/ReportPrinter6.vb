@@ -3,22 +3,8 @@ Imports System.Drawing
 Imports C1.C1Pdf
 Imports ADODB
 
-Namespace Global.TORVOTEC.LorriLia
+Namespace Global.PT.LorriLia
 Partial Public Class ReportPrinter6
-
-    Public gstrStatusWarning As String
-
-    Private mReportInfo As ReportInfo
-    Private mHeaderProperties As ReportHeader
-
-    Private mPrintRect As RectangleF
-    Private mCurrentMHID As Long 'MHID of inspection be printed
-    Private mCurrentRunID As Long 'RunID of inspection be printed
-    Private mCurrentLateralID As Long 'LateralID of inspection be printed
-
-    Private mIsImperial As Boolean
-
-    Private mlngInspectionType As InspectionTypes
 
     Public Enum GPSUnits_Angular
         uaDecimalDegrees = 0
@@ -47,7 +33,7 @@ Partial Public Class ReportPrinter6
     End Enum
 
     ''' <summary>
-    ''' NextRowY and Bottom are compared with positions in twips, at 1440 per inch.
+    ''' NextRowY and Bottom are page positions in points, at 72 per inch.
     ''' </summary>
     Private Structure ReportHeader
         Public RowHeight As Long
@@ -67,20 +53,6 @@ Partial Public Class ReportPrinter6
         Public MHLabels As Boolean
     End Structure
 
-    ' Miscellaneous
-    Private mReportColumnSpacing As Integer
-    Private mReportDetailsY As Integer
-
-    ' Temporary values for drawing strings
-
-    Private mCurrentBrush As Brush
-    Private mCurrentAlignment As StringFormat
-    Private mCurrentPos As PointF
-
-    'Header row height
-
-    Private mHeaderRowCaptionHeight As Integer
-    Private mHeaderRowDataHeight As Integer
 #Region "Shared Functions"
     ''' <summary>
     ''' The font comes from four columns named after the prefix. For example, "Caption" reads
@@ -117,9 +89,24 @@ Partial Public Class ReportPrinter6
         ProcedureName = oCurrent.Name
 
     End Function
+    ''' <summary>
+    ''' The sum of a Details field over the current inspection's observations (0 when it has none).
+    ''' </summary>
     Private Function FieldTotal(ByVal FieldName As String) As Single
 
         On Error GoTo on_Error
+
+        Dim cmdTotal As New ADODB.Command
+        Dim rsTotal As ADODB.Recordset
+        Dim strKey As String = "RunID"
+        Dim lngID As Long = mCurrentRunID
+        If mlngInspectionType = InspectionTypes.itManhole Then strKey = "MHID" : lngID = mCurrentMHID
+        If mlngInspectionType = InspectionTypes.itLateral Then strKey = "ConnectionID" : lngID = mCurrentLateralID
+        cmdTotal.ActiveConnection = gCon
+        cmdTotal.CommandText = "SELECT SUM([" & FieldName & "]) AS Total FROM Details WHERE " & strKey & " = ?"
+        rsTotal = cmdTotal.Execute(, New Object() {lngID})
+        If Not IsDBNull(rsTotal.Fields("Total").Value) Then FieldTotal = rsTotal.Fields("Total").Value
+        rsTotal.Close()
 
         Exit Function
 
@@ -155,6 +142,10 @@ on_Error:
 
         Dim intCount As Integer
         Dim bolWrap As Boolean
+        ' Drawn into the caller's document and data file, or into a new Letter page from DBPath.
+        If gCon Is Nothing Then gCon = OpenConnection(mstrDBPath, ADODB.ConnectModeEnum.adModeRead)
+        If gC1PDF Is Nothing Then gC1PDF = New C1PdfDocument
+        If mPrintRect.IsEmpty Then mPrintRect = RectangleF.FromLTRB(36, 22, gC1PDF.PageRectangle.Right - 36, gC1PDF.PageRectangle.Bottom - 36)
         Dim lngY As Long
         Dim lngSpaceAfterTwips As Long
         Dim rsReportHeaderRows As ADODB.Recordset
@@ -173,21 +164,22 @@ on_Error:
             mHeaderProperties.RowHeight = 0
 
             ' A Y of 999 continues below the previous row at NextRowY. Any other Y is an absolute
-            ' position in inches. Both are converted at 1440 twips per inch, so Y 1.5 with
-            ' SpaceBefore 0.25 gives 2520.
+            ' position in inches. Both are converted at 72 points per inch, so Y 1.5 with
+            ' SpaceBefore 0.25 gives 126.
             If rsReportHeaderRows.Fields("Y").Value = 999 Then 'if new Y = 999 then add spacebefore else multiple y + space before
-                lngY = mHeaderProperties.NextRowY + rsReportHeaderRows.Fields("SpaceBefore").Value * 1440
+                lngY = mHeaderProperties.NextRowY + rsReportHeaderRows.Fields("SpaceBefore").Value * 72
             Else
 
-                lngY = (rsReportHeaderRows.Fields("Y").Value + rsReportHeaderRows.Fields("SpaceBefore").Value) * 1440
+                lngY = (rsReportHeaderRows.Fields("Y").Value + rsReportHeaderRows.Fields("SpaceBefore").Value) * 72
 
             End If
-            lngSpaceAfterTwips = rsReportHeaderRows.Fields("SpaceAfter").Value * 1440
+            lngSpaceAfterTwips = rsReportHeaderRows.Fields("SpaceAfter").Value * 72
             bolWrap = My.Settings.WrapOverride
             ' The first call passes True as the measure flag, so captions are only measured. The
             ' second call draws them. Both calls use the same Y.
             HeaderRowDraw(True, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfterTwips, False)
             HeaderRowDraw(False, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfterTwips, False)
+            mHeaderProperties.NextRowY = mCurrentPos.Y
 
             ' The abort flag is checked only after both calls, so the current row always finishes.
             If gbAbort Then Exit Do
@@ -285,10 +277,10 @@ handler:
         Dim sglCellWidthTwips As Long
 
         ' Columns share the width left after the first field's CaptionX offset and the gaps
-        ' between fields. DataWidth and CaptionWidth are fractions of that width. For example, an
-        ' 11520 twip print width with CaptionX 0.5 (720) and four fields at 100 spacing (300)
-        ' leaves 10500, so a CaptionWidth of 0.2 gives 2100.
-        sglCellWidthTwips = CLng(mPrintRect.Width - (rsReportHeaderFields.Fields("CaptionX").Value * 1440) - (mReportColumnSpacing * (rsReportHeaderFields.RecordCount - 1)))
+        ' between fields. DataWidth and CaptionWidth are fractions of that width. For example, a
+        ' 540 point print width with CaptionX 0.5 (36) and four fields at 8 spacing (24) leaves
+        ' 480, so a CaptionWidth of 0.2 gives 96.
+        sglCellWidthTwips = CLng(mPrintRect.Width - (rsReportHeaderFields.Fields("CaptionX").Value * 72) - (mReportColumnSpacing * (rsReportHeaderFields.RecordCount - 1)))
 
         Dim sglCaptionHeightTwips As Single
         Dim sglDataHeightTwips As Single
@@ -303,8 +295,12 @@ handler:
         Dim bolBelow As Boolean
 
         ' The row starts at the first field's CaptionX. Later fields advance X from there.
-        tCaptionRectangle.X = mPrintRect.X + (rsReportHeaderFields.Fields("CaptionX").Value * 1440)
+        tCaptionRectangle.X = mPrintRect.X + (rsReportHeaderFields.Fields("CaptionX").Value * 72)
         tCaptionRectangle.Y = lngHeaderRowY
+        ' The measuring pass finds the row's caption and data heights; the drawing pass uses them.
+        If bolMeasure Then mHeaderRowCaptionHeight = 0 : mHeaderRowDataHeight = 0
+        tCaptionRectangle.Height = mHeaderRowCaptionHeight
+        tDataRectangle.Height = mHeaderRowDataHeight
 
         Do While Not rsReportHeaderFields.EOF 'table column width
             strCaption = ""
@@ -335,6 +331,7 @@ handler:
             strTextAlignH = rsReportHeaderFields.Fields("CaptionAlignmentH").Value
             strTextAlignV = rsReportHeaderFields.Fields("CaptionAlignmentV").Value
             mCurrentAlignment = AlignNormalize(strTextAlignH, strTextAlignV)
+            If Not bolWrap Then mCurrentAlignment.FormatFlags = StringFormatFlags.NoWrap
 
 
             ' A caption is drawn only when its width exceeds the column spacing, so a width of
@@ -342,9 +339,9 @@ handler:
             If tCaptionRectangle.Width - mReportColumnSpacing > 0 Then
                 If Not bolTableRow Then
                     If bolMeasure Then
-                        c1Doc.MeasureString(strCaption, fntCaption, tCaptionRectangle.Width)
+                        mHeaderRowCaptionHeight = Math.Max(mHeaderRowCaptionHeight, c1Doc.MeasureString(strCaption, fntCaption, tCaptionRectangle.Width, mCurrentAlignment).Height)
                     Else
-                        c1Doc.DrawString(strCaption, fntCaption, mCurrentBrush, tCaptionRectangle)
+                        c1Doc.DrawString(strCaption, fntCaption, mCurrentBrush, tCaptionRectangle, mCurrentAlignment)
                     End If
                 End If
             End If
@@ -438,6 +435,7 @@ handler:
             strTextAlignH = rsReportHeaderFields.Fields("DataAlignmentH").Value
             strTextAlignV = rsReportHeaderFields.Fields("DataAlignmentV").Value
             mCurrentAlignment = AlignNormalize(strTextAlignH, strTextAlignV)
+            If Not bolWrap Then mCurrentAlignment.FormatFlags = StringFormatFlags.NoWrap
 
             lngStart = intCaptionX
             strAlias = "{Indent}"
@@ -471,7 +469,11 @@ handler:
             strValue = HeaderTextSubstitute(strValue, rsReportHeaderFields.Fields("DataField").Value)
 
             If tDataRectangle.Width - mReportColumnSpacing > 0 Then
-                c1Doc.DrawString(strValue, fntDetail, mCurrentBrush, tDataRectangle)
+                If bolMeasure Then
+                    mHeaderRowDataHeight = Math.Max(mHeaderRowDataHeight, c1Doc.MeasureString(strValue, fntDetail, tDataRectangle.Width, mCurrentAlignment).Height)
+                Else
+                    c1Doc.DrawString(strValue, fntDetail, mCurrentBrush, tDataRectangle, mCurrentAlignment)
+                End If
             End If
 
 
