@@ -403,7 +403,7 @@ Partial Public Class MACPHeader
         End Get
     End Property
 
-    Public ReadOnly Property Fields() As MiviTix.MACPHeader.Fields
+    Public ReadOnly Property Fields() As MiviTix.Fields
         Get
             Return mdictFields
         End Get
@@ -440,7 +440,7 @@ Partial Public Class MACPHeader
         Set(ByVal Value As String)
             ' The comparison ignores case, so a path differing only in case keeps the stored
             ' spelling.
-            If DBPath.ToUpper() <> Value.ToUpper() Then
+            If String.Compare(DBPath, Value, True) <> 0 Then
                 mstrDBPath = Value
             End If
         End Set
@@ -473,11 +473,11 @@ Partial Public Class MACPHeader
     ''' <summary>
     ''' Need the ability to set different tabs to different positions
     ''' </summary>
-    Public Property TabAligment As Alignment
+    Public Property TabAligment As TabAlignment
         Get
             Return tabHeader.Alignment
         End Get
-        Set(ByVal value As Alignment)
+        Set(ByVal value As TabAlignment)
             tabHeader.Alignment = value
         End Set
     End Property

@@ -445,7 +445,7 @@ Partial Public Class MACPHeader
          ' The checkbox state is checked after the field data is written, so the host is notified
          ' only once both are up to date.
          ValidateCheckboxes()
-         RaiseEvent HeaderChangedEvent()
+         RaiseEvent HeaderChangedEvent("", "", "")
       Catch ex As Exception
 
       End Try

@@ -300,7 +300,7 @@ Partial Public Class MACPHeader
             ' Validation runs after the write. Any boxes it unchecks record their own values
             ' through their nested CheckedChanged events.
             Me.ValidateCheckboxes()
-            RaiseEvent HeaderChanged()
+            RaiseEvent HeaderChangedEvent("", "", "")
         Catch ex As Exception
         End Try
     End Sub
@@ -320,7 +320,7 @@ Partial Public Class MACPHeader
             ' A date of zero ticks (Date.MinValue) is stored as an empty string. Any other date is
             ' stored with Date.ToString in the current culture's format.
             If Not Me.mdictFields Is Nothing AndAlso Me.mdictFields.Count > 0 AndAlso Not Me.mdictFields(DirectCast(sender, System.Windows.Forms.Control).Tag.ToString) Is Nothing Then Me.mdictFields(DirectCast(sender, System.Windows.Forms.Control).Tag.ToString).Data = If(DirectCast(sender, GaldeVio).Value.Ticks = 0, "", DirectCast(sender, GaldeVio).Value.ToString)
-            RaiseEvent HeaderChanged()
+            RaiseEvent HeaderChangedEvent("", "", "")
         Catch ex As Exception
         End Try
     End Sub
@@ -374,7 +374,7 @@ Partial Public Class MACPHeader
                 If TypeOf sender Is TextBoxExtraInfo Then DirectCast(sender, TextBoxExtraInfo).ExtraTag = ""
             End If
             ' HeaderChanged is raised even when the field has no record entry.
-            RaiseEvent HeaderChanged()
+            RaiseEvent HeaderChangedEvent("", "", "")
         Catch ex As Exception
         End Try
     End Sub

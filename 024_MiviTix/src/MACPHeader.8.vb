@@ -174,7 +174,7 @@ Partial Public Class MACPHeader
                 ' a database-wide setting.
                 oValue = PTADO.DefaultValue( _
                     "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & """" & DBPath.Trim & """" & ";Jet OLEDB:Database Password=YOUR_DB_PASSWORD", "Manholes", "IsImperial")
-                If System.DBNull.Value.Equals(oValue) = False Then
+                If oValue IsNot Nothing AndAlso System.DBNull.Value.Equals(oValue) = False Then
 
                     'Set the metric unit flag
                     Select Case oValue.ToString.ToUpper
@@ -524,7 +524,7 @@ Partial Public Class MACPHeader
     ''' <returns></returns>
     ''' <remarks>This form is nice because we can customize the search depending on the function.  However it still
     ''' requires a Reflection call to fire an event, yeccccchhh.</remarks>
-    Private Function SearchControls(ByVal funcSearchDelegate As [Delegate], _
+    Private Function SearchControls(ByVal funcSearchDelegate As SearchControlDelegate, _
         Optional ByVal objStartControl As Control.ControlCollection = Nothing, _
         Optional ByVal Params() As Object = Nothing, _
         Optional ByVal ReturnValue As Boolean = False, _
@@ -593,6 +593,8 @@ Partial Public Class MACPHeader
                 CType(objControl, ComboBox).SelectedIndex = 0
             ElseIf objControl.GetType.Equals(GetType(LabeledComboBox)) Then
                 CType(objControl, LabeledComboBox).Text = ""
+            ElseIf objControl.GetType.Equals(GetType(PTMACPCombo)) Then
+                CType(objControl, PTMACPCombo).SelectedRow = Nothing
             ElseIf objControl.GetType.Equals(GetType(TextBox)) Or _
                 objControl.GetType.Equals(GetType(LabeledTextBox)) Or _
                 objControl.GetType.Equals(GetType(TextBoxExtraInfo)) Then

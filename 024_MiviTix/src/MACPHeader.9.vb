@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports ADODB
-Imports PTADO
+Imports MiviTix.PTADO
 Imports Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.ControlChars
 Imports PTMath

@@ -94,6 +94,7 @@ Partial Public Class MACPHeader
 						' key. Keeping it in mlngMHID makes the next Save edit this row
 						' instead of adding another one.
 						Me.mlngMHID = .Fields("MHID").Value
+						intNewID = CInt(Me.mlngMHID)
 						.Close()
 						Return (Me.mlngMHID > 0)
 
@@ -144,7 +145,7 @@ Partial Public Class MACPHeader
 
 		Try
 			' Any failure creating the GPS device is ignored, so ctlPTGPS can stay Nothing.
-			Me.ctlPTGPS = New PTGPS.GPSDevice()
+			Me.ctlPTGPS = New GPSDevice()
 		Catch ex As Exception
 
 		End Try

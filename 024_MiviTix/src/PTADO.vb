@@ -3,7 +3,7 @@ Imports System
 Imports System.IO
 Imports System.Data
 Imports System.Data.Odbc
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Windows.Forms
 Imports Microsoft.Win32
 Imports ADODB

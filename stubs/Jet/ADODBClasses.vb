@@ -477,6 +477,7 @@ Namespace ADODB
                 Return _rs.CurrentRow()(Column)
             End Get
             Set(v As Object)
+                If IsAutoIncrement Then Throw New COMException("Field cannot be updated.", &H80040E21)
                 _rs.SetValue(Column, v)
             End Set
         End Property

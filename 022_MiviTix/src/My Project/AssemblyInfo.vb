@@ -9,3 +9,4 @@ Imports System.Runtime.CompilerServices
 <Assembly: InternalsVisibleTo("GPSExample")>
 <Assembly: InternalsVisibleTo("MiviTix.GPS.Tests")>
 <Assembly: InternalsVisibleTo("PTIncidentOCX")>
+<Assembly: InternalsVisibleTo("MiviTix.MACPHeader")>

@@ -249,7 +249,7 @@ Public Class PTDetailGrid
 
         ' The inspection GUID text is the decryption key, so frames decrypt only for the
         ' inspection they were recorded in.
-        sDecrypted = StringEncrypt.DecryptText(cryptoframe, mInspectionGUID.ToString, sError, True)
+        sDecrypted = ElraVik.StringEncrypt.DecryptText(cryptoframe, mInspectionGUID.ToString, sError, True)
         ' Anything non-numeric after decryption returns -1.
         If IsNumeric(sDecrypted) Then
             Return CLng(sDecrypted)

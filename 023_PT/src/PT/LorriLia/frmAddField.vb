@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 
 Namespace PT.LorriLia
 Public Class frmAddField
@@ -88,6 +88,7 @@ Public Class frmAddField
         ' bar.
         If ReturnValue = True Then
             UIInitialize()
+            Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
     End Sub

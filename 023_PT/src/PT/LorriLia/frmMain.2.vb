@@ -3,7 +3,7 @@ Imports System.Management
 Imports PT.ADOx
 Imports PT.ADOdb
 Imports Microsoft.Win32
-Imports System.Data.OleDb
+Imports OleDb
 Imports PT.Security
 Imports System.Collections.ObjectModel
 Imports PT.CustomTypes

@@ -519,6 +519,7 @@ Partial Public Class frmMain
             mlngInspectionsProcessed = 0
             NETLog.LogCustom("Transfer Process Started." & vbCrLf, 0)
             mlngInpectionsAdded = 0
+            mbIncompatibleTemplates = False
 
             'Use the foor loop to vontrol the process (there were other options. . .)
             If SelectedOnly = True Then

@@ -343,8 +343,7 @@ Partial Public Class frmMain
         Dim strConnOut As String
 
         Try
-            Dim clsGuid As Guid = New Guid("DE88C160-FF2C-11D1-BB6F-00C04FAE22DA")
-            objEngine = Activator.CreateInstance(Type.GetTypeFromCLSID(clsGuid))
+            objEngine = New JRO.JetEngine
             strConnIn = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" & strFileLocation & "; Jet OLEDB:Database Password=DB_PASSWORD_PLACEHOLDER"
             ' The temporary target is the path with "compact" appended, e.g. "lib.mdb" becomes
             ' "lib.mdbcompact". A leftover file is removed first because CompactDatabase will not

@@ -159,10 +159,8 @@ Private Sub cmdArchiveDir_Click(ByVal sender As System.Object, ByVal e As System
 		Else
             .SelectedPath = txtArchiveDir.Text
         End If
-        ' The dialog result is not checked. On Cancel, SelectedPath keeps the preset folder, so
-        ' the line below still sets the field to that preset (after UNCPath.GetUNCPath).
-        .ShowDialog()
-		If .SelectedPath.Length > 0 Then txtArchiveDir.Text = UNCPath.GetUNCPath(.SelectedPath, Share)
+        ' On Cancel the field keeps its folder.
+		If .ShowDialog() = DialogResult.OK AndAlso .SelectedPath.Length > 0 Then txtArchiveDir.Text = UNCPath.GetUNCPath(.SelectedPath, Share)
 
 	End With
 

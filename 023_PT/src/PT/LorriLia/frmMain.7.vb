@@ -222,8 +222,8 @@ Partial Public Class frmMain
                 End If
             End If
             If My.Settings.AutoLaunchView And blnMerge Then
-                ' Builds " <path>/A" with no space before /A, e.g. " C:\Lib\a.ptd/A".
-                strOptions = " " & gstrLibraryDBPath & "/A"
+                ' Builds " <path> /A", e.g. " C:\Lib\a.ptd /A".
+                strOptions = " " & gstrLibraryDBPath & " /A"
                 If File.Exists(gstrPTViewPath) Then
                     Shell(gstrPTViewPath & strOptions, AppWinStyle.NormalFocus)
                 End If

@@ -35,7 +35,7 @@ Partial Class frmMain
         Me.cmnuStagingPaths = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.mnuOpenStagingPath = New System.Windows.Forms.ToolStripMenuItem()
         Me.fraInspections = New System.Windows.Forms.GroupBox()
-        Me.cboTemplateFilter = New PT.LorriLia.PTComboBox()
+        Me.cboTemplateFilter = New PT.BRAREZA.PTComboBox()
         Me.lblTemplateFilter = New System.Windows.Forms.Label()
         Me.cmdRefresh = New System.Windows.Forms.Button()
         Me.lvwInspections = New System.Windows.Forms.ListView()

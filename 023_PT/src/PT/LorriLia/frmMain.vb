@@ -1,5 +1,5 @@
 #Region " Imports "
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Data.SqlClient
 Imports System.Runtime.InteropServices.Marshal
 Imports System.IO.File
@@ -23,7 +23,7 @@ Partial Public Class frmMain
     Friend WithEvents mnuTextPaste As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuLibraryUpdateStructure As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuLibrarySep1 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents cboTemplateFilter As Global.PT.LorriLia.PTComboBox
+    Friend WithEvents cboTemplateFilter As Global.PT.BRAREZA.PTComboBox
     Friend WithEvents mnuLibraryUndoLibraryChange As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents fraRemoteStagingPaths As System.Windows.Forms.GroupBox
     Friend WithEvents cmdRemove As System.Windows.Forms.Button

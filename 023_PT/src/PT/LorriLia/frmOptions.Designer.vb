@@ -27,7 +27,7 @@ Partial Class frmOptions
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmOptions))
         Me.tabOptions = New System.Windows.Forms.TabControl()
         Me.tbpDuplicates = New System.Windows.Forms.TabPage()
-        Me.cboInspectionType = New PTComboBox()
+        Me.cboInspectionType = New PT.BRAREZA.PTComboBox()
         Me.lvwFields = New System.Windows.Forms.ListView()
         Me.lblKeyFields = New System.Windows.Forms.Label()
         Me.tbpOverwrite = New System.Windows.Forms.TabPage()
@@ -88,7 +88,7 @@ Partial Class frmOptions
         Me.lblHelp2 = New System.Windows.Forms.Label()
         Me.lblHelp3 = New System.Windows.Forms.Label()
         Me.lblHelp4 = New System.Windows.Forms.Label()
-        Me.txtDeleteAfter = New PT.LorriLia.PTTextBox()
+        Me.txtDeleteAfter = New PT.BRAREZA.PTTextBox()
         Me.tabOptions.SuspendLayout()
         Me.tbpDuplicates.SuspendLayout()
         Me.tbpOverwrite.SuspendLayout()
@@ -934,7 +934,7 @@ Partial Class frmOptions
     End Sub
     Friend WithEvents tabOptions As System.Windows.Forms.TabControl
     Friend WithEvents tbpDuplicates As System.Windows.Forms.TabPage
-    Friend WithEvents cboInspectionType As PT.LorriLia.PTComboBox
+    Friend WithEvents cboInspectionType As PT.BRAREZA.PTComboBox
     Friend WithEvents lvwFields As System.Windows.Forms.ListView
     Friend WithEvents lblKeyFields As System.Windows.Forms.Label
     Friend WithEvents tbpOverwrite As System.Windows.Forms.TabPage
@@ -955,7 +955,7 @@ Partial Class frmOptions
     Friend WithEvents chkAutoFind As System.Windows.Forms.CheckBox
     Friend WithEvents lblAutoFind As System.Windows.Forms.Label
     Friend WithEvents chkAutoLaunchView As System.Windows.Forms.CheckBox
-    Friend WithEvents txtDeleteAfter As PT.LorriLia.PTTextBox
+    Friend WithEvents txtDeleteAfter As PT.BRAREZA.PTTextBox
     Friend WithEvents lblTransfer1 As System.Windows.Forms.Label
     Friend WithEvents lblTransfer2 As System.Windows.Forms.Label
     Friend WithEvents lblTransfer3 As System.Windows.Forms.Label

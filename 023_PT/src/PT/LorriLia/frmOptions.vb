@@ -130,7 +130,7 @@ Public Class frmOptions
         Dim dt As DataTable = Nothing
 
         Try
-            DA = New System.Data.OleDb.OleDbDataAdapter("SELECT " & FieldName & " FROM " & TableName, con.ConnectionString)
+            DA = New OleDb.OleDbDataAdapter("SELECT " & FieldName & " FROM " & TableName, con.ConnectionString)
 
             dt = New DataTable
             ' SchemaType.Source reads column metadata only, without fetching rows.
@@ -154,7 +154,7 @@ Public Class frmOptions
     ''' possible. This overload only ever clears mbPrimaryKeyDefined; it never sets it.
     ''' </summary>
     Private Function KeyFields(ByVal con As ADODB.Connection, ByVal TableName As String) As Specialized.StringCollection
-        Dim da As System.Data.OleDb.OleDbDataAdapter = New System.Data.OleDb.OleDbDataAdapter("SELECT * FROM " & TableName, con.ConnectionString)
+        Dim da As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter("SELECT * FROM " & TableName, con.ConnectionString)
         Dim dt As DataTable = New DataTable
         Dim dc As DataColumn
         Dim Buffer As New Specialized.StringCollection
@@ -812,7 +812,7 @@ Public Class frmOptions
                 optAsk.Checked = True
 
             Case TransferBehavior.Leave
-                optAsk.Checked = True
+                optLeave.Checked = True
 
             Case TransferBehavior.Overwrite
                 optOverwrite.Checked = True
@@ -924,6 +924,10 @@ Public Class frmOptions
 
             Select Case My.Settings.LibraryType
                 Case Globals.DatabaseType.MySQLServerType : optMySQL.Checked = True
+                Case Globals.DatabaseType.SQLServerType : optSQLServer.Checked = True
+                Case Globals.DatabaseType.OracleServerType : optOracle.Checked = True
+                Case Globals.DatabaseType.SDFFileType : optFileSDF.Checked = True
+                Case Globals.DatabaseType.SQLiteFileType : optFileSQLite.Checked = True
                 Case Else : optFileAccess.Checked = True
             End Select
 

@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 <ComVisible(True), Guid("80EB7686-D9E1-4d94-9346-B0C7FC1FE3CA")> _
 Public Class StringEncrypt
   Implements IStringEncrypt

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Management
 
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 Public Class UNCPath
 
 
@@ -24,6 +24,14 @@ Public Class UNCPath
     End Structure
 
 #Region " Public Methods "
+
+    ''' <summary>
+    ''' Gets the UNC path (the share type found is not returned)
+    ''' </summary>
+    Public Overloads Shared Function GetUNCPath(ByVal FullPath As String) As String
+        Dim Status As ShareTypes
+        Return GetUNCPath(FullPath, Status)
+    End Function
 
     ''' <summary>
     ''' Gets the UNC path

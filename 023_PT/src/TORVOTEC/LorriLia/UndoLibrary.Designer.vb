@@ -1,4 +1,4 @@
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class UndoLibrary
     Inherits System.Windows.Forms.Form

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 Public Class UndoLibrary
 
     Dim _FullPathToLibrary As String = ""

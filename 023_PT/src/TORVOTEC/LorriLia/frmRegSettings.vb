@@ -1,6 +1,6 @@
 Imports TORVOTEC.LorriLia.General
 
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 Public Class frmRegSettings
 
   Private Sub cmdOK_Click(sender As System.Object, e As System.EventArgs) Handles cmdOK.Click

@@ -79,7 +79,7 @@ Namespace PT.Media
                 Dim lbmpBlendImages As New List(Of Bitmap)
                 For i As Integer = 0 To lstrImageFiles.Length - 1
                     If lbmpSingle Is Nothing Then
-                        lbmpSingle = System.Drawing.Bitmap.FromStream(New System.IO.FileStream(lstrImageFiles(i), IO.FileMode.Open))
+                        lbmpSingle = System.Drawing.Bitmap.FromStream(New System.IO.MemoryStream(File.ReadAllBytes(lstrImageFiles(i))))
                         ' The combined canvas is always 24bpp, so a 32bpp first strip is converted
                         ' to match.
                         If lbmpSingle.PixelFormat = Drawing.Imaging.PixelFormat.Format32bppRgb Then
@@ -135,10 +135,9 @@ Namespace PT.Media
                                     exeProcess.StartInfo = startInfo
                                     exeProcess.Start()
                                     While Not exeProcess.HasExited
-                                        ' Close only releases the process handle; the tool keeps
-                                        ' running. Leaving here sets no Result, so the event
-                                        ' reports neither image nor error.
-                                        If mWorker.CancellationPending Then exeProcess.Close() : Exit Sub
+                                        ' The tool is stopped before leaving. Leaving here sets no
+                                        ' Result, so the event reports neither image nor error.
+                                        If mWorker.CancellationPending Then exeProcess.Kill() : exeProcess.Close() : Exit Sub
                                         Thread.Sleep(1)
                                     End While
                                 End Using

@@ -156,10 +156,11 @@ Public Class PanomorphBitmap
                         intWidth As Integer = TotalHeight, _
                         intHeight As Integer = TotalWidth, _
                         intNumberOfImages As Byte = 0, _
+                        lstTiles() As Bitmap = Nothing, _
                         b_FileHeaderLengthInBytes() As Byte = Nothing, _
                         lstLengths As List(Of Long) = Nothing, _
                         b_DataLengths() As Byte = Nothing, _
-                        imfFormat As ImageFormat = ImageFormat.Bmp
+                        imfFormat As Imaging.ImageFormat = Imaging.ImageFormat.Bmp
 
                     'Convert the desired stream format
                     Select Case Format
@@ -200,7 +201,10 @@ Public Class PanomorphBitmap
                             b_Version = Byte.Parse(Version)
 
                             'Define the Number Of Images In The File
-                            intNumberOfImages = Me.Images.Count
+                            ' The count is one byte: past 255 tiles, runs of square tiles are
+                            ' stored stacked as one, and the reader recuts them.
+                            lstTiles = StackTiles(Me.Images)
+                            intNumberOfImages = lstTiles.Length
 
                             'Determine the length (in bytes) of the file header, which includes 
                             '   the header, version, header length, number of images in file, and all data string info
@@ -234,9 +238,9 @@ Public Class PanomorphBitmap
                                     'set Encoder parameter array
                                     Params.Param(0) = encPram
 
-                                    Call Images(i).Save(msDataStream, codInfo, Params)
+                                    Call lstTiles(i).Save(msDataStream, codInfo, Params)
                                 Else
-                                    Call Images(i).Save(msDataStream, imfFormat)
+                                    Call lstTiles(i).Save(msDataStream, imfFormat)
                                 End If
 
                                 ' Each tile's length is the stream position minus the sum of the
@@ -284,6 +288,7 @@ Public Class PanomorphBitmap
                             msDataStream.Seek(0, SeekOrigin.Begin)
                             'Then copy the data in the image stream to the output stream
                             Call HelperFunctions.CopyStream(stream, msDataStream)
+                            If lstTiles IsNot Me.Images Then Array.ForEach(lstTiles, Sub(b) b.Dispose())
 
                     End Select
 
@@ -416,6 +421,28 @@ Public Class PanomorphBitmap
         End Try
     End Function
 
+    ''' <summary>
+    ''' The tiles as stored: themselves up to 255, else consecutive tiles drawn one under another
+    ''' in as few runs as keep the count within 255.
+    ''' </summary>
+    Private Shared Function StackTiles(ByVal Tiles As Bitmap()) As Bitmap()
+        If Tiles.Length <= Byte.MaxValue Then Return Tiles
+        Dim perRun As Integer = CInt(Math.Ceiling(Tiles.Length / Byte.MaxValue))
+        Dim runs As New List(Of Bitmap)
+        For first As Integer = 0 To Tiles.Length - 1 Step perRun
+            Dim run() As Bitmap = Tiles.Skip(first).Take(perRun).ToArray
+            Dim stacked As New Bitmap(run(0).Width, run.Sum(Function(b) b.Height), run(0).PixelFormat)
+            Using g As Graphics = Graphics.FromImage(stacked)
+                Dim y As Integer = 0
+                For Each b As Bitmap In run
+                    g.DrawImageUnscaled(b, 0, y)
+                    y += b.Height
+                Next
+            End Using
+            runs.Add(stacked)
+        Next
+        Return runs.ToArray
+    End Function
     ''' <summary>
     ''' Returns Nothing when no installed GDI+ encoder has the given MIME type.
     ''' </summary>
@@ -597,10 +624,10 @@ Public Class PanomorphBitmap
                         End If
 
                         'If we need to rearrange the image...
-                        If Version = FileVersion.MultiFile Then
-                            ' Version 1 tiles may have any heights. They are drawn one under
-                            ' another into a single image of the full size, then recut into
-                            ' TotalWidth-square tiles.
+                        If Version = FileVersion.MultiFile OrElse Me.mImages.Length < Math.Ceiling(Me.mintTotalHeight / Me.mintTotalWidth) Then
+                            ' Version 1 tiles may have any heights, and version 2 tiles may be
+                            ' stacked runs of squares. They are drawn one under another into a
+                            ' single image of the full size, then recut into TotalWidth-square tiles.
                             Using objNewImage As New Bitmap(mintTotalWidth, mintTotalHeight, PixelFormat)
                                 Using objGraphics As Graphics = Drawing.Graphics.FromImage(objNewImage)
                                     objGraphics.CompositingQuality = CompositingQuality.HighQuality
@@ -611,11 +638,11 @@ Public Class PanomorphBitmap
                                     For x = 0 To Me.mImages.Length - 1
                                         Call objGraphics.DrawImage(Me.mImages(x), New Point(0, intPosY))
                                         intPosY += Me.mImages(x).Height
-                                        ' The version 1 tiles are disposed as soon as they are
+                                        ' The tiles read are disposed as soon as they are
                                         ' drawn, since the array is replaced by the recut tiles
                                         ' below.
-                                        Call Me.mImages(x).Dispose() 'NOTE: This dispose is only when we have the old version image
-                                        Me.mImages(x) = Nothing     'NOTE: This erase the stored images ONLY when we have the old version image
+                                        Call Me.mImages(x).Dispose()
+                                        Me.mImages(x) = Nothing
                                     Next
                                 End Using
                                 Me.mImages = New Bitmap(Math.Ceiling(Me.mintTotalHeight / Me.mintTotalWidth) - 1) {}

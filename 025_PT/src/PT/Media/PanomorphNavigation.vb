@@ -13,11 +13,10 @@ Namespace PT.Media
 #End Region
 
         ''' <summary>
-        ''' Always throws, so instances come only from FromData through the private constructor.
+        ''' An empty navigation; filled ones come from FromData through the private constructor.
         ''' </summary>
         Public Sub New()
-            MyBase.New(Nothing)
-            Throw New Exception
+            MyBase.New(New List(Of PanomorphNavigationItem))
         End Sub
         Private Sub New(items As IList(Of PanomorphNavigationItem))
             MyBase.New(items)

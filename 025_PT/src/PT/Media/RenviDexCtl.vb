@@ -102,7 +102,7 @@ Partial Public Class RenviDexCtl
         mobjRenviDex.LargeUnfoldedView.BackColor = mfrmLargeUnfolded.PictureBox1.BackColor
 
         mobjPTPlayback = New PTPlayback
-        mobjPTPlayback.Rendering.Handle = CInt(picPlayback.Handle)
+        AttachRendering()
         mobjPTPlayback.CreateMP4Demux = False
         mobjPTPlayback.PanomorphVideo = True
         mobjPTPlayback.UseOverlayFilter = False
@@ -595,6 +595,21 @@ Partial Public Class RenviDexCtl
 #Region "mobjPTPlayback"
 
 
+    ''' <summary>
+    ''' The playback's video window (a control) fills picPlayback, and its mouse input goes to
+    ''' picPlayback's handlers.
+    ''' </summary>
+    Private Sub AttachRendering()
+        mobjPTPlayback.Rendering.Dock = DockStyle.Fill
+        picPlayback.Controls.Add(mobjPTPlayback.Rendering)
+        AddHandler mobjPTPlayback.Rendering.Click, AddressOf picPlayback_Click
+        AddHandler mobjPTPlayback.Rendering.MouseClick, AddressOf picPlayback_MouseClick
+        AddHandler mobjPTPlayback.Rendering.DoubleClick, AddressOf picPanomorph_DoubleClick
+        AddHandler mobjPTPlayback.Rendering.MouseDown, AddressOf picPlayback_MouseDown
+        AddHandler mobjPTPlayback.Rendering.MouseMove, AddressOf picPlayback_MouseMove
+        AddHandler mobjPTPlayback.Rendering.MouseUp, AddressOf picPlayback_MouseUp
+        AddHandler mobjPTPlayback.Rendering.MouseWheel, AddressOf picPlayback_MouseWheel
+    End Sub
     Private Sub mobjPTPlayback_FrameChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles mobjPTPlayback.FrameChanged
         RaiseEvent PlaybackFrameChanged()
     End Sub
@@ -950,9 +965,10 @@ Partial Public Class RenviDexCtl
     End Property
     Public Property TextureHeight() As Integer
         Get
-            Return 0
+            Return mobjRenviDex.TextureHeight
         End Get
         Set(ByVal value As Integer)
+            mobjRenviDex.TextureHeight = value
         End Set
     End Property
     Public Property Yaw() As Double
@@ -1007,7 +1023,7 @@ Partial Public Class RenviDexCtl
         ' Assigning the WithEvents field moves the FrameChanged and PlaybackFinished handlers to
         ' the new instance.
         mobjPTPlayback = New PTPlayback
-        mobjPTPlayback.Rendering.Handle = CInt(picPlayback.Handle)
+        AttachRendering()
         mobjPTPlayback.PanomorphVideo = True
         mobjPTPlayback.UseOverlayFilter = useOverlay
         ' The unfolded view still refers to the disposed instance until it is pointed at the new
@@ -1154,7 +1170,7 @@ Partial Public Class RenviDexCtl
             mobjPTPlayback.Balance = value
         End Set
     End Property
-    Public Property CurrentFrame() As Long
+    Public Property CurrentFrame() As Long Implements IPTPlayback.CurrentFrame
         Get
             Return mobjPTPlayback.CurrentFrame
         End Get
@@ -1183,7 +1199,7 @@ Partial Public Class RenviDexCtl
             Return mobjPTPlayback.IsPanormorphMedia
         End Get
     End Property
-    Public ReadOnly Property LastFrameNumber() As Long
+    Public ReadOnly Property LastFrameNumber() As Long Implements IPTPlayback.LastFrameNumber
         Get
             Return mobjPTPlayback.LastFrameNumber
         End Get
