@@ -10,7 +10,7 @@
 # standing for "Common Files", under the company folder each part names, and the registry values
 # that each part falls back to point there:
 #   VelviRix/             NASSCOv6.src, the PACP/MACP exchange templates     (017 NASSCOExchange,
-#                         NASSCOUtility.NewLibrary)
+#                         NASSCOUtility.NewLibrary), the certificate PDFs      (017 About logos)
 #   Example Software/     the exchange templates, PACPLogicv420/442/603.src  (017 NASSCOValidate)
 #   Mirelia Technologies/ PACPLogicv603.src                                  (024 PTADO)
 #   Northwind Systems/    NASSCOv6.src                                       (026 TestandCopyTemplates)
@@ -55,6 +55,7 @@ put() { # put FOLDER FILE...
     for f in "$@"; do install -m 0644 "$build/$f" "$d/$f"; done
 }
 put "VelviRix" NASSCOv6.src $exchange
+for k in PACP LACP MACP; do install -m 0644 "$here/certificates/LorriLia $k 6 Cert.pdf" "$base/VelviRix/"; done
 put "Example Software" $exchange PACPLogicv420.src PACPLogicv442.src PACPLogicv603.src
 put "Mirelia Technologies" PACPLogicv603.src
 put "Northwind Systems" NASSCOv6.src
@@ -68,6 +69,9 @@ System.Action<string, string, string> set = (k, n, v) => Microsoft.Win32.Registr
 set(@"VelviRix\NASSCO Exchange", "NASSCOTemplateSource", System.IO.Path.Combine(b, "VelviRix", "NASSCOv6.src"));
 set(@"VelviRix\NASSCO Exchange", "PACPExchangeFolder", System.IO.Path.Combine(b, "VelviRix"));
 set(@"VelviRix\NASSCO Exchange", "MACPExchangeFile", System.IO.Path.Combine(b, "VelviRix", "MACPv605.src"));
+set(@"Peninsular Technologies\NASSCO Exchange", "NASSCOTemplateSource", System.IO.Path.Combine(b, "VelviRix", "NASSCOv6.src"));
+foreach (var k in new[] { "PACP", "LACP", "MACP" })
+    set(@"Peninsular Technologies\NASSCO Exchange", k + "CertificatePath", System.IO.Path.Combine(b, "VelviRix", "LorriLia " + k + " 6 Cert.pdf"));
 set(@"Example Software\NASSCO Exchange", "PACPExchangeFolder", System.IO.Path.Combine(b, "Example Software"));
 set(@"Example Software\NASSCO Exchange", "MACPExchangeFolder", System.IO.Path.Combine(b, "Example Software"));
 set(@"Example Software\NASSCO Exchange", "PACPLogicFile", System.IO.Path.Combine(b, "Example Software", "PACPLogicv603.src"));

@@ -31,4 +31,28 @@ Public Class HeadlessTests
         Assert.Matches("^DuplicateBehavior=[0-3]$", lines(6))
         Assert.Matches("^RelativePaths=(True|False)$", lines(8))
     End Sub
+
+    <Fact>
+    Public Sub Placpexport_exports_pipes_and_laterals_and_exits()
+        Dim dir = NewFolder("nu4")
+        Dim ptd = FullLorriLiaFile(dir)
+        Dim mdb = Path.Combine(dir, "Head.mdb")
+        Dim ini = Path.Combine(dir, "config.ini")
+        File.WriteAllLines(ini, {"LorriLiaDBPath=" & ptd, "PACPorLACP_DBPath=" & mdb, "DuplicateBehavior=2"})
+        Run("/placpexport", ini)
+        Assert.Equal(2L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM Inspections")))
+        Assert.Equal(1L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM LACP_Inspections")))
+    End Sub
+
+    <Fact>
+    Public Sub Macpexport_exports_manholes_and_exits()
+        Dim dir = NewFolder("nu5")
+        Dim ptd = FullLorriLiaFile(dir)
+        Dim mdb = Path.Combine(dir, "HeadMH.mdb")
+        Dim ini = Path.Combine(dir, "config.ini")
+        File.WriteAllLines(ini, {"LorriLiaDBPath=" & ptd, "MACPDBPath=" & mdb, "DuplicateBehavior=2"})
+        Run("/macpexport", ini)
+        Assert.Equal("MH9", Scalar(mdb, "SELECT Manhole_Number FROM MH_Inspections"))
+        Assert.Equal(2L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM MH_Connections")))
+    End Sub
 End Class

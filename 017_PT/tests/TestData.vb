@@ -49,6 +49,18 @@ Friend Module TestData
         Return ptd
     End Function
 
+    ''' <summary>The LorriLia file with a lateral of run 1 (ConnectionID 7) and a manhole (MHID 5) with two pipes.</summary>
+    Friend Function FullLorriLiaFile(dir As String) As String
+        Dim ptd = LorriLiaFile(dir)
+        Exec(ptd, "INSERT INTO Connections (ConnectionID, Lateral_Segment_Reference, Surveyed_By, [Date], Distance, Clock_Position, [Height_(Diameter)], Shape, Material) VALUES (7,'L1','Ann','2020-05-01',40,9,6,'C','PVC');" &
+                  "INSERT INTO RunsConns (RunID, ConnectionID, Distance, Clock_Position) VALUES (1,7,40,9);" &
+                  "INSERT INTO Details (DetailID, ConnectionID, ConditionCode, Footage) VALUES (20,7,'AMH',0),(21,7,'CL',5);" &
+                  "INSERT INTO Manholes (MHID, Manhole_Number, Surveyed_By, [Date], [Time]) VALUES (5,'MH9','Ann','2020-05-04','10:30');" &
+                  "INSERT INTO MHRuns (MHRunID, MHID, Pipe_Number, Clock_Position, Outgoing, Material, Shape, Diam_1, Special_Condition, Video_Path) VALUES (1,5,1,6,0,'PVC','C',8,'None',''),(2,5,2,12,1,'VCP','C',10,'None','');" &
+                  "INSERT INTO Details (DetailID, MHID, ConditionCode, Footage, Component) VALUES (30,5,'MWL',1,'D');")
+        Return ptd
+    End Function
+
     ''' <summary>Points the utility's template setting (HKLM, as the install does) at the LorriLia template.</summary>
     Friend Sub RegisterTemplate()
         Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Peninsular Technologies\NASSCO Exchange", "NASSCOTemplateSource", LorriLiaTemplate)

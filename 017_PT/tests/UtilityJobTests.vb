@@ -112,8 +112,53 @@ Public Class UtilityJobTests
         End Using
     End Sub
 
+    ' NU-12: behind admin code CV6, every .ptd under the chosen folder is validated and exported
+    ' to "<folder> PACPv6.mdb" beside it, one file after the other.
+    <Fact>
+    Public Sub Batch_convert_exports_every_project_under_a_folder()
+        Dim root = NewFolder("nu12")
+        Dim projects = {"Job A", "Job B"}.Select(Function(n) Directory.CreateDirectory(Path.Combine(root, n)).FullName).ToArray()
+        For Each d In projects
+            Dim ptd = LorriLiaFile(d)
+            Exec(ptd, "DELETE FROM Details WHERE RunID = 2; DELETE FROM Runs WHERE RunID = 2;")
+        Next
+        Dim settings = GetType(NASSCOUtility).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
+        settings.GetType().GetProperty("MRUProjectParent").SetValue(settings, root)
+        Using f = Started()
+            Dim convert = Ctl(Of Button)(f, "cmdConvert")
+            EnterAdminCodes(f, "-CV6")
+            Assert.False(convert.Visible)
+            EnterAdminCodes(f, "CV6")
+            Assert.True(convert.Visible)
+            AnswerNextDialog("OK")
+            convert.PerformClick()
+        End Using
+        For Each d In projects
+            Dim mdb = Path.Combine(d, Path.GetFileName(d) & " PACPv6.mdb")
+            Assert.True(File.Exists(mdb), mdb)
+            Assert.Equal("MH1", Scalar(mdb, "SELECT Upstream_MH FROM Inspections"))
+            Assert.True(File.Exists(Path.Combine(d, "Project.ptd.orig")))
+        Next
+    End Sub
+
+    ''' <summary>Presses the named button of the next dialog that opens (a folder browser).</summary>
+    Private Shared Sub AnswerNextDialog(button As String)
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility)
+                               If dlg Is Nothing Then Return
+                               t.Stop()
+                               AllButtons(dlg).First(Function(x) x.Text.Replace("&", "") = button).PerformClick()
+                           End Sub
+        t.Start()
+    End Sub
+
+    Private Shared Function AllButtons(c As Control) As IEnumerable(Of Button)
+        Return c.Controls.OfType(Of Button).Concat(c.Controls.Cast(Of Control).SelectMany(Function(x) AllButtons(x)))
+    End Function
+
     ''' <summary>Double-clicks the logo and answers the activation dialog with the codes.</summary>
-    Private Shared Sub EnterAdminCodes(f As Form, codes As String)
+    Friend Shared Sub EnterAdminCodes(f As Form, codes As String)
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                Dim dlg = Application.OpenForms.OfType(Of PT.BRAREZA.PTAdminCode)().FirstOrDefault(Function(d) d.Visible)

@@ -10,7 +10,7 @@ Public Class ValidationTests
     End Class
 
     ''' <summary>Runs the procedural validation the utility starts and waits for FileValidated.</summary>
-    Private Shared Function Validate(ptd As String) As Result
+    Private Shared Function Validate(ptd As String, Optional proceduralOnly As Boolean = True) As Result
         Dim done As New Threading.ManualResetEvent(False)
         Dim v As New NASSCOValidate
         AddHandler v.FileValidated, Sub(f, a) done.Set()
@@ -18,7 +18,7 @@ Public Class ValidationTests
         v.FileToValidate = ptd
         v.ValidationMajorVersion = 6
         v.NoMessages = True
-        v.ProceduralOnly = True
+        v.ProceduralOnly = proceduralOnly
         v.ValidateNASSCOData(False)
         Dim t = Now
         While Not done.WaitOne(50) AndAlso (Now - t).TotalSeconds < 60
@@ -58,6 +58,20 @@ Public Class ValidationTests
         Assert.Contains(bad, Function(p) p.Contains("[CC]") AndAlso p.Contains("clock position"))
         Assert.Contains(bad, Function(p) p.Contains("non-zero Pipe Width"))
         Assert.Contains(ProblemsOf(r, 3), Function(p) p.Contains("beyond the ending access point"))
+    End Sub
+
+    ' The structural pass (through the Jet stand-in) runs beside the procedural one and the
+    ' session ends only when both are done.
+    <Fact>
+    Public Sub Structural_and_procedural_validation_finish_together()
+        Dim ptd = LorriLiaFile(NewFolder("nu8s"))
+        Exec(ptd, "UPDATE Runs SET Street = '" & New String("S"c, 70) & "' WHERE RunID = 1")
+        Dim r = Validate(ptd, False)
+        Assert.Equal("|1|2|", r.Validator.InvalidInspections(2))
+        Assert.Contains(ProblemsOf(r, 1), Function(p) p.StartsWith("The field [Street] is limited to 64 characters."))
+        Dim log = File.ReadAllText(r.Validator.ValidationLogFileName)
+        Assert.Contains("Structural Validation", log)
+        Assert.Contains("MH2-MH3 on 02-May-2020", log)
     End Sub
 
     <Fact>

@@ -150,8 +150,7 @@ Public Class [DisplayData]
             ' Only DataRow instances can be added. Any other IDataRow fails the cast and Nothing
             ' is returned.
             objRow = CType(objData, DataRow)
-            ' The index is the list position at add time. Remove does not renumber, so later rows
-            ' can keep indexes beyond the current Count.
+            ' The index is the list position; Remove renumbers the rows after a removed one.
             objRow.SetIndex() = mcolRows.Add(objData)
             objRow.SetPage() = 1
             objRow.AvailableColumns = Me.AvailableColumns
@@ -219,7 +218,7 @@ Public Class [DisplayData]
         End Get
     End Property
 
-    Public Shadows ReadOnly Property Item(ByVal intIndex As Integer) As IDataRow
+    Default Public Shadows ReadOnly Property Item(ByVal intIndex As Integer) As IDataRow
         Get
             Try
                 Return CType(mcolRows.Item(intIndex), IDataRow)
@@ -232,7 +231,7 @@ Public Class [DisplayData]
         End Get
     End Property
 
-    Public Shadows ReadOnly Property Item(ByVal strRawData As String) As IDataRow
+    Default Public Shadows ReadOnly Property Item(ByVal strRawData As String) As IDataRow
         Get
             Dim currIDataRow As IDataRow = Nothing
             Dim booFound As Boolean = False
@@ -280,6 +279,7 @@ Public Class [DisplayData]
                 RemoveHandler objRow.DataRequest, AddressOf RowDataRequest
                 RemoveHandler objRow.ColumnChange, AddressOf ColumnChange
                 mcolRows.Remove(objRow)
+                Renumber()
             End If
         Catch ex1 As Threading.ThreadAbortException
             Threading.Thread.ResetAbort()
@@ -301,6 +301,7 @@ Public Class [DisplayData]
             RemoveHandler actRow.DataRequest, AddressOf RowDataRequest
             RemoveHandler actRow.ColumnChange, AddressOf ColumnChange
             mcolRows.Remove(objRow)
+            Renumber()
             actRow.Dispose()
             ' ByRef lets this clear the caller's own reference.
             objRow = Nothing
@@ -311,6 +312,15 @@ Public Class [DisplayData]
         Finally
             actRow = Nothing
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Sets each row's Index to its place in the list again after a row was removed.
+    ''' </summary>
+    Private Sub Renumber()
+        For intIndex As Integer = 0 To mcolRows.Count - 1
+            CType(mcolRows(intIndex), DataRow).SetIndex() = intIndex
+        Next
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)

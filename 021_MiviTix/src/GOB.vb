@@ -5,7 +5,6 @@ Imports System.IO.Ports
 Imports System.Threading
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
-Imports MiviTix.IGOB
 
 
 ''' <summary>
@@ -45,8 +44,8 @@ Public Class GOB
     <ComVisible(False)> Protected Friend WithEvents mobjLateral As LateralInfo = Nothing
     <ComVisible(False)> Protected Friend mbolDisposing As Boolean = False  ' Determines if destructor has been called
     <ComVisible(False)> Protected Friend mstrVersion As String = ""
-    <ComVisible(False)> Private mintColumn As Integer = 0 ' Column in overlay to start text
-    <ComVisible(False)> Private mintRow As Integer = 0 ' Row    in overlay to start text
+    <ComVisible(False)> Protected Friend mintColumn As Integer = 0 ' Column in overlay to start text
+    <ComVisible(False)> Protected Friend mintRow As Integer = 0 ' Row    in overlay to start text
 
     'Time out waiting for overlay response
     <ComVisible(False)> Private mintCommBuffer As Integer = 15
@@ -340,7 +339,7 @@ Public Class GOB
             mobjData(Index).ForeColor = Me.menuForeColor
             mobjData(Index).BackColor = Me.menuBackColor
 
-            mobjData(Index).DeviceType = Type
+            CType(mobjData(Index), DataRow).DeviceType = Type
 
             Select Case mobjData(Index).DataType
                 Case IDataRow.ValueType.Location
@@ -378,9 +377,9 @@ Public Class GOB
                 Case IDataRow.ValueType.Volume
                     Select Case Units
                         Case UnitTypes.Metric
-                            mobjData(Index).RawData = "[Volume: ];" & GroutPressure.ValueString & " liters  "
+                            mobjData(Index).RawData = "[Volume: ];" & VolumePerMinute.ValueString & " liters  "
                         Case Else
-                            mobjData(Index).RawData = "[Volume: ];" & GroutPressure.ValueString & " gal  "
+                            mobjData(Index).RawData = "[Volume: ];" & VolumePerMinute.ValueString & " gal  "
                     End Select
                 Case IDataRow.ValueType.RealTimeClock
                     ' Add the label for the RealTimeClock mobjdata
@@ -831,9 +830,10 @@ Public Class GOB
 
                         ' Names are normalised before opening. For example, "comm3" becomes "COM3"
                         ' and "4" becomes "COM4".
-                        strPort = strPort.ToUpper
+                        ' A device path as this machine lists it (e.g. "/dev/ttyS0") is kept.
+                        If Not strPort.StartsWith("/") Then strPort = strPort.ToUpper
                         strPort = strPort.Replace("COMM", "COM")
-                        If strPort.IndexOf("COM") < 0 Then
+                        If strPort.IndexOf("COM") < 0 And Not strPort.StartsWith("/") Then
                             ' no comm port given - Try adding it.
                             strPort = "COM" & strPort
                         End If

@@ -2,7 +2,6 @@ Imports System.Convert
 Imports System.Text
 Imports System.Threading
 Imports Microsoft.VisualBasic.DateAndTime
-Imports MiviTix.IGOB
 Imports System.IO.Ports
 Imports System.Windows.Forms
 
@@ -41,6 +40,21 @@ Public Class Pii
     Private menuMode As OverlayMode = OverlayMode.Font
     Private objPrintThread As Thread = Nothing
     Private objQueryThread As Thread = Nothing
+    ''' <summary>
+    ''' The version as read from the unit, and the capability mask taken from its last two digits.
+    ''' </summary>
+    Private CompareVersion As String = ""
+    Private mintVersion As Integer = 0
+    ''' <summary>
+    ''' Capability flags of the version reply's seventh char: "@" (64) has none, "A" (65) Volume,
+    ''' "O" (79) all four.
+    ''' </summary>
+    Private Enum Capability As Integer
+        Volume = 1
+        Inclination = 2
+        Pressure = 4
+        Lateral = 8
+    End Enum
     ''' <summary>
     ''' The values are powers of two so that they can be combined as flags.
     ''' </summary>

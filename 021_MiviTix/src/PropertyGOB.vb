@@ -33,6 +33,8 @@ Public Class OverlayCompensation
     ''' </summary>
     Friend Sub New(ByVal Enabled As Boolean, ByVal Value As Single)
         MyBase.New
+        mbolEnabled = Enabled
+        msngValue = Value
     End Sub
 #End Region
 

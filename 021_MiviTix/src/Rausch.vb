@@ -277,7 +277,7 @@ Public Class Rausch
                     ' when the value is absent. Val of non-numeric text gives 0, which removes
                     ' the read delay.
                     mintBufferTime = CInt(Val(GenFuncs.GetRegValue("BufferTime", "100")))
-                    mobjPort.BaseStream.Flush()
+                    If mobjPort.IsOpen Then mobjPort.BaseStream.Flush() ' The port was just closed: a closed port has no stream to flush.
                     mobjPort.BaudRate = 9600
                     mobjPort.DataBits = 8
                     mobjPort.DiscardNull = False
@@ -904,7 +904,7 @@ Public Class Rausch
                 HoldRefresh = False
 
                 ' Determine where start of text is by Vertical property
-                intLine = strPaddedValue.Split(System.Environment.NewLine).GetUpperBound(0)
+                intLine = strPaddedValue.Split(vbCrLf).GetUpperBound(0)
                 Select Case (mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle
                     Case True
                         intLine = ((mobjFonts.ActiveFont.Rows) / 2) - intLine
@@ -932,7 +932,7 @@ Public Class Rausch
                 If intCol < 0 Then intCol = 0
 
                 intPrintRow = 0
-                For Each strWord In strPaddedValue.Split(System.Environment.NewLine)
+                For Each strWord In strPaddedValue.Split(vbCrLf)
                     If intCol > 0 Then
                         Select Case (mobjTitle.Position And ITitle.TextPosition.Center) = ITitle.TextPosition.Center
                             Case True
@@ -972,14 +972,14 @@ Public Class Rausch
 
                     intPrintRow = intPrintRow + 1
 
-                    Do Until strPaddedValue.IndexOf(System.Environment.NewLine) < 0
+                    Do Until strPaddedValue.IndexOf(vbCrLf) < 0
                         intPrintRow = intPrintRow + 1
-                        strTemp = strPaddedValue.Substring(0, strPaddedValue.IndexOf(System.Environment.NewLine))
-                        strPaddedValue = strPaddedValue.Substring(strPaddedValue.IndexOf(System.Environment.NewLine) + Environment.NewLine.Length)
+                        strTemp = strPaddedValue.Substring(0, strPaddedValue.IndexOf(vbCrLf))
+                        strPaddedValue = strPaddedValue.Substring(strPaddedValue.IndexOf(vbCrLf) + vbCrLf.Length)
                         SendData(RC_WRITE_TXT, intPrintRow, Column + 3, strTemp)
                     Loop
 
-                    If strPaddedValue.Length > 0 AndAlso strPaddedValue.Trim() <> Environment.NewLine Then
+                    If strPaddedValue.Length > 0 AndAlso strPaddedValue.Trim() <> vbCrLf Then
                         intPrintRow = intPrintRow + 1
 
                         SendData(RC_WRITE_TXT, intPrintRow, Column + 3, strPaddedValue)
@@ -1067,6 +1067,10 @@ Public Class Rausch
         End Try
 
 
+    End Sub
+
+    Private Sub PortPinChanged(ByVal sender As Object, ByVal e As SerialPinChangedEventArgs) Handles mobjPort.PinChanged
+        If e.EventType = SerialPinChange.CDChanged AndAlso mobjPort.IsOpen AndAlso Not mobjPort.CDHolding AndAlso Not mbolDisposing Then RaiseEvent CarrierLost()
     End Sub
 
     Private Sub LateralChanged() Handles mobjLateral.LateralChanged

@@ -2,7 +2,6 @@ Option Explicit On
 Option Infer Off
 
 Imports System.IO.Ports
-Imports MiviTix.ILocationChanged
 Imports Microsoft.VisualBasic.Strings
 Imports System.Threading
 Imports Microsoft.VisualBasic

@@ -317,7 +317,7 @@ Imports MiviTix.IGOB.OverlayFonts
                             mobjCompensation.Value = 3.28084! 'Convert to feet from meters
 
                             mobjInclination.MinValue = -180
-                            mobjInclination.MinValue = 180
+                            mobjInclination.MaxValue = 180
 
                             Dim bolEnable As Boolean = False
                             Boolean.TryParse(GenFuncs.GetRegValue("iPekInclinationEnable", "False"), bolEnable)

@@ -340,7 +340,7 @@ CREATE TABLE Details (
   PanoramoFrame INT);
 
 CREATE TABLE Attachments (
-  AttachmentID INTEGER PRIMARY KEY,
+  AttachmentID INTEGER PRIMARY KEY AUTOINCREMENT,
   RunID INT,
   MHID INT,
   ConnectionID INT,

@@ -445,6 +445,7 @@ Namespace ADODB
         Friend ReadOnly AllowNull As Boolean
         Friend ReadOnly IsKey As Boolean
         Friend ReadOnly IsAutoIncrement As Boolean
+        Friend ReadOnly IsRowId As Boolean
         Private ReadOnly _props As New PropertiesClass()
 
         Friend Sub New(rs As RecordsetClass, column As DataColumn, schema As DataRow)
@@ -459,6 +460,10 @@ Namespace ADODB
             AllowNull = Not (TypeOf schema("AllowDBNull") Is Boolean) OrElse CBool(schema("AllowDBNull"))
             IsKey = TypeOf schema("IsKey") Is Boolean AndAlso CBool(schema("IsKey"))
             IsAutoIncrement = TypeOf schema("IsAutoIncrement") Is Boolean AndAlso CBool(schema("IsAutoIncrement"))
+            ' An INTEGER PRIMARY KEY alone is the row id: AddNew numbers it as a Jet COUNTER, and it stays writable.
+            If IsKey AndAlso String.Equals(Convert.ToString(schema("DataTypeName")), "INTEGER", StringComparison.OrdinalIgnoreCase) Then
+                IsRowId = schema.Table.Select("IsKey = True AND BaseTableName = '" & BaseTable.Replace("'", "''") & "'").Length = 1
+            End If
             _props.SetValue("BASETABLENAME", BaseTable)
             _props.SetValue("BASECOLUMNNAME", BaseColumn)
             _props.SetValue("ISAUTOINCREMENT", IsAutoIncrement)
@@ -478,6 +483,7 @@ Namespace ADODB
             End Get
             Set(v As Object)
                 If IsAutoIncrement Then Throw New COMException("Field cannot be updated.", &H80040E21)
+                If TypeOf v Is FieldClass Then v = DirectCast(v, FieldClass).Value ' a Field stands for its default property, Value
                 _rs.SetValue(Column, v)
             End Set
         End Property
@@ -700,6 +706,9 @@ Namespace ADODB
                     Dim t As Type = r.GetFieldType(i)
                     Dim col As DataColumn = table.Columns.Add(If(hidden, "__key" & i, colName), If(t Is Nothing, GetType(Object), t))
                     col.Caption = If(table.Columns.Count > 1 AndAlso FieldList.Exists(Function(f) String.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase)), colName, name)
+                    ' Jet names both columns of a repeated name by their tables (Details.ConditionCode).
+                    Dim first As FieldClass = FieldList.Find(Function(f) String.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase))
+                    If first IsNot Nothing AndAlso first.BaseTable <> "" Then first.Column.Caption = first.BaseTable & "." & name
                     If Not hidden Then
                         FieldList.Add(New FieldClass(Me, col, srow))
                         If Convert.ToString(srow("BaseTableName")) <> "" Then bases.Add(Convert.ToString(srow("BaseTableName")))
@@ -780,8 +789,9 @@ Namespace ADODB
             _pos = _rows.Count - 1 : _deletedHere = False
             _edit = EditModeEnum.adEditAdd
             ' Jet gives an AutoNumber its value at AddNew, before Update.
-            For Each f As FieldClass In Me.FieldList.Where(Function(x) x.IsAutoIncrement AndAlso String.Equals(x.BaseTable, _baseTable, StringComparison.OrdinalIgnoreCase))
-                Using cmd As New SQLiteCommand("SELECT MAX(IFNULL((SELECT seq FROM sqlite_sequence WHERE name = ?), 0), IFNULL((SELECT MAX([" & f.BaseColumn & "]) FROM [" & _baseTable & "]), 0))", _conn.Db, _conn.Transaction)
+            For Each f As FieldClass In Me.FieldList.Where(Function(x) (x.IsAutoIncrement OrElse x.IsRowId) AndAlso String.Equals(x.BaseTable, _baseTable, StringComparison.OrdinalIgnoreCase))
+                Dim seq As String = If(Convert.ToInt32(JetSql.Scalar(_conn.Db, _conn.Transaction, "SELECT COUNT(*) FROM sqlite_master WHERE name = 'sqlite_sequence'")) > 0, "(SELECT seq FROM sqlite_sequence WHERE name = ?)", "(SELECT 0 WHERE ? IS NOT NULL)")
+                Using cmd As New SQLiteCommand("SELECT MAX(IFNULL(" & seq & ", 0), IFNULL((SELECT MAX([" & f.BaseColumn & "]) FROM [" & _baseTable & "]), 0))", _conn.Db, _conn.Transaction)
                     cmd.Parameters.Add(New SQLiteParameter() With {.Value = _baseTable})
                     Dim nextId As Long = Convert.ToInt64(cmd.ExecuteScalar())
                     For Each r As DataRow In _rows

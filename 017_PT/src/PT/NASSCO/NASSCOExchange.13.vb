@@ -68,9 +68,10 @@ Partial Public Class NASSCOExchange
             boolInspectionAborted = False
 
             With mrsPTMHInspections
-                lngManHoleID = NASSCODuplicateMHFind(.Fields("Manhole_Number").Value.ToString, _
+                ' A manhole in the skip list (invalid in a partial export) counts as skipped.
+                lngManHoleID = If(mlstInspectionSkipMH.Contains(CInt(.Fields("MHID").Value)), 0, NASSCODuplicateMHFind(.Fields("Manhole_Number").Value.ToString, _
                                                      .Fields("Date").Value.ToString, _
-                                                     .Fields("Time").Value.ToString)
+                                                     .Fields("Time").Value.ToString))
                 boolSkipInspection = False
 
                 ' The lookup result 0 skips the inspection, -1 adds a new MACP row, and any other

@@ -93,6 +93,8 @@ Partial Public Class NASSCOExchange
 
         'Loop through all part of this segment that have data
         Do Until rsLateralLorriLiaData.EOF = True
+            'check if this record is included in the skip list
+            If mlstInspectionSkipLat.Contains(CInt(rsLateralLorriLiaData.Fields(strConnName).Value)) Then GoTo NextLateral
 
             'Get Station and Lateral Name from rsPartDetails
             sngStation = 0
@@ -324,6 +326,7 @@ Partial Public Class NASSCOExchange
                 End Try
             End If
 
+NextLateral:
             rsLateralLorriLiaData.MoveNext()
         Loop
 

@@ -105,10 +105,12 @@ Partial Public Class NASSCOExchange
                 End If
                 ' Targets of 4.4 or lower get codes put through DowngradeValuev44. Newer targets
                 ' get the code unchanged.
+                ' The lateral code column is LACP_Code where the file has one, as the import reads it.
+                Dim strCodeField As String = If(isLateral AndAlso FieldExists(rsICONDITIONS, "LACP_Code"), "LACP_Code", "PACP_Code")
                 If ExportVersionTarget <= 4.4 Then
-                    rsICONDITIONS.Fields("PACP_Code").Value = DowngradeValuev44("PACP_Code", lstrReference, ExportVersionTarget)
+                    rsICONDITIONS.Fields(strCodeField).Value = DowngradeValuev44("PACP_Code", lstrReference, ExportVersionTarget)
                 Else
-                    rsICONDITIONS.Fields("PACP_Code").Value = lstrReference
+                    rsICONDITIONS.Fields(strCodeField).Value = lstrReference
                 End If
 
                 lstrValue = "Continuous"

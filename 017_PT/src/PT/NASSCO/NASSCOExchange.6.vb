@@ -491,6 +491,8 @@ ErrorHandler:
         strDirection = ""
         mstrImportLogFilePath = My.Computer.FileSystem.SpecialDirectories.Temp & "\PACP+LACP Import.log"
         mbMACPFile = False
+        ' The import runs on the caller's thread; the worker carries CancelImport's request.
+        mBGWImport = New BackgroundWorker With {.WorkerSupportsCancellation = True, .WorkerReportsProgress = True}
 
         ' The log is only reset when no writer is open. A writer still open from an earlier call
         ' keeps appending to its own file.
@@ -558,6 +560,7 @@ ErrorHandler:
 
                 Do Until mrsPACPInspections.EOF
 
+                    If mBGWImport.CancellationPending Then mbolAbort = True
                     If mbolAbort Then Exit Do
 
                     lngCount += 1

@@ -422,6 +422,8 @@ VBErrorHandler:
 
 100:    mstrImportLogFilePath = My.Computer.FileSystem.SpecialDirectories.Temp & "\MACP Import.log"
         mbMACPFile = True
+        ' The import runs on the caller's thread; the worker carries CancelImport's request.
+        mBGWImport = New System.ComponentModel.BackgroundWorker With {.WorkerSupportsCancellation = True, .WorkerReportsProgress = True}
 
 105:    If Me.mImportLog Is Nothing Then
 110:        mImportLog = New StreamWriter(mstrImportLogFilePath)
@@ -455,6 +457,7 @@ VBErrorHandler:
 130:        While Not (mrsMACPInspections.EOF)
 
 
+            If mBGWImport.CancellationPending Then mbolAbort = True
 135:            If mbolAbort Then
                     ' Leaving the loop still closes the connections and the log.
                     Exit While

@@ -106,6 +106,7 @@ Partial Public Class NASSCOUtility
         Else
             pnlStatus.Text = "Canceled."
         End If
+        mCycleFinished = True
 
     End Sub
 
@@ -537,8 +538,8 @@ Partial Public Class NASSCOUtility
         Catch ex As Exception
         End Try
         ' This is set even if an exception was swallowed above, so anything waiting on it is never
-        ' left hanging.
-        mCycleFinished = True
+        ' left hanging. An export that was started sets it when it ends (InspectionsExchanged).
+        If Not vbOK Then mCycleFinished = True
 
     End Sub
 
@@ -584,6 +585,10 @@ Partial Public Class NASSCOUtility
         Dim mBoth As Boolean
 
         pnlStatus.Text = "Grading…"
+        ' The bar counts the LorriLia runs, one InspectionGraded each.
+        pgbGrade.Value = 0
+        pgbGrade.Maximum = Math.Max(1, If(optGrade_PT.Checked Or optGrade_Both.Checked, TableRowCount(txtFile_PTGrade.Text, "Runs"), 0))
+        pgbGrade.Visible = True
 
         mBoth = False
         mb24 = True
@@ -625,6 +630,18 @@ Partial Public Class NASSCOUtility
             mNX = Nothing
         End If
     End Sub
+
+    ''' <summary>The number of rows of a table in a data file; 0 when it can't be read.</summary>
+    Private Function TableRowCount(ByVal dataFile As String, ByVal table As String) As Integer
+        Try
+            Using con As New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & dataFile)
+                con.Open()
+                Return CInt(New OleDb.OleDbCommand("SELECT COUNT(*) FROM " & table, con).ExecuteScalar())
+            End Using
+        Catch ex As Exception
+            Return 0
+        End Try
+    End Function
 
     ''' <summary>
     ''' CheckedChanged fires on uncheck as well as check, and each handler saves its version in both

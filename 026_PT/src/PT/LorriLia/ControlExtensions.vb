@@ -40,7 +40,7 @@ Friend Module ControlExtensions
  End Function
  
  <System.Diagnostics.DebuggerStepThrough()> _
- Friend Function IsStringType(Column As DataColumn) As Boolean
+ <Extension()> Friend Function IsStringType(Column As DataColumn) As Boolean
   ' Compares only the short type name, ignoring case, so any type named String matches whatever
   ' its namespace.
   If Column.DataType.Name.ToLower() = "string" Then
@@ -74,12 +74,12 @@ Friend Module ControlExtensions
  End Function
 
  <System.Diagnostics.DebuggerStepThrough()> _
- Friend Function IsDateTimeType(Column As DataColumn) As Boolean
+ <Extension()> Friend Function IsDateTimeType(Column As DataColumn) As Boolean
   Return DateTimeDataType(Column.DataType)
  End Function
 
  <System.Diagnostics.DebuggerStepThrough()>
- Friend Function IsNumericType(Column As DataColumn) As Boolean
+ <Extension()> Friend Function IsNumericType(Column As DataColumn) As Boolean
   Return NumericDataType(Column.DataType)
  End Function
  <System.Diagnostics.DebuggerStepThrough()> _
@@ -130,11 +130,11 @@ Friend Module ControlExtensions
      Return True
     Case value.Equals(GetType(Integer))
      Return True
-    Case value.Equals(GetType([UInteger]))
+    Case value.Equals(GetType(UInteger))
      Return True
     Case value.Equals(GetType(Long))
      Return True
-    Case value.Equals(GetType([ULong]))
+    Case value.Equals(GetType(ULong))
      Return True
     Case value.Equals(GetType([Single]))
      Return True
@@ -165,11 +165,11 @@ Friend Module ControlExtensions
      Return UShort.MaxValue
     Case value.Equals(GetType(Integer))
      Return Integer.MaxValue
-    Case value.Equals(GetType([UInteger]))
+    Case value.Equals(GetType(UInteger))
      Return UInteger.MaxValue
     Case value.Equals(GetType(Long))
      Return Long.MaxValue
-    Case value.Equals(GetType([ULong]))
+    Case value.Equals(GetType(ULong))
      Return ULong.MaxValue
     Case value.Equals(GetType(Single))
      Return Single.MaxValue
@@ -199,11 +199,11 @@ Friend Module ControlExtensions
      Return UShort.MinValue
     Case value.Equals(GetType(Integer))
      Return Integer.MinValue
-    Case value.Equals(GetType([UInteger]))
+    Case value.Equals(GetType(UInteger))
      Return UInteger.MinValue
     Case value.Equals(GetType(Long))
      Return Long.MinValue
-    Case value.Equals(GetType([ULong]))
+    Case value.Equals(GetType(ULong))
      Return ULong.MinValue
     Case value.Equals(GetType([Single]))
      Return Single.MinValue

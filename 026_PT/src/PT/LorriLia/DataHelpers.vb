@@ -1,5 +1,5 @@
 Imports System.Data.Common
-Imports System.Data.OleDb
+Imports OleDb
 
 Namespace PT.LorriLia
 Module DataHelpers
@@ -51,8 +51,8 @@ Module DataHelpers
             sSQL = "SELECT [Code], Value1UnitsImperial, Value1UnitsMetric, Value2UnitsImperial, Value2UnitsMetric, PercentageType FROM Valid_Codes"
             ' If CreateConnection returns Nothing, CreateAdapter also returns Nothing and Fill
             ' throws. That failure ends in the catch below, which returns Nothing.
-            Using connMain As DbConnection = PT.LorriLia.CreateConnection(logicFilePath, False)
-                Using adptMain As DbDataAdapter = PT.LorriLia.CreateAdapter(sSQL, connMain)
+            Using connMain As DbConnection = DataHelpers.CreateConnection(logicFilePath, False)
+                Using adptMain As DbDataAdapter = DataHelpers.CreateAdapter(sSQL, connMain)
                     Using tblMain As DataTable = New DataTable
                         adptMain.Fill(tblMain)
                         If tblMain IsNot Nothing Then

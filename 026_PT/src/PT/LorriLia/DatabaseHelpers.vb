@@ -323,7 +323,7 @@ Public Module DatabaseHelpers
     Try
       If conn Is Nothing OrElse conn.State <> ConnectionState.Open Then Return Nothing
       Dim dt As New DataTable
-      dt = conn.GetSchema(System.Data.OleDb.OleDbMetaDataCollectionNames.Indexes)
+      dt = conn.GetSchema(OleDb.OleDbMetaDataCollectionNames.Indexes)
       Return dt
     Catch ex As Exception
       Return Nothing
@@ -821,12 +821,9 @@ Public Module DatabaseHelpers
 
             'Create the Access Engine
             Dim AccessObjectClassId As New Guid("00000100-0000-0010-8000-00AA006D2EA4")
-            ' Creates the COM object registered under this class id and casts it to DAO.DBEngine.
-            ' If creation or the cast fails, the outer Catch swallows the exception and no
-            ' relation is changed.
-            DaoObject = CType(Activator.CreateInstance(System.Type.GetTypeFromCLSID( _
-                                                                 AccessObjectClassId)),  _
-                              DAO.DBEngine)
+            ' If the engine can't be made, the outer Catch swallows the exception and no relation is
+            ' changed.
+            DaoObject = New DAO.DBEngine
 
             'Open the db
             Dim Pwd As String = ""
@@ -2435,8 +2432,7 @@ Public Module DatabaseHelpers
         ' from the OLE DB schema alone and every one is enforced.
         Dim AccessObjectClassId As New Guid("00000100-0000-0010-8000-00AA006D2EA4")
         AccessEngine =
-          CType(Activator.CreateInstance(System.Type.GetTypeFromCLSID( _
-                                         AccessObjectClassId)), DAO.DBEngine)
+          New DAO.DBEngine
       Catch ex As Exception
       End Try
 
@@ -2542,7 +2538,7 @@ Public Module DatabaseHelpers
         ' The sixth restriction is FK_TABLE_NAME, so only keys where this table holds the foreign
         ' key are returned.
         dt = cnn.GetOleDbSchemaTable( _
-          System.Data.OleDb.OleDbSchemaGuid.Foreign_Keys, _
+          OleDb.OleDbSchemaGuid.Foreign_Keys, _
           New Object() {Nothing, Nothing, Nothing, Nothing, Nothing, TableName})
 
         'Create a list of relations that need to have rules established.
@@ -2999,9 +2995,7 @@ Public Module DatabaseHelpers
       Try
         Dim AccessObjectClassId As New Guid("00000100-0000-0010-8000-00AA006D2EA4")
         AccessEngine =
-          CType(Activator.CreateInstance(System.Type.GetTypeFromCLSID( _
-                                         AccessObjectClassId)),  _
-                DAO.DBEngine)
+          New DAO.DBEngine
       Catch ex As Exception
       End Try
 
@@ -3050,7 +3044,7 @@ Public Module DatabaseHelpers
       '  PK_NAME  Name    FK_DEFERRABILITY INITIALLY IMMEDIATE
       ValidRunTypes = New DataTable
       ValidRunTypes = cnn.GetOleDbSchemaTable( _
-        System.Data.OleDb.OleDbSchemaGuid.Foreign_Keys, _
+        OleDb.OleDbSchemaGuid.Foreign_Keys, _
         New Object() {Nothing, Nothing, Nothing, Nothing, Nothing, TableName})
 
       ' FVTyped_Value carries each generated key's Typed_Value. True makes that relation

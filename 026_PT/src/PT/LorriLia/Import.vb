@@ -1,7 +1,7 @@
 Option Explicit On
 Imports MiviTix
 Imports Microsoft.VisualBasic.Compatibility
-Imports System.Data.OleDb
+Imports OleDb
 
 Namespace PT.LorriLia
 Partial Friend Class Import
@@ -681,7 +681,7 @@ Partial Friend Class Import
         Try
             Dim dtInspection As System.Data.DataTable = New DataTable("SRCESCTV")
 
-            Using daInspection As System.Data.OleDb.OleDbDataAdapter = DataHelpers.CreateAdapter("SELECT * FROM SRCESCTV", conNeztek)
+            Using daInspection As OleDb.OleDbDataAdapter = DataHelpers.CreateAdapter("SELECT * FROM SRCESCTV", conNeztek)
                 daInspection.Fill(dtInspection)
             End Using
 

@@ -129,6 +129,9 @@ Public Class PTDataBoundListview
     Private Const HDN_FIRST As Int32 = (0 - 300)
     Private Const HDN_BEGINTRACKA As Int32 = (HDN_FIRST - 6)
     Private Const HDN_BEGINTRACKW As Int32 = (HDN_FIRST - 26)
+    Private Const WM_HSCROLL As Int32 = &H114
+    Private Const WM_VSCROLL As Int32 = &H115
+    Private Const LVM_GETHEADER As Int32 = &H101F
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Dim myMessage As Boolean = True

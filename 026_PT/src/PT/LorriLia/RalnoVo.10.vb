@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Xml.Serialization
 Imports System.Drawing.Printing
 Imports PT.Media

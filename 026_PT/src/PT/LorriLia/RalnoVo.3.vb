@@ -12,10 +12,6 @@ Partial Public Class RalnoVo
 
 #Region "Form Level Variables "
 
-    ''' <summary>
-    ''' Gate checked first in FormClosing. While False the window cannot be closed.
-    ''' </summary>
-    Private Property OKToClose As Boolean
 
     'Panomorph Media Player for Aries
     'Playback Rate functions for Aries
@@ -100,7 +96,7 @@ Partial Public Class RalnoVo
                         End If
                         strDateField = VariableData.GetVariable(ctlHeaderInfo.DBPath, "DateField")
                         strTimeField = VariableData.GetVariable(ctlHeaderInfo.DBPath, "TimeField")
-                        For intIndex = 0 To ctlHeaderInfo.Runs.Fields.Count - 1
+                        For intIndex = 1 To ctlHeaderInfo.Runs.Fields.Count
                             strFieldName = ctlHeaderInfo.Runs.Fields(intIndex).FieldName
                             Select Case strFieldName.ToUpper
                                 Case "RUNID", "MPEGPATH"

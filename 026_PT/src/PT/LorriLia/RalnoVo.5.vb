@@ -47,7 +47,7 @@ Partial Public Class RalnoVo
                     End If
 
                 ElseIf picPanomorphVideo.Visible Then
-                    If mobjPlayback.PlaybackState = Media.IPTPlayback.State.Playing Then
+                    If mobjPlayback.PlaybackState = Media.IPTPlayback.State.Running Then
                         mobjPlayback.Pause()
                     Else
                         mobjPlayback.Play()

@@ -311,7 +311,7 @@ Partial Public Class RalnoVo
                         IO.File.Copy(PTDBPath, BakPath, True)
                         ' The upgrade starts only once the backup is confirmed on disk.
                         If IO.File.Exists(BakPath) = True Then
-                            Dim objDBUpgrade As New PT.LorriLia.PTPACPUpgrade
+                            Dim objDBUpgrade As New PT.NASSCO.PTPACPUpgrade
                             objDBUpgrade.LorriLiaPACPDB = PTDBPath
                             If objDBUpgrade.UpgradeDB() = False Then
                                 MsgBox("Upgrade process failed due to inconsistencies in the database.  Please note the location of the database and it backup:" & vbNewLine & vbNewLine & _

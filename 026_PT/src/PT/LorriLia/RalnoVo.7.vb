@@ -19,9 +19,9 @@ Partial Public Class RalnoVo
         Dim strDateFormat As String = ""
         Dim strTimeFormat As String = ""
 
-        Dim objConnection As System.Data.OleDb.OleDbConnection = Nothing
-        Dim objCommand As System.Data.OleDb.OleDbCommand = Nothing
-        Dim objAdapter As System.Data.OleDb.OleDbDataAdapter = Nothing
+        Dim objConnection As OleDb.OleDbConnection = Nothing
+        Dim objCommand As OleDb.OleDbCommand = Nothing
+        Dim objAdapter As OleDb.OleDbDataAdapter = Nothing
         Dim objData As DataTable = Nothing
         Try
 
@@ -54,7 +54,7 @@ Partial Public Class RalnoVo
             If strDateFormat.Length <= 0 Then strDateFormat = "m/d/yyyy"
             If strTimeFormat.Length <= 0 Then strTimeFormat = "h:mm AMPM"
 
-            objConnection = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=""" & DBPath & """;Jet OLEDB:Database Password=YOUR_DB_PASSWORD")
+            objConnection = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=""" & DBPath & """;Jet OLEDB:Database Password=YOUR_DB_PASSWORD")
             objConnection.Open()
             objCommand = objConnection.CreateCommand
             Select Case Type
@@ -65,7 +65,7 @@ Partial Public Class RalnoVo
                     objCommand.CommandText = "SELECT * FROM Manholes WHERE MHID = ?"
                     objCommand.Parameters.AddWithValue("@MHID", InspectionID)
             End Select
-            objAdapter = New System.Data.OleDb.OleDbDataAdapter(objCommand)
+            objAdapter = New OleDb.OleDbDataAdapter(objCommand)
             objData = New Data.DataTable
             objAdapter.Fill(objData)
 

@@ -1,8 +1,7 @@
 Option Explicit On
-Option Strict On
 Imports System.Windows.Forms
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 
 
 Namespace PT.LorriLia

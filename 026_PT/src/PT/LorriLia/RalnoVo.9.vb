@@ -1,5 +1,5 @@
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 Imports PT
 Imports PT.LorriLia.MacpCS
 Imports PT.LorriLia.Printing

@@ -87,7 +87,7 @@ Partial Public Class RalnoVo
     Public WithEvents lvwDetails As PT.LorriLia.PTControls.PTDetailGrid
     Friend WithEvents tpgUnfolded As System.Windows.Forms.PictureBox
     Friend WithEvents picUnfolded As System.Windows.Forms.PictureBox
-    Friend WithEvents toggPanomorph As PT.LorriLia.PTControls.PTToggleBar3
+    Friend WithEvents toggPanomorph As PT.LorriLia.PTToggleBar3
     Friend WithEvents picPanomorphZoom As System.Windows.Forms.PictureBox
     Friend WithEvents picPanomorphVideo As System.Windows.Forms.PictureBox
     Friend WithEvents picPanomorph As System.Windows.Forms.PictureBox

@@ -14,7 +14,7 @@ Imports PT.BELSALIOEDGE
 Imports PT.PTPanoramoModule
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.Marshal
-Imports System.Data.OleDb
+Imports OleDb
 Imports Microsoft.Win32
 
 Namespace PT.LorriLia

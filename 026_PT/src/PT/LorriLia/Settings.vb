@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
 Imports Microsoft.Win32
-Imports System.Data.OleDb
+Imports OleDb
 Namespace PT.LorriLia
 Partial Public Class Settings
 
@@ -41,7 +41,7 @@ Partial Public Class Settings
                 '*******************************************
                 'Get staging path
                 '*******************************************
-                StagingPath = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Peninsular Technologies\LorriLia Scan\Prefs", "StagingPath", ""), String)
+                StagingPath = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Northwind Systems\LorriLia Scan\Prefs", "StagingPath", ""), String)
                 If String.IsNullOrEmpty(StagingPath) = False Then
                     Me.txtStagingPath.Text = StagingPath
                 End If
@@ -51,7 +51,7 @@ Partial Public Class Settings
                 '******************************************
                 Dim key As RegistryKey = Registry.LocalMachine
                 Try
-                    key = key.OpenSubKey("SOFTWARE\Peninsular Technologies\LorriLia Scan\Prefs")
+                    key = key.OpenSubKey("SOFTWARE\Northwind Systems\LorriLia Scan\Prefs")
                 Catch ex As Exception
                     key = Nothing
                 End Try
@@ -312,7 +312,7 @@ Partial Public Class Settings
 
             ' CreateSubKey opens the key if it exists and creates it otherwise. If writing under
             ' HKEY_LOCAL_MACHINE is refused, the error message is shown and the item stays listed.
-            Key = Registry.LocalMachine.CreateSubKey("SOFTWARE\Peninsular Technologies\LorriLia Scan\Prefs\" & Path.GetFileNameWithoutExtension(SelectedItem.Text))
+            Key = Registry.LocalMachine.CreateSubKey("SOFTWARE\Northwind Systems\LorriLia Scan\Prefs\" & Path.GetFileNameWithoutExtension(SelectedItem.Text))
             Key.SetValue("TemplateLocation", "", RegistryValueKind.String)
             SelectedItem.Selected = False
             Me.lvwTemplates.Items.Remove(SelectedItem)
@@ -379,7 +379,7 @@ Partial Public Class Settings
                     End If
                 End If
 
-                Dim Key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Peninsular Technologies\LorriLia Scan\Prefs\" & Path.GetFileNameWithoutExtension(.FileName))
+                Dim Key As RegistryKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Northwind Systems\LorriLia Scan\Prefs\" & Path.GetFileNameWithoutExtension(.FileName))
                 Key.SetValue("TemplateLocation", .FileName, RegistryValueKind.String)
 
                 ' Read-only is cleared first so the DELETE statements in ClearTemplate can write
@@ -1211,7 +1211,7 @@ Partial Public Class Settings
                 Me.txtStagingPath.Text = .SelectedPath
                 ' Registry.SetValue creates the Prefs key if it is missing. Settings_Load reads
                 ' this same value the next time the form opens.
-                Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Peninsular Technologies\LorriLia Scan\Prefs", "StagingPath", Me.txtStagingPath.Text)
+                Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Northwind Systems\LorriLia Scan\Prefs", "StagingPath", Me.txtStagingPath.Text)
             End With
 
         Catch ex As Exception
@@ -1481,7 +1481,7 @@ Partial Public Class Settings
             ADOCommand = New OleDb.OleDbCommand(TableName, ADOConnection)
             ' With TableDirect, the command text is the bare table name rather than a SQL
             ' statement.
-            ADOCommand.CommandType = CommandType.TableDirect
+            ADOCommand.CommandType = System.Data.CommandType.TableDirect
 
             With ADOCommand
                 adapter = New OleDb.OleDbDataAdapter(ADOCommand)

@@ -1,4 +1,4 @@
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class License
 #Region "Windows Form Designer generated code "

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports System.IO
 
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 ''' <summary>
 ''' This is the registration dialog. It shows the licence text, and a code can only be entered once
 ''' the user agrees. It also lets the user switch the licensed product, which restarts the program.
@@ -417,7 +417,7 @@ Friend Class License
                         ' folder. Despite the .xml name, it holds a single digit that matches the
                         ' option index: "0" for optLicense0, "1" for optLicense1 and "2" for
                         ' optLicense2.
-                        Dim cfg As String = Path.Combine(Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "TORVOTEC"), "PrismaLaunchMode.xml")
+                        Dim cfg As String = Path.Combine(Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "PT"), "PrismaLaunchMode.xml")
                         Try
 
                             If optLicense0.Equals(sender) Then
@@ -428,7 +428,7 @@ Friend Class License
                                 My.Settings.LicensedProduct = My.MySettings.Products.DigiSewer
                             End If
                             My.Settings.Save()
-                            ' WriteAllText does not create missing folders, so the TORVOTEC folder
+                            ' WriteAllText does not create missing folders, so the PT folder
                             ' is created first. CreateDirectory does nothing if the folder already
                             ' exists.
                             System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(cfg))
@@ -621,9 +621,9 @@ Friend Class License
             Else
                 txtNewActivation3.BackColor = System.Drawing.SystemColors.Window
             End If
-
-            optLicense0.Enabled = True
-            optLicense1.Enabled = True
+            optLicense0.Enabled = EnableChangeProduct AndAlso File.Exists(System.Windows.Forms.Application.ExecutablePath & ".config")
+            optLicense1.Enabled = EnableChangeProduct AndAlso File.Exists(System.Windows.Forms.Application.ExecutablePath & ".config")
+            optLicense2.Enabled = EnableChangeProduct AndAlso File.Exists(System.Windows.Forms.Application.ExecutablePath & ".config")
 
             ' Clearing the boxes raises their TextChanged handlers, which recompute whether OK is
             ' enabled.

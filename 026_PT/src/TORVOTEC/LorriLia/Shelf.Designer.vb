@@ -1,4 +1,4 @@
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Shelf
 #Region "Windows Form Designer generated code "

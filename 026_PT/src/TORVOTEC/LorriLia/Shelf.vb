@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Namespace TORVOTEC.LorriLia
+Namespace PT.LorriLia
 Friend Class Shelf
 	Inherits System.Windows.Forms.Form
 	

@@ -1,0 +1,179 @@
+Imports PT.NASSCO
+
+''' <summary>NU-10: imports of NASSCO exchange files into a LorriLia file.</summary>
+Public Class ImportTests
+
+    ''' <summary>Exports the full test file into a new exchange file (PACP/LACP or MACP).</summary>
+    Private Shared Function ExchangeFile(dir As String, macp As Boolean) As String
+        Dim mdb = Path.Combine(dir, If(macp, "MH.mdb", "Pipes.mdb"))
+        Dim done As Boolean
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.LorriLiaDBPath = FullLorriLiaFile(dir)
+            If macp Then nx.MACPDBPath = mdb Else nx.PACPorLACP_DBPath = mdb
+            AddHandler nx.InspectionsExchanged, Sub(p, a) done = True
+            If macp Then nx.MACPExport() Else nx.PLACPExport()
+            Dim t = Now
+            While Not done AndAlso (Now - t).TotalSeconds < 60
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+        End Using
+        Return mdb
+    End Function
+
+    Private Shared Function NewLibrary(dir As String) As String
+        Dim ptl = Path.Combine(dir, "Library.ptl")
+        File.Copy(LorriLiaTemplate, ptl, True)
+        Return ptl
+    End Function
+
+    Private Shared Sub Import(ptl As String, mdb As String, macp As Boolean, dupe As NASSCOExchange.DuplicateBehaviorConstants)
+        Using nx As New NASSCOExchange
+            nx.LorriLiaDBPath = ptl
+            nx.DuplicateBehavior = dupe
+            If macp Then
+                nx.MACPDBPath = mdb
+                nx.MACPImport()
+            Else
+                nx.PACPorLACP_DBPath = mdb
+                nx.PLACPImport()
+            End If
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Pipes_with_laterals_and_conditions_are_imported()
+        Dim dir = NewFolder("nu10")
+        Dim mdb = ExchangeFile(dir, False)
+        Dim ptl = NewLibrary(dir)
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Assert.Equal("MH1-MH2;MH2-MH3", Scalar(ptl, "SELECT group_concat(Upstream_MH || '-' || Downstream_MH, ';') FROM Runs"))
+        Assert.Equal("AMH,MWL,CL,AMH", Scalar(ptl, "SELECT group_concat(ConditionCode) FROM (SELECT ConditionCode FROM Details d JOIN Runs r ON d.RunID = r.RunID WHERE r.Upstream_MH = 'MH1' ORDER BY DetailID)"))
+        Assert.Equal("L1", Scalar(ptl, "SELECT Lateral_Segment_Reference FROM Connections"))
+        Assert.Equal(2L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Details d JOIN Connections c ON d.ConnectionID = c.ConnectionID")))
+    End Sub
+
+    <Fact>
+    Public Sub Manholes_with_connections_are_imported()
+        Dim dir = NewFolder("nu10mh")
+        Dim mdb = ExchangeFile(dir, True)
+        Dim ptl = NewLibrary(dir)
+        Import(ptl, mdb, True, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Assert.Equal("MH9", Scalar(ptl, "SELECT Manhole_Number FROM Manholes"))
+        Assert.Equal("MWL", Scalar(ptl, "SELECT ConditionCode FROM Details WHERE MHID = (SELECT MHID FROM Manholes)"))
+        Assert.Equal("1|0|8.0;2|1|10.0", Scalar(ptl, "SELECT group_concat(Pipe_Number || '|' || Outgoing || '|' || Diam_1, ';') FROM (SELECT * FROM MHRuns ORDER BY Pipe_Number)"))
+    End Sub
+
+    ' A second import of the same file meets each inspection as a duplicate: skip leaves one
+    ' copy, overwrite replaces it (its conditions not doubled), duplicate adds another.
+    <Theory>
+    <InlineData(NASSCOExchange.DuplicateBehaviorConstants.dupeSkip, 2, 6)>
+    <InlineData(NASSCOExchange.DuplicateBehaviorConstants.dupeOverwrite, 2, 6)>
+    <InlineData(NASSCOExchange.DuplicateBehaviorConstants.dupeImport, 4, 12)>
+    Public Sub A_duplicate_inspection_is_handled_as_chosen(dupe As NASSCOExchange.DuplicateBehaviorConstants, runs As Integer, details As Integer)
+        Dim dir = NewFolder("nu10dupe" & CInt(dupe))
+        Dim mdb = ExchangeFile(dir, False)
+        Dim ptl = NewLibrary(dir)
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Exec(mdb, "UPDATE Inspections SET Street = 'Second' ")
+        Import(ptl, mdb, False, dupe)
+        Assert.Equal(CLng(runs), CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")))
+        Assert.Equal(CLng(details), CLng(Scalar(ptl, "SELECT COUNT(*) FROM Details WHERE RunID IS NOT NULL")))
+        Assert.Equal(dupe <> NASSCOExchange.DuplicateBehaviorConstants.dupeSkip, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs WHERE Street = 'Second'")) > 0)
+    End Sub
+
+    ' "Ask each time": each duplicate is asked about; Yes (import) and Yes (overwrite) replace it.
+    <Fact>
+    Public Sub Asking_about_each_duplicate_follows_the_answers()
+        Dim dir = NewFolder("nu10ask")
+        Dim mdb = ExchangeFile(dir, False)
+        Dim ptl = NewLibrary(dir)
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Exec(mdb, "UPDATE Inspections SET Street = 'Second' ")
+        Dim asked As Integer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible)
+                               If dlg Is Nothing Then Return
+                               asked += 1
+                               AllButtons(dlg).First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                           End Sub
+        t.Start()
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeAsk)
+        t.Dispose()
+        Assert.True(asked >= 4, "asked " & asked)
+        Assert.Equal(2L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs WHERE Street = 'Second'")))
+        Assert.Equal(2L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")))
+    End Sub
+
+    Private Shared Function AllButtons(c As Control) As IEnumerable(Of Button)
+        Return c.Controls.OfType(Of Button).Concat(c.Controls.Cast(Of Control).SelectMany(Function(x) AllButtons(x)))
+    End Function
+
+    ' Through the form (import switched on by admin code M_IM2): the media of an imported
+    ' inspection is copied or moved into the video archive.
+    <Theory>
+    <InlineData("optMedia_Copy", True)>
+    <InlineData("optMedia_Move", False)>
+    Public Sub The_form_imports_and_copies_or_moves_the_media(mediaOption As String, sourceKept As Boolean)
+        Dim dir = NewFolder("nu10ui" & mediaOption)
+        Dim mdb = ExchangeFile(dir, False)
+        Dim video = Path.Combine(dir, "run1.mpg")
+        File.WriteAllText(video, "video")
+        Exec(mdb, "DELETE FROM Conditions WHERE InspectionID = 2; DELETE FROM Inspections WHERE InspectionID = 2;" &
+                  "INSERT INTO Media_Inspections (InspectionID, Video_Location, Video_Name) VALUES (1, '" & dir & "', 'run1.mpg')")
+        Dim ptl = NewLibrary(dir)
+        Dim archive = Path.Combine(dir, "Archive")
+        Using f As New NASSCOUtility
+            f.Show()
+            Application.DoEvents()
+            UtilityJobTests.EnterAdminCodes(f, "M_IM2")
+            Ctl(Of RadioButton)(f, "optImport").Checked = True
+            Ctl(Of RadioButton)(f, "optPipeline").Checked = True
+            Ctl(Of RadioButton)(f, "optDuplicate").Checked = True
+            Ctl(Of RadioButton)(f, mediaOption).Checked = True
+            Ctl(Of TextBox)(f, "txtFolder_VideoArchive").Text = archive
+            Ctl(Of TextBox)(f, "txtFolder_SnapshotArchive").Text = archive
+            Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = ptl
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Ctl(Of Button)(f, "cmdImport").PerformClick()
+            Dim t = Now
+            While CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")) < 1 AndAlso (Now - t).TotalSeconds < 30
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            End While
+        End Using
+        Assert.Equal(1L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")))
+        Assert.True(File.Exists(Path.Combine(archive, "run1.mpg")))
+        Assert.Equal(sourceKept, File.Exists(video))
+    End Sub
+
+    ' NU-16: in scan mode one inspection of the exchange file is picked for validation and
+    ' import; the list holds the mainlines (read through OleDb), the choice gives its ID.
+    <Fact>
+    Public Sub Scan_mode_picks_one_inspection_of_the_exchange_file()
+        Dim dir = NewFolder("nu16")
+        Dim mdb = ExchangeFile(dir, False)
+        Using dlg As New ImportInspectionSelect
+            dlg.DBPath = mdb
+            dlg.InspectionType = NASSCOExchange.InspectionTypes.itMainline
+            GetType(ImportInspectionSelect).GetMethod("Init", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, Nothing)
+            Dim list = CType(dlg.Controls.Find("lvwInspections", True).Single(), C1.Win.C1List.C1List)
+            Assert.Equal(2, CType(list.DataSource, DataTable).Rows.Count)
+            Dim t As New Timer With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   t.Stop()
+                                   list.SelectedIndex = 1
+                                   CType(dlg.Controls.Find("cmdOK", True).Single(), Button).PerformClick()
+                               End Sub
+            t.Start()
+            Assert.Equal(DialogResult.OK, dlg.ShowDialog())
+            Assert.Equal(CLng(Scalar(mdb, "SELECT InspectionID FROM Inspections WHERE Upstream_MH = 'MH2'")), dlg.SelectedInspectionID)
+        End Using
+    End Sub
+
+    Private Shared Function Ctl(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+End Class
