@@ -337,7 +337,7 @@ CREATE TABLE Details (
   Step BIT DEFAULT 0,
   Comment TEXT(255),
   VideoFrameNumber INT,
-  PanoramoFrame INT);
+  PanoramoFrame TEXT(255));
 
 CREATE TABLE Attachments (
   AttachmentID INTEGER PRIMARY KEY AUTOINCREMENT,
@@ -351,7 +351,7 @@ CREATE TABLE Attachments (
   Location TEXT(50),
   Description TEXT(255),
   VideoFrameNumber INT,
-  PanoramoFrame INT);
+  PanoramoFrame TEXT(255));
 
 -- Report layout (027 HeaderDraw: rows of a report, fields of a row, data from Manholes,
 -- Connections or Runs; 024 reads the entry/exit point fields of Reports).

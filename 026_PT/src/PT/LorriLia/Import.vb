@@ -94,7 +94,7 @@ Partial Friend Class Import
                 Case menuImportSourceType = ImportSourceType.isPTH   'LorriLia Header
                     Call PTHHeaderLoad()
                 Case menuImportSourceType = ImportSourceType.isDelimitedText   'Delimited Text File
-                    Call TXTHeaderLoad(vbCrLf, ",")
+                    Call TXTHeaderLoad(vbCrLf, If(mnuOptionsTextDelims(mcTextImportDelimSemicolon).Checked, ";", If(mnuOptionsTextDelims(mcTextImportDelimTab).Checked, vbTab, If(mnuOptionsTextDelims(mcTextImportDelimPipe).Checked, "|", ","))))
                 Case menuImportSourceType = ImportSourceType.isLorriLiaDB
                     Call LorriLiaDBHeaderLoad(mstrImportFile)
             End Select
@@ -645,6 +645,8 @@ Partial Friend Class Import
             If isSystem = ImportSourceType.isMasterSeries Then strSQL = "SELECT * FROM SWNET"
 
             Using conData As OleDbConnection = DataHelpers.CreateConnection(MDBFile, True, "")
+                ' A generic database shows its first table.
+                If isSystem = ImportSourceType.isGenericMDB Then strSQL = "SELECT * FROM [" & CStr(conData.GetOleDbSchemaTable(OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"}).Rows(0)("TABLE_NAME")) & "]"
                 Using daData As OleDbDataAdapter = DataHelpers.CreateAdapter(strSQL, conData)
                     Dim dtData As New DataTable("data")
                     daData.Fill(dtData)
@@ -688,7 +690,7 @@ Partial Friend Class Import
             For intRow As Integer = 0 To dgvAssets.RowCount - 1
                 intInspection = CInt(dgvAssets.Rows(intRow).Cells("INSPKEY").Value)
                 If dtInspection.Select("INSPEKEY = " & intInspection).Count > 0 Then
-                    dgvAssets.Rows(intRow).Cells(0).Value = True
+                    dgvAssets.Rows(intRow).Cells("Status").Value = True
                 End If
             Next
 
@@ -868,8 +870,8 @@ Partial Friend Class Import
                     dtHeader.Rows.Add((drData))
                 Next
                 dgvAssets.DataSource = Nothing
-                dgvAssets.DataSource = dtHeader
                 dgvAssets.DataMember = dtHeader.TableName
+                dgvAssets.DataSource = dtHeader
             End If
             If objStream IsNot Nothing Then
                 objStream.Close()
@@ -916,14 +918,14 @@ Partial Friend Class Import
             Dim bolFirst As Boolean = True
             For Each strRowData As String In strData.Split(New String() {vbCrLf}, StringSplitOptions.None)
                 If bolFirst Then
-                    For Each strColumn In strRowData.Split(";"c)
+                    For Each strColumn In strRowData.Split(CChar(ColDelimiter))
                         dtHeader.Columns.Add(strColumn, GetType(String))
                     Next
                     bolFirst = False
                 Else
                     Dim drData As DataRow = dtHeader.NewRow
                     Dim intCol As Integer = 0
-                    For Each strColData As String In strRowData.Split(";"c)
+                    For Each strColData As String In strRowData.Split(CChar(ColDelimiter))
                         drData(intCol) = strColData
                         intCol += 1
                     Next
@@ -931,8 +933,8 @@ Partial Friend Class Import
                 End If
             Next
             dgvAssets.DataSource = Nothing
-            dgvAssets.DataSource = dtHeader
             dgvAssets.DataMember = dtHeader.TableName
+            dgvAssets.DataSource = dtHeader
 
         Catch ex As Exception
 

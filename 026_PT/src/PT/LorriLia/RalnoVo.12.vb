@@ -1,58 +1,392 @@
+Imports System.IO
+
 Namespace PT.LorriLia
 ''' <summary>
-''' The inspection jobs' members that the given files call and do not hold (open, new, save, tag,
-''' locate, scanner launch, row selection). Their bodies come with the inspection, import/snapshot
-''' and video issues; until then each says so when it is reached.
+''' The inspection jobs: a new inspection from a template (a copy of it in a folder of its own under
+''' the staging path), from an IPF film, an inspection opened from a file; saving (with the header
+''' that F2 fills the next one from); tagging an observation at the video's location, the incident
+''' list and the inlet/outlet list.
 ''' </summary>
 Partial Public Class RalnoVo
 
+    Private Const JetConnection As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
+
     Private Sub FileOpen()
-        Throw New NotImplementedException("FileOpen: inspection jobs")
+        Using dlg As New OpenFileDialog With {.Filter = "LorriLia Inspection (*.ptd)|*.ptd|All Files (*.*)|*.*", .Title = "Open Inspection", .CheckFileExists = True}
+            If File.Exists(slblStagingPath.Text) Then dlg.InitialDirectory = Path.GetDirectoryName(slblStagingPath.Text)
+            If dlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+            OpenInspection(dlg.FileName, "", InspectionType.None, False, 0)
+        End Using
     End Sub
 
+    ''' <summary>Saves the header (and a changed inlet/outlet) and keeps a copy of the header for F2.</summary>
     Private Function SaveData() As Boolean
-        Throw New NotImplementedException("SaveData: inspection jobs")
+        If mbolSaving OrElse ctlHeaderInfo.ConnData Is Nothing Then Return False
+        mbolSaving = True
+        OKToClose = False
+        Try
+            Dim intID As Integer = ctlHeaderInfo.Runs.RunID
+            If mbolMACP Then
+                If MacpHeader.Save(intID) = False Then Return False
+            ElseIf ctlHeaderInfo.SaveData(intID, False, -1) = False Then
+                Return False
+            End If
+            If mbolInletOutletNeedSave AndAlso SaveInletOutlet() = False Then Return False
+            WriteLastHeader(intID)
+            mbolMainNeedSave = False
+            mbolInletOutletNeedSave = False
+            Return True
+        Catch ex As Exception
+            MessageBox.Show("Error saving the inspection." & vbCrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        Finally
+            mbolSaving = False
+            OKToClose = True
+        End Try
     End Function
 
-    Private Sub TagObservation()
-        Throw New NotImplementedException("TagObservation: inspection jobs")
+    ''' <summary>Writes the saved header row to CommonApplicationData\PT\(file name).xml, where F2 reads it.</summary>
+    Private Sub WriteLastHeader(ByVal ID As Integer)
+        Dim strFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PT")
+        Directory.CreateDirectory(strFolder)
+        Using conn As New OleDb.OleDbConnection(JetConnection & ctlHeaderInfo.DBPath)
+            Using da As New OleDb.OleDbDataAdapter(If(ctlHeaderInfo.InspectionType = PTHeaderOCX.enuInspectionType.Manhole, "SELECT * FROM Manholes WHERE MHID = ?", "SELECT * FROM Runs WHERE RunID = ?"), conn)
+                da.SelectCommand.Parameters.AddWithValue("@ID", ID)
+                Using dt As New DataTable("Header")
+                    da.Fill(dt)
+                    If dt.Rows.Count > 0 Then dt.WriteXml(Path.Combine(strFolder, Path.GetFileNameWithoutExtension(ctlHeaderInfo.DBPath) & ".xml"), XmlWriteMode.WriteSchema)
+                End Using
+            End Using
+        End Using
     End Sub
 
-    Private Sub LaunchScanner()
-        Throw New NotImplementedException("LaunchScanner: inspection jobs")
+    ''' <summary>The video's location and view (navigation string) for the licensed product.</summary>
+    Private Function CurrentLocation(ByRef Frame As String) As Single
+        Frame = ""
+        If My.Settings.LicensedProduct = My.MySettings.Products.MIRAVEL AndAlso mobjPanorama IsNot Nothing Then
+            Frame = CStr(mobjPanorama.CurrentNavigationString)
+            Return CSng(mobjPanorama.Location)
+        ElseIf My.Settings.LicensedProduct = My.MySettings.Products.Aries AndAlso mobjPanomorph IsNot Nothing Then
+            Frame = CStr(mobjPanomorph.NavigationString)
+            Return mobjPanomorph.Location
+        ElseIf My.Settings.LicensedProduct = My.MySettings.Products.DigiSewer AndAlso mobjDigiSewer IsNot Nothing Then
+            Return CSng(CDbl(mobjDigiSewer.GetParam(COMInterop.BelsaLio.Params.GAUGE)) / 0.3048)
+        End If
+        Return 0
+    End Function
+
+    ''' <summary>Starts a new observation in the incident page at the video's location and view.</summary>
+    Private Sub TagObservation()
+        Try
+            If ctlDetail.Connection Is Nothing OrElse ctlHeaderInfo.ConnData Is Nothing Then Exit Sub
+            Dim strFrame As String = ""
+            Dim sngLocation As Single = CurrentLocation(strFrame)
+            ctlDetail.Clear()
+            ctlDetail.iLocation = sngLocation
+            ctlDetail.iPanoramoFrame = strFrame
+            ctlDetail.Enabled = True
+            tabData.SelectOption(2)
+            ctlDetail.Focus()
+        Catch ex As Exception
+            MessageBox.Show("Error tagging an observation." & vbCrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
     End Sub
 
     Private Sub UpdateLocation()
+        If mbolIgnoreUpdateLocation OrElse mfrmUnfoldedView Is Nothing Then Exit Sub
+        Dim strFrame As String = ""
+        mfrmUnfoldedView.UpdateLocationLabel(CurrentLocation(strFrame).ToString("0.0") & If(mnuToolsEnglishUnits.Checked, " feet", " meters"))
     End Sub
 
     Private Sub UpdateIncidentListMeasureFrom()
+        SetIncidentList()
     End Sub
 
-    Private Sub StartNewInspection(ByVal DBPath As String, ByVal Type As InspectionType)
-        Throw New NotImplementedException("StartNewInspection: inspection jobs")
+    Private Sub StartNewInspection(ByVal DBPath As String, ByVal Type As InspectionType, Optional ByVal IPFPath As String = "")
+        Try
+            If File.Exists(DBPath) = False Then Exit Sub
+            If CheckSave(False) = DialogResult.Cancel Then Exit Sub
+            Dim strStaging As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Northwind Systems\LorriLia Scan\Prefs", "StagingPath", ""))
+            If String.IsNullOrEmpty(strStaging) Then strStaging = Path.Combine(Path.GetTempPath(), "LorriLia Staging")
+            ' The copy keeps the template's name, so F2 finds the last header of that template.
+            Dim strFolder As String = Path.Combine(strStaging, Path.GetFileNameWithoutExtension(DBPath) & " " & Now.ToString("yyyyMMdd HHmmss"))
+            Dim strBase As String = strFolder
+            Dim intCopy As Integer = 1
+            While Directory.Exists(strFolder)
+                intCopy += 1
+                strFolder = strBase & " (" & intCopy & ")"
+            End While
+            Directory.CreateDirectory(strFolder)
+            Dim strTarget As String = Path.Combine(strFolder, Path.GetFileNameWithoutExtension(DBPath) & ".ptd")
+            File.Copy(DBPath, strTarget, False)
+            ClearDataFromDB(strTarget)
+            My.Settings.LastTemplatePath = DBPath
+            My.Settings.LastInspection = New My.InspectionInfo With {.Name = Path.GetFileNameWithoutExtension(DBPath), .InspectionType = Type}
+            My.Settings.Save()
+            OpenInspection(strTarget, IPFPath, Type, True, 0)
+        Catch ex As Exception
+            MessageBox.Show("Error starting a new inspection." & vbCrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
     End Sub
 
+    ''' <summary>Closes the open inspection's connections (the header, inlet/outlet and incident controls).</summary>
+    Private Sub ReleaseInspection()
+        lvwDetails.DataSource = Nothing
+        lvwInletOutlets.DataSource = Nothing
+        If ctlHeaderInfo.ConnData IsNot Nothing AndAlso ctlHeaderInfo.ConnData.State = ADODB.ObjectStateEnum.adStateOpen Then ctlHeaderInfo.ConnData.Close()
+        ctlHeaderInfo.ReleaseConnection()
+        If ctlInletOutletHeader.ConnData IsNot Nothing AndAlso ctlInletOutletHeader.ConnData.State = ADODB.ObjectStateEnum.adStateOpen Then ctlInletOutletHeader.ConnData.Close()
+        ctlInletOutletHeader.ReleaseConnection()
+        If ctlDetail.Connection IsNot Nothing AndAlso ctlDetail.Connection.State = ADODB.ObjectStateEnum.adStateOpen Then ctlDetail.Connection.Close()
+        ctlDetail.ReleaseConnection()
+        MacpHeader.DBPath = ""
+        MacpHeader.MHID = -1
+    End Sub
+
+    ''' <summary>
+    ''' Opens an inspection of a file: InspectionID of Type, or (Type None) the run or else the manhole
+    ''' of that ID, or (ID 0) the last one. A new inspection gets its header record here.
+    ''' </summary>
     Private Sub OpenInspection(ByVal DBPath As String, ByVal IPFPath As String, ByVal Type As InspectionType, ByVal NewInspection As Boolean, ByVal InspectionID As Integer)
-        Throw New NotImplementedException("OpenInspection: inspection jobs")
+        Dim WaitCursor As New MouseCursor
+        Try
+            If File.Exists(DBPath) = False Then Exit Sub
+            If Not NewInspection AndAlso CheckSave(False) = DialogResult.Cancel Then Exit Sub
+            mbolIgnoreSizeSave = True
+            ReleaseInspection()
+            If Not NewInspection Then FindInspection(DBPath, Type, InspectionID)
+            If Type = InspectionType.None Then
+                MessageBox.Show("The file holds no inspection:" & vbCrLf & DBPath, "Open Inspection", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
+            menuInspectionType = Type
+            mbolMACP = Type = InspectionType.Manhole AndAlso VariableData.GetVariable(DBPath, "MACP").ToUpper = "TRUE"
+
+            Dim conn As New ADODB.Connection
+            conn.Open(JetConnection & DBPath)
+            ctlHeaderInfo.DBPath = DBPath
+            ctlHeaderInfo.ConnData = conn
+            ctlHeaderInfo.InspectionType = If(Type = InspectionType.Manhole, PTHeaderOCX.enuInspectionType.Manhole, PTHeaderOCX.enuInspectionType.Mainline)
+            Dim lstOrder As List(Of String) = HeaderOrder(DBPath, ctlHeaderInfo.InspectionType)
+            If lstOrder IsNot Nothing Then ctlHeaderInfo.SortOrder = String.Join(";", lstOrder)
+            ctlHeaderInfo.GetData(InspectionID)
+            If NewInspection Then
+                If IPFPath.Length > 0 Then ctlHeaderInfo.MPEGPath = IPFPath
+                ctlHeaderInfo.SaveData(InspectionID, True, -1)
+            End If
+            If mbolMACP Then
+                MacpHeader.DBPath = DBPath
+                MacpHeader.ChangeOnID = True
+                MacpHeader.MHID = InspectionID
+            End If
+
+            Dim connDetail As New ADODB.Connection
+            connDetail.Open(JetConnection & DBPath)
+            ctlDetail.Connection = connDetail
+            ctlDetail.InspectionType = If(Type = InspectionType.Manhole, PTIncidentOCX.InspectionType.Manhole, PTIncidentOCX.InspectionType.Mainline)
+            ctlDetail.InspectionID = InspectionID
+            ctlDetail.Clear()
+            If Type = InspectionType.Manhole Then
+                Dim connInletOutlet As New ADODB.Connection
+                connInletOutlet.Open(JetConnection & DBPath)
+                ctlInletOutletHeader.DBPath = DBPath
+                ctlInletOutletHeader.ConnData = connInletOutlet
+                ctlInletOutletHeader.InspectionType = PTHeaderOCX.enuInspectionType.MHRuns
+                ctlInletOutletHeader.GetData(0)
+            End If
+            slblStagingPath.Text = DBPath
+            SetIncidentList()
+            SetInletOutletList()
+
+            ' The IPF film: the one given, or the header's video path beside the file; a new
+            ' inspection without one waits for the scanner to record it under the video name.
+            Dim strIPF As String = If(IPFPath.Length > 0, IPFPath, ctlHeaderInfo.MPEGPath)
+            If String.IsNullOrEmpty(strIPF) Then strIPF = GetVideoFilter(DBPath, Type, InspectionID)
+            If String.IsNullOrEmpty(strIPF) Then strIPF = Path.GetFileNameWithoutExtension(DBPath)
+            If Path.GetExtension(strIPF).Length = 0 Then strIPF &= ".ipf"
+            If Not Path.IsPathRooted(strIPF) Then strIPF = Path.Combine(Path.GetDirectoryName(DBPath), strIPF)
+            mbolNeedIPF = False
+            mstrTempIPFPath = ""
+            lblPanoramo1.Text = ""
+            If My.Settings.LicensedProduct = My.MySettings.Products.MIRAVEL OrElse My.Settings.LicensedProduct = My.MySettings.Products.DigiSewer Then
+                mbolNeedIPF = Not File.Exists(strIPF)
+                If mbolNeedIPF Then mstrTempIPFPath = strIPF
+                IPFMessage(mstrTempIPFPath, mbolNeedIPF)
+                If Not mbolNeedIPF AndAlso mobjPanorama IsNot Nothing Then
+                    mobjPanorama.ReadableOwner = CInt(pnlPanoramo.Handle)
+                    mobjPanorama.ReadOnlyOwner = CInt(pnlPanoramo.Handle)
+                    mobjPanorama.PanoramoPath = strIPF
+                    If mbolBiDirectionalMode Then mobjPanorama.InitializeReadable() Else mobjPanorama.InitializeReadOnly()
+                    mobjPanorama.ShowPanoramo()
+                    lblPanoramo1.Text = Path.GetFileName(strIPF)
+                End If
+            End If
+
+            mbolOkToFillHeaderFromLast = NewInspection
+            mbolMainNeedSave = NewInspection
+            mbolInletOutletNeedSave = False
+            mbolLastClickedNewInspection = NewInspection
+            mbolAbandonableInspection = NewInspection
+            tabData.SelectOption(1)
+            RegulateUI()
+        Catch ex As Exception
+            MessageBox.Show("Error opening the inspection." & vbCrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            mbolIgnoreSizeSave = False
+            WaitCursor.Dispose()
+        End Try
     End Sub
 
+    ''' <summary>Finds the inspection to open: the run (or manhole) InspectionID, or the last one.</summary>
+    Private Sub FindInspection(ByVal DBPath As String, ByRef Type As InspectionType, ByRef InspectionID As Integer)
+        Using conn As New OleDb.OleDbConnection(JetConnection & DBPath)
+            conn.Open()
+            For Each t As InspectionType In {InspectionType.Mainline, InspectionType.Manhole}
+                If Type <> InspectionType.None AndAlso Type <> t Then Continue For
+                Dim strKey As String = If(t = InspectionType.Mainline, "RunID", "MHID")
+                Using cmd As New OleDb.OleDbCommand("SELECT MAX(" & strKey & ") FROM " & If(t = InspectionType.Mainline, "Runs", "Manholes") & If(InspectionID > 0, " WHERE " & strKey & " = ?", ""), conn)
+                    If InspectionID > 0 Then cmd.Parameters.AddWithValue("@ID", InspectionID)
+                    Dim objID As Object = cmd.ExecuteScalar()
+                    If objID IsNot Nothing AndAlso Not IsDBNull(objID) Then
+                        Type = t
+                        InspectionID = CInt(objID)
+                        Exit Sub
+                    End If
+                End Using
+            Next
+        End Using
+        Type = InspectionType.None
+    End Sub
+
+    ''' <summary>The header order kept for the template (by file name) and inspection type, or Nothing.</summary>
+    Private Function HeaderOrder(ByVal DBPath As String, ByVal Type As PTHeaderOCX.enuInspectionType) As List(Of String)
+        If My.Settings.CustomersInfo Is Nothing Then Return Nothing
+        For Each objCustomer As My.CustomerInfo In My.Settings.CustomersInfo
+            If objCustomer.Name.ToUpper <> Path.GetFileNameWithoutExtension(DBPath).ToUpper Then Continue For
+            Select Case Type
+                Case PTHeaderOCX.enuInspectionType.Mainline : Return objCustomer.MainlineHeaderOrder
+                Case PTHeaderOCX.enuInspectionType.Manhole : Return objCustomer.ManholeHeaderOrder
+                Case Else : Return objCustomer.InletOutletHeaderOrder
+            End Select
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Shows the selected observation in the incident page and moves the video to it.</summary>
     Private Sub lvwDetails_RowSelected(ByVal index As Integer) Handles lvwDetails.RowSelected
+        Try
+            Dim intDetailID As Integer
+            Integer.TryParse(lvwDetails.dgvDetails("DetailID", index).Value.ToString, intDetailID)
+            If intDetailID <= 0 Then Exit Sub
+            ctlDetail.DetailID = intDetailID
+            ctlDetail.Enabled = True
+            mbolIgnoreUpdateLocation = True
+            Dim sngFootage As Single? = GetCurrentDetailFootageFromGrid(index)
+            If My.Settings.LicensedProduct = My.MySettings.Products.MIRAVEL AndAlso mobjPanorama IsNot Nothing AndAlso Not mbolNeedIPF Then
+                Dim strFrame As String = ""
+                If lvwDetails.dgvDetails.Columns.Contains("PanoramoFrame") Then strFrame = lvwDetails.dgvDetails("PanoramoFrame", index).Value.ToString
+                If strFrame.Length > 0 Then
+                    mobjPanorama.ProcessNavigationString(strFrame)
+                ElseIf sngFootage.HasValue Then
+                    mobjPanorama.Location = sngFootage.Value
+                End If
+            ElseIf My.Settings.LicensedProduct = My.MySettings.Products.Aries AndAlso mobjPanomorph IsNot Nothing AndAlso sngFootage.HasValue Then
+                mobjPanomorph.Location = sngFootage.Value
+            End If
+        Catch ex As Exception
+        Finally
+            mbolIgnoreUpdateLocation = False
+        End Try
+    End Sub
+
+    ''' <summary>A saved observation is listed; under MIRAVEL its view is kept as its attachment.</summary>
+    Private Sub ctlDetail_AfterSave() Handles ctlDetail.AfterSave
+        Dim intDetailID As Integer = ctlDetail.DetailID
+        SetIncidentList()
+        If My.Settings.LicensedProduct = My.MySettings.Products.MIRAVEL AndAlso Not mbolNeedIPF AndAlso intDetailID > 0 Then
+            CreateAttachments(ctlHeaderInfo.DBPath, New List(Of Integer) From {intDetailID}, mobjPanorama)
+        End If
+    End Sub
+
+    Private Sub lvwDetails_ConditionDeleted(ByVal ConditionID As Long) Handles lvwDetails.ConditionDeleted
+        Dim intDetailID As Integer = CInt(ConditionID)
+        If intDetailID > 0 AndAlso ctlDetail.Connection IsNot Nothing Then ctlDetail.DeleteIncident(intDetailID)
+        SetIncidentList()
+    End Sub
+
+    Private Sub ctlHeaderInfo_HeaderChangedEvent() Handles ctlHeaderInfo.HeaderChangedEvent
+        mbolMainNeedSave = True
+    End Sub
+
+    Private Sub MacpHeader_HeaderChangedEvent(ByVal FieldName As String, ByVal NewData As String, ByVal OldData As String) Handles MacpHeader.HeaderChangedEvent
+        If FieldName.Length > 0 Then mbolMainNeedSave = True
+    End Sub
+
+    Private Sub ctlInletOutletHeader_HeaderChangedEvent() Handles ctlInletOutletHeader.HeaderChangedEvent
+        mbolInletOutletNeedSave = True
+    End Sub
+
+    Private Function SaveInletOutlet() As Boolean
+        Dim intID As Integer = -1
+        If ctlInletOutletHeader.SaveData(intID, False, ctlHeaderInfo.Runs.RunID) = False Then Return False
+        mbolInletOutletNeedSave = False
+        SetInletOutletList()
+        Return True
+    End Function
+
+    Private Sub tsbAddInletOutlet_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsbAddInletOutlet.Click
+        If ctlInletOutletHeader.ConnData Is Nothing OrElse CheckSave(True) = DialogResult.Cancel Then Exit Sub
+        ctlInletOutletHeader.Visible = True
+        ctlInletOutletHeader.GetData(0, True)
+        mbolInletOutletNeedSave = False
+    End Sub
+
+    Private Sub tsbSaveInletOutlet_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsbSaveInletOutlet.Click
+        If ctlInletOutletHeader.ConnData Is Nothing Then Exit Sub
+        SaveInletOutlet()
+    End Sub
+
+    Private Sub mnuFileExit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileExit.Click
+        Me.Close()
+    End Sub
+
+    Private Sub mnuToolsEnglishUnits_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsEnglishUnits.Click
+        mnuToolsEnglishUnits.Checked = Not mnuToolsEnglishUnits.Checked
     End Sub
 
     Private Sub MainlineCustomerMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
-        StartNewInspection(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Mainline)
+        If PTPACPUpgrade(DirectCast(sender, PTToolstripMenuItem).DBPath) Then StartNewInspection(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Mainline)
     End Sub
 
     Private Sub MainlineCustomerMenufromIPF_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Throw New NotImplementedException("New mainline inspection from IPF: inspection jobs")
+        NewInspectionFromIPF(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Mainline)
     End Sub
 
     Private Sub ManholeCustomerMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
-        StartNewInspection(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Manhole)
+        If PTPACPUpgrade(DirectCast(sender, PTToolstripMenuItem).DBPath) Then StartNewInspection(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Manhole)
     End Sub
 
     Private Sub ManholeCustomerMenufromIPF_Click(ByVal sender As Object, ByVal e As EventArgs)
-        Throw New NotImplementedException("New manhole inspection from IPF: inspection jobs")
+        NewInspectionFromIPF(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Manhole)
+    End Sub
+
+    ''' <summary>A new inspection on an IPF film already recorded, its type checked unless overridden.</summary>
+    Private Sub NewInspectionFromIPF(ByVal DBPath As String, ByVal Type As InspectionType)
+        If PTPACPUpgrade(DBPath) = False Then Exit Sub
+        Dim strIPF As String = SelectDataFile()
+        If strIPF.Length = 0 Then Exit Sub
+        If My.Settings.LicensedProduct = My.MySettings.Products.MIRAVEL AndAlso My.Settings.OverrideIPFTypeCheck = False Then
+            Dim bolMainline, bolManhole As Boolean
+            If IPFType(strIPF, bolMainline, bolManhole) = False Then
+                MessageBox.Show("The IPF film could not be read:" & vbCrLf & strIPF, "Invalid IPF", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            If (Type = InspectionType.Mainline AndAlso Not bolMainline) OrElse (Type = InspectionType.Manhole AndAlso Not bolManhole) Then
+                MessageBox.Show("The IPF film is not a " & Type.ToString.ToLower & " inspection:" & vbCrLf & strIPF, "Wrong IPF Type", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+        End If
+        StartNewInspection(DBPath, Type, strIPF)
     End Sub
 
 End Class

@@ -143,7 +143,7 @@ Partial Public Class RalnoVo
                         If IsDBNull(r("ConnectionID")) = False AndAlso r("ConnectionID") > 0 Then
                             NewFilename = GetAttachmentFilter(DBPath, InspectionType.Mainline, r("RunID"), r("DetailID"))
                         ElseIf IsDBNull(r("MHID")) = False AndAlso r("MHID") > 0 Then
-                            NewFilename = GetAttachmentFilter(DBPath, InspectionType.Mainline, r("RunID"), r("DetailID"))
+                            NewFilename = GetAttachmentFilter(DBPath, InspectionType.Manhole, r("MHID"), r("DetailID"))
                         Else
                             NewFilename = GetAttachmentFilter(DBPath, InspectionType.Mainline, r("RunID"), r("DetailID"))
                         End If
@@ -264,8 +264,8 @@ Partial Public Class RalnoVo
     End Function
 
     ''' <summary>
-    ''' Returns True when no upgrade is needed, when the upgrade succeeds, or when the user answers
-    ''' No (Case Else). Returns False when the copy fails, the upgrade fails, or anything throws.
+    ''' Returns True when no upgrade is needed or when the upgrade succeeds. Returns False when the
+    ''' user answers No, the copy fails, the upgrade fails, or anything throws.
     ''' Val gives 0 for a missing or non-numeric version, so an enabled standard with no version is
     ''' treated as below 6.
     ''' </summary>
@@ -325,7 +325,7 @@ Partial Public Class RalnoVo
                         Else
                             MessageBox.Show("Copying of the data file failed.  Upgrading process cancelled", "Upgrade Cancelled", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
-                    Case Windows.Forms.DialogResult.Cancel
+                    Case Windows.Forms.DialogResult.Cancel, Windows.Forms.DialogResult.No
                         retval = False
                     Case Else
                         retval = True

@@ -256,9 +256,9 @@ Partial Public Class RalnoVo
 
                 ' The MPEG path decides the folder. A bare file name means the staging folder, a
                 ' rooted path means its own folder, and a relative folder is resolved against the
-                ' staging folder. For example, staging C:\Data\job.mdb with Video\run.mpg gives
+                ' staging folder (as does an empty one). For example, staging C:\Data\job.mdb with Video\run.mpg gives
                 ' C:\Data\Video.
-                If String.IsNullOrEmpty(Path.GetDirectoryName(ctlHeaderInfo.MPEGPath)) Then
+                If String.IsNullOrEmpty(ctlHeaderInfo.MPEGPath) OrElse String.IsNullOrEmpty(Path.GetDirectoryName(ctlHeaderInfo.MPEGPath)) Then
                     strLocalAttachmentPath = Path.GetDirectoryName(Me.slblStagingPath.Text)
                 ElseIf Path.IsPathRooted(ctlHeaderInfo.MPEGPath) Then
                     strLocalAttachmentPath = Path.GetDirectoryName(ctlHeaderInfo.MPEGPath)

@@ -1,0 +1,164 @@
+Imports PT.LorriLia
+
+''' <summary>Prisma's inspection jobs (PR-5, 7, 9, 10, 11, 13, 14, 16) behind the licence gate.</summary>
+<Collection("Prisma")>
+Public Class InspectionJobTests
+
+    Private Shared Function Kind(w As RalnoVo, name As String) As Object
+        Return [Enum].Parse(GetType(RalnoVo).GetNestedType("InspectionType", BindingFlags.NonPublic), name)
+    End Function
+
+    Private Shared Sub Answer(f As Form, text As String)
+        Dim b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = text)
+        If b Is Nothing Then f.Close() Else b.PerformClick()
+    End Sub
+
+    Private Shared Function NewInspection(w As RalnoVo, file As String, type As String) As String
+        WithDialogs(Sub(f) Answer(f, "Yes"), Sub() Invoke(w, "StartNewInspection", file, Kind(w, type), ""))
+        Return w.slblStagingPath.Text
+    End Function
+
+    Private Shared Function Scalar(db As String, sql As String) As Object
+        Using conn As New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            conn.Open()
+            Using cmd As New OleDb.OleDbCommand(sql, conn)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub PR5_PR9_PR13_new_mainline_is_saved_and_F2_fills_the_next_header_from_it()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Global.My.MySettings.Default.AutoSave = True
+        Dim file = NewLibrary("PrismaMain")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Mainline")
+                Assert.True(IO.File.Exists(db))
+                Assert.Equal("PrismaMain.ptd", Path.GetFileName(db))
+                Assert.True(w.ctlHeaderInfo.Runs.RunID > 0)
+                Assert.True(w.tsbSave.Enabled)
+                Assert.True(Member(Of Boolean)(w, "mbolAbandonableInspection"))
+                Assert.Equal("PrismaMain", Global.My.MySettings.Default.LastInspection.Name)
+                w.ctlHeaderInfo.Runs.Fields("Street").Data = "Elm Street"
+                Assert.True(CBool(Invoke(w, "SaveData")))
+                Assert.Equal("Elm Street", CStr(Scalar(db, "SELECT Street FROM Runs")))
+                Assert.False(Member(Of Boolean)(w, "mbolMainNeedSave"))
+
+                Dim db2 = NewInspection(w, file, "Mainline")
+                Assert.NotEqual(db, db2)
+                Assert.True(String.IsNullOrEmpty(Convert.ToString(w.ctlHeaderInfo.Runs.Fields("Street").Data)))
+                Invoke(w, "PTPanoramo_KeyDown", w, New KeyEventArgs(Keys.F2))
+                Assert.Equal("Elm Street", Convert.ToString(w.ctlHeaderInfo.Runs.Fields("Street").Data))
+            End Using
+        Finally
+            DropLibrary("PrismaMain")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR14_PR17_a_tagged_observation_is_saved_at_the_video_location_and_listed()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaTag")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Mainline")
+                Dim pano = Member(Of Object)(w, "mobjPanorama")
+                pano.Location = 12.5F
+                Dim location As Single = CSng(pano.Location)
+                Invoke(w, "TagObservation")
+                Assert.Equal(location, w.ctlDetail.iLocation)
+                w.ctlDetail.iCode = "CL"
+                w.ctlDetail.Save()
+                Application.DoEvents()
+                Assert.Equal(1, w.lvwDetails.DataSource.Rows.Count)
+                Assert.Equal(location, CDbl(Scalar(db, "SELECT Footage FROM Details")), 3)
+            End Using
+        Finally
+            DropLibrary("PrismaTag")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR5_PR16_new_manhole_is_MACP_and_its_inlets_are_drawn_on_the_clock()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaManhole")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Manhole")
+                Assert.True(Member(Of Boolean)(w, "mbolMACP"))
+                Assert.True(w.MacpHeader.Visible)
+                Assert.Equal(w.ctlHeaderInfo.Runs.RunID, w.MacpHeader.MHID)
+                w.ctlInletOutletHeader.Runs.Fields("Clock_Position").Data = "3"
+                w.ctlInletOutletHeader.Runs.Fields("Outgoing").Data = "True"
+                w.tsbSaveInletOutlet.PerformClick()
+                Assert.Equal(1, w.lvwInletOutlets.ListCount)
+                Assert.Equal(1, w.ctlInletOutletPosition.DataLineCount())
+            End Using
+        Finally
+            DropLibrary("PrismaManhole")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR7_PR10_open_from_the_command_line_and_abandon_a_new_inspection()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Global.My.MySettings.Default.AutoSave = True
+        Dim file = NewLibrary("PrismaOpen")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Mainline")
+                Dim id = w.ctlHeaderInfo.Runs.RunID
+                Dim db2 = NewInspection(w, file, "Mainline")
+                w.ProcessCommandLine(New ObjectModel.ReadOnlyCollection(Of String)({db, "/I" & id, "/T2"}))
+                Assert.Equal(db, w.slblStagingPath.Text)
+                Assert.Equal(id, w.ctlHeaderInfo.Runs.RunID)
+                Assert.False(w.tsbAbandon.Visible)
+                NewInspection(w, file, "Mainline")
+                Dim db3 = w.slblStagingPath.Text
+                WithDialogs(Sub(f) Answer(f, "Yes"), Sub() w.tsbAbandon.PerformClick())
+                Assert.False(Directory.Exists(Path.GetDirectoryName(db3)))
+                Assert.Null(w.ctlHeaderInfo.ConnData)
+            End Using
+        Finally
+            DropLibrary("PrismaOpen")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR11_close_asks_to_save_and_deletes_the_staging_data_on_No()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Global.My.MySettings.Default.AutoSave = False
+        Dim file = NewLibrary("PrismaClose")
+        Try
+            Dim w = MainWindow(show:=True)
+            Dim db = NewInspection(w, file, "Mainline")
+            Dim asked As New List(Of String)
+            WithDialogs(Sub(f)
+                            asked.Add(f.Text)
+                            Answer(f, If(f.Text = "Save Data", "No", "Yes"))
+                        End Sub, Sub() Invoke(w, "PTPanoramo_FormClosing", w, New FormClosingEventArgs(CloseReason.UserClosing, False)))
+            Assert.Equal({"Save Data", "Delete Data"}, asked)
+            Assert.False(Directory.Exists(Path.GetDirectoryName(db)))
+            w.Dispose()
+        Finally
+            DropLibrary("PrismaClose")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR5_a_template_before_version_6_is_not_used_when_the_upgrade_is_declined()
+        Dim file = NewLibrary("PrismaOld")
+        Try
+            VariableData.SetVariable(file, "PACPMajorVersion", "4")
+            Using w = MainWindow()
+                Dim result As Boolean = True
+                WithDialogs(Sub(f) Answer(f, "No"), Sub() result = CBool(Invoke(w, "PTPACPUpgrade", file)))
+                Assert.False(result)
+            End Using
+        Finally
+            DropLibrary("PrismaOld")
+        End Try
+    End Sub
+End Class
