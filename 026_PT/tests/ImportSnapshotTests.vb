@@ -272,13 +272,6 @@ Public Class ImportSnapshotTests
             Process.Start("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=320x240:rate=10 -t 3 -c:v mjpeg """ & video & """").WaitForExit()
         End If
         Using w = Inspection(True)
-            ' The program stores the video's navigation string in PanoramoFrame (text, as PTIncident
-            ' reads it); the installed template still declares it INT (open with the lead).
-            Dim conn As New ADODB.Connection
-            conn.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & w.ctlHeaderInfo.DBPath)
-            conn.Execute("DROP TABLE Attachments")
-            conn.Execute("CREATE TABLE Attachments (AttachmentID COUNTER PRIMARY KEY, RunID INT, MHID INT, ConnectionID INT, MHRunID INT, DetailID INT, Filename TEXT(255), FileLocation TEXT(255), Location TEXT(50), Description TEXT(255), VideoFrameNumber INT, PanoramoFrame TEXT(255))")
-            conn.Close()
             SetField(w, "mbolMACP", True)
             Dim playback As Object = Member(Of Object)(w, "mobjPlayback")
             playback.MediaFilePath = video

@@ -35,21 +35,20 @@ Public Class VideoJobTests
         Return file
     End Function
 
-    ''' <summary>The main window (MIRAVEL, bi-directional, 3-D as given) with Film open in its viewer.</summary>
-    Private Shared Function PanoramoWindow(film As String, threeD As Boolean) As RalnoVo
+    ''' <summary>The main window (MIRAVEL, with the licence bits it starts with) with Film open in its viewer.</summary>
+    Private Shared Function PanoramoWindow(film As String) As RalnoVo
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim w = MainWindow(show:=True)
-        OpenFilm(w, film, threeD)
+        OpenFilm(w, film)
         Return w
     End Function
 
     ''' <summary>Opens Film in the window's viewer, as opening an inspection does.</summary>
-    Private Shared Sub OpenFilm(w As RalnoVo, film As String, threeD As Boolean)
+    Private Shared Sub OpenFilm(w As RalnoVo, film As String)
         Dim pano = Member(Of PT.Video.PTPanoView)(w, "mobjPanorama")
         pano.ReadableOwner = CInt(w.picPanomorph.Handle)
         pano.PanoramoPath = film
         pano.InitializeReadable()
-        If threeD Then pano.Initialize3D("key")
         Assert.True(pano.ShowPanoramo())
     End Sub
 
@@ -64,7 +63,7 @@ Public Class VideoJobTests
 
     <Fact>
     Public Sub PR19_unfolded_view_unrolls_the_film_and_follows_the_location()
-        Using w = PanoramoWindow(MakeFilm("unfolded", 8, False), False)
+        Using w = PanoramoWindow(MakeFilm("unfolded", 8, False))
             Dim pano = Member(Of PT.Video.PTPanoView)(w, "mobjPanorama")
             Assert.Empty(Messages(w, "mnuLargeUnfolded_Click"))
             Dim view = Member(Of Form)(w, "mfrmUnfoldedView")
@@ -83,7 +82,7 @@ Public Class VideoJobTests
 
     <Fact>
     Public Sub PR20_panoramo_settings_set_the_frame_distance_and_the_toolbox_the_panomorph()
-        Using w = PanoramoWindow(MakeFilm("settings", 8, False), False)
+        Using w = PanoramoWindow(MakeFilm("settings", 8, False))
             Dim pano = Member(Of PT.Video.PTPanoView)(w, "mobjPanorama")
             WithDialogs(Sub(f)
                             DirectCast(f.Controls("nudSpacing"), NumericUpDown).Value = 0.5D
@@ -110,7 +109,7 @@ Public Class VideoJobTests
         Environment.SetEnvironmentVariable("PROGRAMS_LOG", ProgramsLog)
         Global.My.MySettings.Default.PointCloudAppPath = Path.Combine(Programs, "PointCloud.exe")
         Dim film = MakeFilm("cloud", 6, True)
-        Using w = PanoramoWindow(film, False)
+        Using w = PanoramoWindow(film)
             Dim isMainline, isManhole As Boolean
             Dim args As Object() = {film, isMainline, isManhole}
             Assert.True(CBool(Invoke(w, "IPFType", args)))
@@ -118,7 +117,7 @@ Public Class VideoJobTests
             ' No licence bit for 3-D here: the point cloud opens, measuring stays off.
             Assert.True(w.tsbShowPointCloud.Enabled)
             Assert.False(w.tsb3DMeasure.Enabled)
-            OpenFilm(w, film, False)
+            OpenFilm(w, film)
             Assert.Empty(Messages(w, "tsb3DMeasure_Click"))
             Assert.Empty(Messages(w, "tsbShowPointCloud_Click"))
             For i = 1 To 50
