@@ -21,11 +21,6 @@ Public Module SampleData
         File.Copy(If(Environment.GetEnvironmentVariable("LORRILIA_TEMPLATE"), TemplatePath), db, True)
         Using con As New SQLiteConnection("Data Source=" & db)
             con.Open()
-            ' A NASSCO (MACP) data file: manholes are named by Manhole_Number, not PT Standard's Manhole.
-            Exec(con, "DELETE FROM Variables WHERE VariableName = 'PTStandardVersion'")
-            Exec(con, "UPDATE Variables SET VariableValue = 'yyyyMMdd' WHERE VariableName = 'DateFormatNC'")
-            ' The grid's code colours are ARGB: an opaque black where the template has 0.
-            Exec(con, "UPDATE ConditionCodes SET Color = -16777216 WHERE Color = 0")
             Insert(con, "Manholes", New Dictionary(Of String, Object) From {
                 {"MHID", 1}, {"Manhole_Number", "MH-101"}, {"Surveyed_By", "J. Doe"}, {"Certificate_Number", "U-123-4567"},
                 {"Owner", "City of Springfield"}, {"Customer", "Public Works"}, {"Drainage_Area", "North"},
@@ -60,7 +55,7 @@ Public Module SampleData
                 New Object() {3, 3, 7.9, False, "Reinforced Concrete Pipe", "Oval", 12, 18, "Sound", "None"}}
             For Each p In pipes
                 Insert(con, "MHRuns", New Dictionary(Of String, Object) From {{"MHID", 1}, {"Pipe_Number", p(0)}, {"Clock_Position", p(1)},
-                    {"Rim_to_Invert", p(2)}, {"Outgoing", p(3)}, {"Material", p(4)}, {"Shape", p(5)}, {"Diam_1", p(6)}, {"Diam_2", p(7)},
+                    {"Rim_To_Invert", p(2)}, {"Outgoing", p(3)}, {"Material", p(4)}, {"Shape", p(5)}, {"Diam_1", p(6)}, {"Diam_2", p(7)},
                     {"Seal_Condition", p(8)}, {"Special_Condition", p(9)}})
             Next
             Dim details = New Object()() {
@@ -73,15 +68,6 @@ Public Module SampleData
             Next
 
             ' The mainline inspection (distances in millimetres) with an inline lateral.
-            ' Two columns the pipeline report reads that the template's Inspections lacks.
-            Exec(con, "ALTER TABLE Inspections ADD COLUMN IsImperial BIT DEFAULT 1")
-            Exec(con, "ALTER TABLE Inspections ADD COLUMN VideoPath TEXT(255)")
-            ' Observations as the grid reads them: clock positions in LorriLia's names, and no
-            ' columns under the names of the grid's own display columns (Length, SortOrder).
-            Exec(con, "ALTER TABLE Observations RENAME COLUMN Clock TO Position_From")
-            Exec(con, "ALTER TABLE Observations RENAME COLUMN Clock_To TO Position_To")
-            Exec(con, "ALTER TABLE Observations DROP COLUMN Length")
-            Exec(con, "ALTER TABLE Observations DROP COLUMN SortOrder")
             Insert(con, "Inspections", New Dictionary(Of String, Object) From {{"InspectionGUID", MainlineGUID},
                 {"Surveyed_By", "J. Doe"}, {"Certificate_Number", "U-123-4567"}, {"Owner", "City of Springfield"},
                 {"Customer", "Public Works"}, {"Drainage_Area", "North"}, {"Pipe_Segment_Reference", "SEG-9"},
@@ -113,9 +99,6 @@ Public Module SampleData
             Next
 
             ' Report 10: two header rows for manholes, Y in inches, widths as fractions of the row.
-            ' DataPosition holds text ("Below"), which the template's INT column does not take.
-            Exec(con, "ALTER TABLE ReportHeaderFields RENAME COLUMN DataPosition TO DataPositionNumber")
-            Exec(con, "ALTER TABLE ReportHeaderFields ADD COLUMN DataPosition TEXT(10)")
             Insert(con, "Reports", New Dictionary(Of String, Object) From {{"ReportID", HeaderReportID}, {"ReportName", "Example header"}, {"InspectionType", 1}})
             Insert(con, "ReportHeaderRows", New Dictionary(Of String, Object) From {{"HeaderRow", 100}, {"ReportID", HeaderReportID}, {"HeaderRowOrder", 1}, {"Y", 1.0}, {"SpaceBefore", 0}, {"SpaceAfter", 0.1}})
             Insert(con, "ReportHeaderRows", New Dictionary(Of String, Object) From {{"HeaderRow", 101}, {"ReportID", HeaderReportID}, {"HeaderRowOrder", 2}, {"Y", 999}, {"SpaceBefore", 0.05}, {"SpaceAfter", 0.1}})
@@ -186,12 +169,6 @@ Public Module SampleData
             n += 1
         Next
         cmd.ExecuteNonQuery()
-    End Sub
-
-    Private Sub Exec(ByVal con As SQLiteConnection, ByVal sql As String)
-        Using cmd As New SQLiteCommand(sql, con)
-            cmd.ExecuteNonQuery()
-        End Using
     End Sub
 
     ''' <summary>

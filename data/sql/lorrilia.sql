@@ -29,7 +29,7 @@ CREATE TABLE ConditionCodes (
   ConditionCategory TEXT(50),
   Structural BIT DEFAULT 0,
   ModifierRequired BIT DEFAULT 0,
-  Color INT DEFAULT 0,
+  Color INT DEFAULT -16777216,
   Manhole BIT DEFAULT 0,
   Connection BIT DEFAULT 0,
   Print BIT DEFAULT 1,
@@ -248,7 +248,7 @@ CREATE TABLE MHRuns (
   MHID INT,
   Pipe_Number INT,
   Clock_Position INT,
-  Rim_to_Invert DOUBLE,
+  Rim_To_Invert DOUBLE,
   Direction TEXT(50),
   Outgoing BIT DEFAULT 0,
   Material TEXT(64),
@@ -386,7 +386,7 @@ CREATE TABLE ReportHeaderFields (
   CaptionFontItalic BIT DEFAULT 0,
   CaptionFontColor INT DEFAULT 0,
   DataField TEXT(255),
-  DataPosition INT DEFAULT 0,
+  DataPosition TEXT(10),
   DataWidth DOUBLE,
   DataAlignmentH INT DEFAULT 0,
   DataAlignmentV INT DEFAULT 0,
@@ -425,7 +425,8 @@ CREATE TABLE Inspections (
   Job TEXT(50), Operators_Job_Reference TEXT(50), Owners_Job_Reference TEXT(50),
   WorkOrder TEXT(20), Project TEXT(64), PO_Number TEXT(50),
   Directory_Reference TEXT(255), Equipment_Details TEXT(255),
-  Additional_Info TEXT, General_Comment TEXT, Comments TEXT);
+  Additional_Info TEXT, General_Comment TEXT, Comments TEXT,
+  IsImperial BIT DEFAULT 1, VideoPath TEXT(255));
 
 CREATE TABLE LateralInspections (
   LateralInspectionGUID GUID PRIMARY KEY NOT NULL,
@@ -454,21 +455,19 @@ CREATE TABLE Observations (
   Distance_To DOUBLE,
   Measured_From_Up BIT DEFAULT 1,
   Continuous TEXT(10),
-  Clock INT,
-  Clock_To INT,
+  Position_From INT,
+  Position_To INT,
   Dimension1 DOUBLE,
   Dimension2 DOUBLE,
   Percentage INT,
   Joint BIT DEFAULT 0,
   Step BIT DEFAULT 0,
-  Length DOUBLE,
   Grout_Volume DOUBLE,
   Comment TEXT(255),
   VideoFrame INT,
   VideoFrameNumber INT,
   PanoramoFrame INT,
-  CryptoFrame INT,
-  SortOrder INT);
+  CryptoFrame INT);
 
 CREATE TABLE AdditionalData (
   ID INTEGER PRIMARY KEY,

@@ -2,9 +2,8 @@
 INSERT INTO Variables (VariableName, VariableValue) VALUES
  ('PACP','True'), ('MACP','True'), ('LACP','True'), ('WSA','False'),
  ('PACPMajorVersion','6'), ('MACPMajorVersion','6'), ('LACPMajorVersion','6'),
- ('PTStandardVersion','6'),
  ('DateField','Date'), ('TimeField','Time'), ('DateFormat','mm/dd/yyyy'), ('TimeFormat','hh:mm'),
- ('DateFormatNC','yyyymmdd'), ('TimeFormatNC','hhmm'),
+ ('DateFormatNC','yyyyMMdd'), ('TimeFormatNC','HHmm'),
  ('ManholeDateField','Date'), ('ManholeTimeField','Time'),
  ('ManholeDateFormat','mm/dd/yyyy'), ('ManholeTimeFormat','hh:mm'),
  ('LateralDateField','Date'), ('LateralTimeField','Time'),
@@ -32,21 +31,22 @@ SELECT FieldName, group_concat(Value || ';|' || Code || '|', ';'), 0, Inspection
 FROM (SELECT * FROM _lists ORDER BY rowid) GROUP BY FieldName, InspectionType ORDER BY min(rowid);
 
 INSERT INTO ConditionCategories (ConditionCategory, Used, Color, Print) VALUES
- ('Structural',1,255,1), ('Operation and Maintenance',1,65535,1),
- ('Construction Features',1,32768,1), ('Miscellaneous',1,8421504,1);
+ ('Structural',1,-65536,1), ('Operation and Maintenance',1,-256,1),
+ ('Construction Features',1,-16744448,1), ('Miscellaneous',1,-8355712,1);
 
 INSERT INTO ConditionCodes (ConditionCode, Description, ConditionCategory, Structural, ModifierRequired,
   Color, Manhole, Connection, Print, InspectionType)
-SELECT Code, Description, Category, Structural, 0, 0, Manhole, Connection, 1, 0 FROM _codes ORDER BY rowid;
+SELECT Code, Description, Category, Structural, 0, -16777216, Manhole, Connection, 1, 0 FROM _codes ORDER BY rowid;
 
 -- The manhole report's header (ReportPrinter6.HeaderDraw(1)).
 INSERT INTO Reports (ReportID, ReportName, InspectionType, EntryPointField, ExitPointField) VALUES
  (1,'Manhole',1,NULL,NULL), (2,'Mainline',2,'Upstream_MH','Downstream_MH'), (3,'Lateral',4,NULL,NULL);
 INSERT INTO ReportHeaderRows (HeaderRow, ReportID, HeaderRowOrder, Y, SpaceBefore, SpaceAfter) VALUES
- (1,1,1,0,0,2), (2,1,2,999,0,2);
+ (1,1,1,1,0,0.1), (2,1,2,999,0.05,0.1);
+-- Y, CaptionX and spaces in inches (999: after the row above); widths are fractions of the row.
 INSERT INTO ReportHeaderFields (HeaderRow, DataFieldOrder, Caption, CaptionX, CaptionWidth, CaptionFont,
   CaptionFontSize, CaptionFontBold, DataField, DataPosition, DataWidth, DataFont, DataFontSize) VALUES
- (1,1,'Manhole',0,60,'Arial',8,1,'Manhole_Number',0,120,'Arial',8),
- (1,2,'Date',200,40,'Arial',8,1,'Date',0,100,'Arial',8),
- (2,1,'Street',0,60,'Arial',8,1,'Street',0,120,'Arial',8),
- (2,2,'City',200,40,'Arial',8,1,'City',0,100,'Arial',8);
+ (1,1,'Manhole',0,0.15,'Arial',8,1,'Manhole_Number','Right',0.35,'Arial',8),
+ (1,2,'Date',0,0.15,'Arial',8,1,'Date','Right',0.35,'Arial',8),
+ (2,1,'Street',0,0.15,'Arial',8,1,'Street','Right',0.35,'Arial',8),
+ (2,2,'City',0,0.15,'Arial',8,1,'City','Right',0.35,'Arial',8);
