@@ -141,6 +141,48 @@ Public Class UtilityJobTests
         Next
     End Sub
 
+    ' NU-15: a certificate logo on the About tab opens its PDF with the program associated with
+    ' PDFs (stubs/ShellExecute's associations, through xdg-open).
+    <Fact>
+    Public Sub Certificate_logo_opens_its_PDF_in_the_associated_viewer()
+        Dim log = StandIn(NewFolder("nu15logo"), "AcroRd32")
+        Dim associations = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/ShellExecute"))
+        Environment.SetEnvironmentVariable("XDG_DATA_DIRS", associations & ":/usr/local/share:/usr/share")
+        Using f = Started()
+            Invoke(f, "LogoClick", Ctl(Of PictureBox)(f, "picMACP"), EventArgs.Empty)
+        End Using
+        Assert.EndsWith("LorriLia MACP 6 Cert.pdf", WaitForLog(log))
+    End Sub
+
+    ' NU-15: a double-click on the version label shows the saved settings file in Notepad.
+    <Fact>
+    Public Sub Version_label_shows_the_settings_file_in_Notepad()
+        Dim log = StandIn(NewFolder("nu15config"), "notepad.exe")
+        Dim settings = GetType(NASSCOUtility).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
+        settings.GetType().GetMethod("Save").Invoke(settings, Nothing)
+        Using f = Started()
+            Invoke(f, "lblVersion_DoubleClick", f, EventArgs.Empty)
+        End Using
+        Assert.Contains("<setting name=""ExportVersionTarget""", File.ReadAllText(WaitForLog(log)))
+    End Sub
+
+    ''' <summary>Puts a program of that name first on PATH; it notes the file it is given.</summary>
+    Private Shared Function StandIn(dir As String, name As String) As String
+        Dim program = Path.Combine(dir, name)
+        File.WriteAllText(program, "#!/bin/sh" & vbLf & "echo ""$*"" > """ & program & ".log""" & vbLf)
+        Process.Start("chmod", "+x """ & program & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Return program & ".log"
+    End Function
+
+    Private Shared Function WaitForLog(log As String) As String
+        Dim t = Now
+        While Not File.Exists(log) AndAlso (Now - t).TotalSeconds < 10
+            Threading.Thread.Sleep(100)
+        End While
+        Return File.ReadAllText(log).Trim()
+    End Function
+
     ''' <summary>Presses the named button of the next dialog that opens (a folder browser).</summary>
     Private Shared Sub AnswerNextDialog(button As String)
         Dim t As New Timer With {.Interval = 300}

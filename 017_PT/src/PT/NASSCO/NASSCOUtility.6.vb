@@ -554,13 +554,19 @@ Partial Public Class NASSCOUtility
     Private Sub lblVersion_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblVersion.DoubleClick
         Dim config As Configuration
         Dim psi As ProcessStartInfo
+        Dim filePath As String
+        Dim monoProvider As Type
 
         ' Opens the per-user settings file in Notepad. The file exists only after the settings
         ' have been saved at least once.
         config = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.PerUserRoamingAndLocal)
-        If System.IO.File.Exists(config.FilePath) Then
+        filePath = config.FilePath
+        ' Under Mono that path is a placeholder; its settings provider names the file it keeps.
+        monoProvider = GetType(SettingsProvider).Assembly.GetType("System.Configuration.CustomizableFileSettingsProvider")
+        If monoProvider IsNot Nothing Then filePath = CStr(monoProvider.GetProperty("UserLocalFullPath", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing, Nothing))
+        If System.IO.File.Exists(filePath) Then
             psi = New ProcessStartInfo
-            psi.Arguments = config.FilePath
+            psi.Arguments = filePath
             psi.FileName = "notepad.exe"
             System.Diagnostics.Process.Start(psi)
         End If
@@ -678,7 +684,7 @@ Partial Public Class NASSCOUtility
 
         If File.Exists(m_ShellFilePath) Then
             Try
-                System.Diagnostics.Process.Start(m_ShellFilePath)
+                Process.Start(m_ShellFilePath)
             Catch ex As Exception
 
             End Try

@@ -61,7 +61,7 @@ Public Class PACPGrade
             mstrGradingLogPath = My.Computer.FileSystem.SpecialDirectories.Temp & "\NASSCOGrading.log"
         End If
         If (System.IO.File.Exists(mstrGradingLogPath)) Then
-            System.Diagnostics.Process.Start(mstrGradingLogPath)
+            Process.Start(mstrGradingLogPath)
         End If
     End Sub
     Private Function OpenConnection() As Boolean
