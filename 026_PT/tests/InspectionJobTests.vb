@@ -161,4 +161,102 @@ Public Class InspectionJobTests
             DropLibrary("PrismaOld")
         End Try
     End Sub
+
+    ''' <summary>Answers a file dialog with File (its name box and Open button); other dialogs are noted and closed.</summary>
+    Private Shared Sub PickFile(f As Form, file As String, shown As List(Of String))
+        Dim all = Descendants(f).ToList()
+        Dim name = all.OfType(Of ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+        Dim open = all.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Open")
+        If name Is Nothing OrElse open Is Nothing Then shown.Add(f.Text) : f.Close() : Exit Sub
+        name.Text = file
+        open.PerformClick()
+    End Sub
+
+    Private Shared Iterator Function Descendants(c As Control) As IEnumerable(Of Control)
+        For Each child As Control In c.Controls
+            Yield child
+            For Each d In Descendants(child)
+                Yield d
+            Next
+        Next
+    End Function
+
+    <Fact>
+    Public Sub PR6_new_inspection_from_an_IPF_film_refuses_a_film_of_the_other_type()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Global.My.MySettings.Default.OverrideIPFTypeCheck = False
+        Dim file = NewLibrary("PrismaIPF")
+        Dim manholeFilm = VideoJobTests.MakeFilm("prisma-ipf-manhole", 3, True)
+        Dim mainlineFilm = VideoJobTests.MakeFilm("prisma-ipf-mainline", 3, False)
+        Try
+            Using w = MainWindow(show:=True)
+                Dim item = w.mnuFileMainlineNewIPF.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text.ToUpper() = "PRISMAIPF")
+                Dim shown As New List(Of String)
+                WithDialogs(Sub(f) PickFile(f, manholeFilm, shown), Sub() item.PerformClick())
+                Assert.Equal({"Wrong IPF Type"}, shown)
+                Assert.Null(w.ctlHeaderInfo.ConnData)
+                WithDialogs(Sub(f) PickFile(f, mainlineFilm, shown), Sub() item.PerformClick())
+                Assert.Equal(1, shown.Count)
+                Assert.Equal("PrismaIPF.ptd", Path.GetFileName(w.slblStagingPath.Text))
+                Assert.Equal(mainlineFilm, w.ctlHeaderInfo.MPEGPath)
+                Assert.False(Member(Of Boolean)(w, "mbolNeedIPF"))
+                Assert.Equal(Path.GetFileName(mainlineFilm), w.lblPanoramo1.Text)
+            End Using
+        Finally
+            DropLibrary("PrismaIPF")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR25_demo_header_then_report_preview_prints_the_open_manhole_inspection_to_a_PDF()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Global.My.MySettings.Default.AutoSave = True
+        Dim file = NewLibrary("PrismaReport")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Manhole")
+                Invoke(w, "mnuDebugLoadDemoHeader_Click", w, EventArgs.Empty)
+                Assert.Equal("Any Street", Member(Of TextBox)(w.MacpHeader, "txtStreet").Text)
+                Dim shown As New List(Of String)
+                WithDialogs(Sub(f)
+                                shown.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                                f.Close()
+                            End Sub, Sub() w.tsbPreviewReports.PerformClick())
+                Assert.Empty(shown)
+                Dim pdfs = Directory.GetFiles(Path.GetDirectoryName(db), "*.pdf")
+                Assert.Single(pdfs)
+                Assert.StartsWith("%PDF", IO.File.ReadAllText(pdfs(0)).Substring(0, 4))
+                Assert.Equal("Any Street", CStr(Scalar(db, "SELECT Street FROM Manholes")))
+            End Using
+        Finally
+            DropLibrary("PrismaReport")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Report_options_open_the_settings_on_the_open_inspection_s_template()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaOptions")
+        Try
+            Using w = MainWindow(show:=True)
+                NewInspection(w, file, "Mainline")
+                Assert.True(w.mnuToolsReportOptions.Enabled)
+                Dim template As String = Nothing, apply As Boolean, focused As Boolean
+                WithDialogs(Sub(f)
+                                Dim s = TryCast(f, Settings)
+                                If s IsNot Nothing Then
+                                    template = s.lvwTemplates.SelectedItems(0).Text
+                                    apply = s.tsbTemplateItemsApply.Enabled
+                                    focused = s.ActiveControl Is s.txtReport
+                                End If
+                                f.Close()
+                            End Sub, Sub() w.mnuToolsReportOptions.PerformClick())
+                Assert.Equal("PrismaOptions", template, ignoreCase:=True)
+                Assert.True(apply)
+                Assert.True(focused)
+            End Using
+        Finally
+            DropLibrary("PrismaOptions")
+        End Try
+    End Sub
 End Class

@@ -271,4 +271,49 @@ Public Class JobTests
             Assert.False(Global.My.MySettings.Default.OverrideIPFTypeCheck)
         End Using
     End Sub
+
+    ''' <summary>A message box's title and text.</summary>
+    Private Shared Function Said(f As Form) As String
+        Return f.Text & ": " & String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f))))
+    End Function
+
+    <Fact>
+    Public Sub PR2_product_switch_asks_to_restart_and_keeps_the_product_when_cancelled()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Using lic As New License
+            lic.EnableChangeProduct = True
+            lic.Show()
+            Application.DoEvents()
+            ' What a window manager does when it gives the dialog the focus (Xvfb has none).
+            Invoke(lic, "OnActivated", EventArgs.Empty)
+            Assert.True(lic.fraRegister.Enabled)
+            Assert.True(lic.optLicense1.Enabled)
+            Dim asked As New List(Of String)
+            WithDialogs(Sub(f)
+                            asked.Add(f.Text)
+                            f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Cancel").PerformClick()
+                        End Sub, Sub() lic.optLicense1.PerformClick())
+            Assert.Equal({"Restart Required"}, asked)
+            Assert.True(lic.optLicense0.Checked)
+            Assert.Equal(Global.My.MySettings.Products.MIRAVEL, Global.My.MySettings.Default.LicensedProduct)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PR2_licence_upgrade_takes_a_code_in_the_licence_dialog_and_refuses_a_wrong_one()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Using w = MainWindow()
+            Dim serial As String = Nothing
+            Dim shown As New List(Of String)
+            WithDialogs(Sub(f)
+                            If TypeOf f Is License Then serial = DirectCast(f, License).txtSerialNumber.Text Else shown.Add(Said(f))
+                            AnswerLicence(f, "0000-1111-2222-3333")
+                        End Sub,
+                        Sub() Invoke(w, "mnuToolsUpgradeProductLicense_Click", w, EventArgs.Empty))
+            Assert.False(String.IsNullOrEmpty(serial))
+            Assert.Single(shown)
+            Assert.Contains("not accepted", shown(0))
+            Assert.False(ElraVik.CodeValidate.IsLicensedv6("I", 0, "", "07D4-7719"))
+        End Using
+    End Sub
 End Class

@@ -11,7 +11,7 @@ Public Class VideoJobTests
 
     ''' <summary>An IPF-like film: a RIFF container of Frames JPEG frames (a pipe, its joint turning red
     ''' at frame 5) and, if Cloud, a "pcld" chunk with a PLY point cloud of 3 points.</summary>
-    Private Shared Function MakeFilm(name As String, frames As Integer, cloud As Boolean) As String
+    Friend Shared Function MakeFilm(name As String, frames As Integer, cloud As Boolean) As String
         Dim file = Path.Combine(Path.GetTempPath(), name & ".ipf")
         Dim chunks As New List(Of KeyValuePair(Of String, Byte()))
         For i = 0 To frames - 1

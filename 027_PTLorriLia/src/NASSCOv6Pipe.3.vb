@@ -627,7 +627,7 @@ Module NASSCOv6Pipe
         With C1PDF
             mFonts = New PrivateFontCollection
             ' Technical.ttf has to sit beside the executable; AddFontFile throws if it is missing.
-            sFontPath = Path.Combine(My.Application.Info.DirectoryPath, "Technical.ttf")
+            sFontPath = Path.Combine(Global.My.Application.Info.DirectoryPath, "Technical.ttf")
             mFonts.AddFontFile(sFontPath)
             mFontGraphLabels = New Font(mFonts.Families(0), 10)   'was Tahoma 8
 

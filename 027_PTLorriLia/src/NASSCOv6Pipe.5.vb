@@ -128,7 +128,7 @@ Partial Friend Module NASSCOv6Pipe
         Dim latestPath As String = Nothing
         Dim d As Single
         Dim vLatest As New Version("0.0.0.0")
-        CommonAppData = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), My.Application.Info.Title)
+        CommonAppData = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), Global.My.Application.Info.Title)
         ' With no file name, the base folder is returned without any search.
         If filename.Length = 0 Then Return CommonAppData
         filename = filename.Replace("/", "\")
@@ -180,7 +180,7 @@ Partial Friend Module NASSCOv6Pipe
                     System.IO.File.Move(s, latestPath)
                 Else
                     '   so there is no file in the common app data folder, is yet maybe one is in the designated root of the Startup Path, aka the application install directory
-                    s = System.IO.Path.Combine(My.Application.Info.DirectoryPath, filename)
+                    s = System.IO.Path.Combine(Global.My.Application.Info.DirectoryPath, filename)
                     If System.IO.File.Exists(s) Then
                         '   so it exists in the application directory, so move it
                         If Not System.IO.Directory.Exists(dfltDir) Then

@@ -79,7 +79,7 @@ Partial Public Class ReportPrinter6
 
     Public ReadOnly Property Version() As String
         Get
-            Version = My.Application.Info.Version.ToString
+            Version = Global.My.Application.Info.Version.ToString
         End Get
     End Property
 

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 ' WrapOverride: True stops header-row text from wrapping (ReportPrinter6.HeaderDraw).
-Namespace My
+Namespace Global.My
 
     <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(), _
      Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "10.0.0.0"), _
@@ -32,7 +32,7 @@ Namespace My
     End Class
 End Namespace
 
-Namespace My
+Namespace Global.My
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
@@ -40,9 +40,9 @@ Namespace My
     Friend Module MySettingsProperty
 
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
-        Friend ReadOnly Property Settings() As Global.PT.LorriLia.My.MySettings
+        Friend ReadOnly Property Settings() As Global.My.MySettings
             Get
-                Return Global.PT.LorriLia.My.MySettings.Default
+                Return Global.My.MySettings.Default
             End Get
         End Property
     End Module

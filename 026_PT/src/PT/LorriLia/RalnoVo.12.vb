@@ -354,6 +354,72 @@ Partial Public Class RalnoVo
         mnuToolsEnglishUnits.Checked = Not mnuToolsEnglishUnits.Checked
     End Sub
 
+    ''' <summary>Previews the open inspection's report: ReportPrinter6 (027) writes the PDF beside the
+    ''' inspection file and shows it in the PDF viewer. The inspection is saved first.</summary>
+    Private Sub tsbPreviewReports_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsbPreviewReports.Click
+        If ctlHeaderInfo.ConnData Is Nothing OrElse CheckSave() = DialogResult.Cancel Then Exit Sub
+        Dim WaitCursor As New MouseCursor
+        Try
+            Dim objReport As New ReportPrinter6
+            objReport.DBPath = ctlHeaderInfo.DBPath
+            objReport.TargetDirectory = Path.GetDirectoryName(ctlHeaderInfo.DBPath)
+            objReport.InspectionType = If(menuInspectionType = InspectionType.Manhole, ReportPrinter6.InspectionTypes.itManhole, ReportPrinter6.InspectionTypes.itMainline)
+            objReport.InspectionID = CStr(ctlHeaderInfo.Runs.RunID)
+            objReport.DetailGrid = lvwDetails.dgvDetails
+            objReport.ReportStart()
+        Catch ex As Exception
+            MessageBox.Show("Error previewing the report." & vbCrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            WaitCursor.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>The report options of the open inspection: the Settings dialog on its template, at the
+    ''' report's naming convention (and date/time formats), applied to the open file.</summary>
+    Private Sub mnuToolsReportOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsReportOptions.Click
+        Using frmSettings As New Settings With {.Icon = Me.Icon, .OpenDBPath = slblStagingPath.Text, .PTPanoramoMain = Me}
+            AddHandler frmSettings.Shown, Sub() frmSettings.txtReport.Focus()
+            frmSettings.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>Upgrades the licence of the licensed product (more modules): the licence dialog takes a
+    ''' new activation code for this machine's serial number, applied as at the start; the new
+    ''' modules are read at the next start.</summary>
+    Private Sub mnuToolsUpgradeProductLicense_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsUpgradeProductLicense.Click
+        Dim strType As String = "I"
+        If My.Settings.LicensedProduct = My.MySettings.Products.Aries Then strType = "M"
+        If My.Settings.LicensedProduct = My.MySettings.Products.DigiSewer Then strType = "D"
+        Dim intModules As Integer = -1
+        Dim strSerial As String = ""
+        Dim strError As String = ""
+        Dim bolV6 As Boolean = GenFuncs.Version6OrLaterLicensing()
+        Try
+            If bolV6 Then ElraVik.CodeValidate.IsLicensedv6(strType, intModules, strSerial, "07D4-7719") Else ElraVik.CodeValidate.IsLicensed(strType, intModules, strSerial, "07D4-7719")
+            If strSerial.Length <= 0 Then
+                MessageBox.Show("No serial number was found for this machine.", "Upgrade License", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
+            Using objLicense As New License With {.EnableChangeProduct = False}
+                objLicense.txtSerialNumber.Text = strSerial
+                If objLicense.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
+                Dim bolUpgraded As Boolean
+                If bolV6 Then
+                    bolUpgraded = ElraVik.CodeValidate.LicenseProductv6(strType, strSerial, objLicense.ActivationCode, intModules, strError, "07D4-7719")
+                Else
+                    bolUpgraded = ElraVik.CodeValidate.LicenseProduct(strType, strSerial, objLicense.ActivationCode, intModules, strError, "07D4-7719")
+                End If
+                If bolUpgraded Then
+                    MessageBox.Show("The license is upgraded.  Restart " & My.Application.Info.Title & " to use it.", "Upgrade License", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Else
+                    MessageBox.Show("The activation code was not accepted." & If(String.IsNullOrEmpty(strError), "", vbCrLf & strError), "Upgrade License", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End If
+            End Using
+        Catch ex As Exception
+            MessageBox.Show("Error upgrading the license." & vbCrLf & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
+
     Private Sub MainlineCustomerMenu_Click(ByVal sender As Object, ByVal e As EventArgs)
         If PTPACPUpgrade(DirectCast(sender, PTToolstripMenuItem).DBPath) Then StartNewInspection(DirectCast(sender, PTToolstripMenuItem).DBPath, InspectionType.Mainline)
     End Sub

@@ -174,7 +174,7 @@ on_Error:
 
             End If
             lngSpaceAfterTwips = rsReportHeaderRows.Fields("SpaceAfter").Value * 72
-            bolWrap = My.Settings.WrapOverride
+            bolWrap = Global.My.Settings.WrapOverride
             ' The first call passes True as the measure flag, so captions are only measured. The
             ' second call draws them. Both calls use the same Y.
             HeaderRowDraw(True, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfterTwips, False)
