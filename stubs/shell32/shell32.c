@@ -42,11 +42,6 @@ long long FindExecutableA(const char *lpFile, const char *lpDirectory, char *lpR
     return 42;
 }
 
-long long FindExecutable(const char *lpFile, const char *lpDirectory, char *lpResult)
-{
-    return FindExecutableA(lpFile, lpDirectory, lpResult);
-}
-
 /* SHGetFolderPath, as RalnoVo.GetAllUsersFolder calls it for CSIDL_COMMON_DOCUMENTS (46), the shared
  * documents folder where the templates are kept ("LorriLia Templates"). Here that folder is
  * $PUBLIC/Documents, or /usr/share/Public/Documents without $PUBLIC (Mono's CommonApplicationData
@@ -62,9 +57,4 @@ int SHGetFolderPath(void *hwnd, int csidl, void *token, int flags, char *path)
     if ((csidl & 0xff) != CSIDL_COMMON_DOCUMENTS || path == NULL) return E_INVALIDARG;
     snprintf(path, 260, "%s/Documents", (pub && *pub) ? pub : "/usr/share/Public");
     return S_OK;
-}
-
-int SHGetFolderPathA(void *hwnd, int csidl, void *token, int flags, char *path)
-{
-    return SHGetFolderPath(hwnd, csidl, token, flags, path);
 }
