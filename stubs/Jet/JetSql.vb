@@ -210,10 +210,12 @@ Friend Module JetSql
         "REFERENCES", "UNIQUE", "DROP", "ON", "INDEX"}
 
     ''' <summary>
-    ''' Translates one Jet statement to SQLite: #dates#, &amp; concatenation, DISTINCTROW, TOP n, Jet
-    ''' type names in DDL, COUNTER columns, and ? or @name parameters (bound by position).
+    ''' Translates one Jet statement to SQLite: #dates#, &amp; (and + beside text) concatenation,
+    ''' UPDATE … INNER JOIN, DISTINCTROW, TOP n, Jet type names in DDL, COUNTER columns, and ? or
+    ''' @name parameters (bound by position).
     ''' </summary>
     Friend Function Translate(stmt As List(Of Token)) As String
+        stmt = UpdateJoin(stmt)
         Dim s As List(Of Token) = Solid(stmt)
         If s.Count = 0 Then Return ""
         Dim isDdl As Boolean = (s(0).IsWord("CREATE") AndAlso s.Count > 1 AndAlso s(1).IsWord("TABLE")) OrElse s(0).IsWord("ALTER")
@@ -229,6 +231,9 @@ Friend Module JetSql
             If t.Kind = Tk.Sym AndAlso t.Text = "(" Then depth += 1
             If t.Kind = Tk.Sym AndAlso t.Text = ")" Then depth -= 1
             If t.Kind = Tk.Sym AndAlso t.Text = "&" Then
+                outp.Add(New Token(Tk.Sym, "||"))
+            ElseIf t.Kind = Tk.Sym AndAlso t.Text = "+" AndAlso (prev.Kind = Tk.Str OrElse (NextSolid(stmt, i + 1) > 0 AndAlso stmt(NextSolid(stmt, i + 1)).Kind = Tk.Str)) Then
+                ' Jet's + joins text to text.
                 outp.Add(New Token(Tk.Sym, "||"))
             ElseIf t.Kind = Tk.Sym AndAlso t.Text = "\" Then
                 ' Jet's integer division; SQLite divides integers as integers.
@@ -283,6 +288,71 @@ Friend Module JetSql
         Dim sql As String = Join(outp).Trim()
         If limit IsNot Nothing Then sql &= " LIMIT " & limit
         Return sql
+    End Function
+
+    ''' <summary>
+    ''' Jet's UPDATE a INNER JOIN b ON cond SET a.x = … [WHERE w] in SQLite's form (3.33+):
+    ''' UPDATE a SET x = … FROM b WHERE (cond) [AND (w)]; SQLite also names the columns to set
+    ''' without their table (UPDATE t AS a SET a.x = …). Other statements come back unchanged.
+    ''' </summary>
+    Private Function UpdateJoin(stmt As List(Of Token)) As List(Of Token)
+        Dim s As List(Of Token) = Solid(stmt)
+        If s.Count = 0 OrElse Not s(0).IsWord("UPDATE") Then Return stmt
+        Dim joinAt As Integer = -1, onAt As Integer = -1, setAt As Integer = -1, whereAt As Integer = stmt.Count
+        Dim depth As Integer = 0
+        For k As Integer = 0 To stmt.Count - 1
+            If stmt(k).Text = "(" Then depth += 1
+            If stmt(k).Text = ")" Then depth -= 1
+            If depth <> 0 Then Continue For
+            If setAt < 0 AndAlso joinAt < 0 AndAlso stmt(k).IsWord("JOIN") Then
+                joinAt = k
+            ElseIf setAt < 0 AndAlso joinAt >= 0 AndAlso onAt < 0 AndAlso stmt(k).IsWord("ON") Then
+                onAt = k
+            ElseIf setAt < 0 AndAlso stmt(k).IsWord("SET") Then
+                setAt = k
+            ElseIf setAt >= 0 AndAlso whereAt = stmt.Count AndAlso stmt(k).IsWord("WHERE") Then
+                whereAt = k
+            End If
+        Next
+        If setAt < 0 OrElse (joinAt >= 0 AndAlso onAt < 0) Then Return stmt
+        Dim headEnd As Integer = setAt
+        If joinAt >= 0 Then
+            Dim kind As Integer = joinAt - 1
+            While stmt(kind).Kind = Tk.Space : kind -= 1 : End While
+            If stmt(kind).IsWord("LEFT") OrElse stmt(kind).IsWord("RIGHT") Then Return stmt
+            headEnd = If(stmt(kind).IsWord("INNER"), kind, joinAt)
+        End If
+        Dim outp As New List(Of Token)(stmt.Take(headEnd))
+        outp.Add(stmt(setAt))
+        Dim itemStart As Boolean = True
+        depth = 0
+        For k As Integer = setAt + 1 To whereAt - 1
+            Dim t As Token = stmt(k)
+            If itemStart AndAlso t.Kind <> Tk.Space Then
+                itemStart = False
+                Dim dot As Integer = NextSolid(stmt, k + 1)
+                If dot > 0 AndAlso stmt(dot).Text = "." Then k = dot : Continue For
+            End If
+            If t.Text = "(" Then depth += 1
+            If t.Text = ")" Then depth -= 1
+            If depth = 0 AndAlso t.Text = "," Then itemStart = True
+            outp.Add(t)
+        Next
+        If joinAt < 0 Then
+            outp.AddRange(stmt.Skip(whereAt))
+            Return outp
+        End If
+        outp.AddRange(Tokenize(" FROM "))
+        outp.AddRange(stmt.Skip(joinAt + 1).Take(onAt - joinAt - 1))
+        outp.AddRange(Tokenize(" WHERE ("))
+        outp.AddRange(stmt.Skip(onAt + 1).Take(setAt - onAt - 1))
+        outp.AddRange(Tokenize(")"))
+        If whereAt < stmt.Count Then
+            outp.AddRange(Tokenize(" AND ("))
+            outp.AddRange(stmt.Skip(whereAt + 1))
+            outp.AddRange(Tokenize(")"))
+        End If
+        Return outp
     End Function
 
     Private Function IsTypePosition(prev As Token, prev2 As Token) As Boolean
@@ -373,6 +443,19 @@ Friend Module JetSql
             Return True
         End If
         If Not s(3).IsWord("ADD") Then Return False
+        If s.Any(Function(t) t.IsWord("NOT")) AndAlso Not s.Any(Function(t) t.IsWord("DEFAULT")) AndAlso
+           Scalar(conn, tx, "SELECT 1 FROM [" & table & "] LIMIT 1") IsNot Nothing Then
+            ' Jet adds a required column to a table that has rows (they hold Null until set); SQLite
+            ' refuses, so the column comes in holding '' and a rebuild then makes it required.
+            Dim col As String = s(If(s(4).IsWord("COLUMN"), 5, 4)).Name()
+            Exec(conn, tx, Translate(stmt) & " DEFAULT ''")
+            Rebuild(conn, tx, table, Sub(items)
+                                         For m As Integer = 0 To items.Count - 1
+                                             If String.Equals(ItemName(items(m)), col, StringComparison.OrdinalIgnoreCase) Then items(m) = items(m).Replace(" DEFAULT ''", "")
+                                         Next
+                                     End Sub)
+            Return True
+        End If
         Dim c As Integer = 4
         If s(4).IsWord("CONSTRAINT") Then c = 6
         If c >= s.Count OrElse Not (s(c).IsWord("PRIMARY") OrElse s(c).IsWord("FOREIGN") OrElse s(c).IsWord("UNIQUE")) Then Return False
