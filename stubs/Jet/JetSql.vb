@@ -389,8 +389,8 @@ Friend Module JetSql
     ''' <summary>
     ''' Runs a Jet batch on an open SQLite connection: each statement is translated and given its
     ''' share of the positional parameters. ALTER TABLE forms that SQLite lacks (ALTER COLUMN, ADD
-    ''' PRIMARY KEY, ADD CONSTRAINT) rebuild the table. The last statement's reader is returned when
-    ''' asked for, otherwise the rows affected.
+    ''' PRIMARY KEY, ADD CONSTRAINT, a NOT NULL column added to a table with rows) rebuild the table.
+    ''' The last statement's reader is returned when asked for, otherwise the rows affected.
     ''' </summary>
     Friend Function Run(conn As SQLiteConnection, tx As SQLiteTransaction, sql As String, params As IList(Of Object),
                         wantReader As Boolean, behavior As CommandBehavior, ByRef reader As SQLiteDataReader) As Integer
