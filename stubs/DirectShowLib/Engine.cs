@@ -187,11 +187,13 @@ namespace DirectShowLib.Engine
         public virtual void OnRun() { }
         public virtual void OnPause() { }
         public virtual void OnStop() { }
+        /// <summary>Called as the filter leaves Stopped; a failure HRESULT keeps it stopped.</summary>
+        public virtual int OnStarting() { return 0; }
 
         public int GetClassID(out Guid pClassID) { pClassID = GetType().GUID; return 0; }
         public int Stop() { foreach (var p in Pins) p.GotEOS = false; State = FilterState.Stopped; OnStop(); return 0; }
-        public int Pause() { var was = State; State = FilterState.Paused; if (was == FilterState.Stopped) foreach (var p in Pins) p.GotEOS = false; OnPause(); return 0; }
-        public int Run(long tStart) { State = FilterState.Running; OnRun(); return 0; }
+        public int Pause() { var was = State; if (was == FilterState.Stopped) { int hr = OnStarting(); if (hr < 0) return hr; } State = FilterState.Paused; if (was == FilterState.Stopped) foreach (var p in Pins) p.GotEOS = false; OnPause(); return 0; }
+        public int Run(long tStart) { if (State == FilterState.Stopped) { int hr = OnStarting(); if (hr < 0) return hr; } State = FilterState.Running; OnRun(); return 0; }
         public int GetState(int ms, out FilterState s) { s = State; return 0; }
         public int EnumPins(out IEnumPins ppEnum) { ppEnum = new ListEnum<IPin>(Pins.Cast<IPin>()); return 0; }
         public int FindPin(string Id, out IPin ppPin) { ppPin = Pins.FirstOrDefault(p => p.Name == Id); return ppPin == null ? Hr.VFW_E_NOT_FOUND : 0; }

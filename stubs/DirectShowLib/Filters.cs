@@ -333,6 +333,13 @@ namespace DirectShowLib
         }
         public override void OnRun() { lock (Sync) if (!begun) Begin(); }
         public override void OnStop() { Finish(); }
+        /// <summary>Opens the output as DirectShow's file writer does on leaving Stopped: a path that can't be created fails.</summary>
+        public override int OnStarting()
+        {
+            if (string.IsNullOrEmpty(fileName)) return 0;
+            try { using (new FileStream(fileName, FileMode.Create)) { } return 0; }
+            catch (Exception ex) { LastError = ex.Message; return ex.HResult < 0 ? ex.HResult : Hr.E_FAIL; }
+        }
 
         /// <summary>Closes ffmpeg's input, waits for the file, and joins a kept audio stream.</summary>
         public void Finish()

@@ -80,14 +80,15 @@ namespace DirectShowLib
         {
             if (state == FilterState.Stopped) runClock.Reset();
             state = FilterState.Running; runClock.Start();
-            foreach (var f in filters.Where(f => !(f is ISeekableSource) && !(f is ILiveSource)).ToList()) f.Run(0);
-            foreach (var f in filters.Where(f => f is ISeekableSource || f is ILiveSource).ToList()) f.Run(0);
+            // A filter that fails to start (a file writer whose output can't be opened) stops the graph.
+            foreach (var f in filters.Where(f => !(f is ISeekableSource) && !(f is ILiveSource)).Concat(filters.Where(f => f is ISeekableSource || f is ILiveSource)).ToList())
+            { int hr = f.Run(0); if (hr < 0) { Stop(); return hr; } }
             return 0;
         }
         public int Pause()
         {
             state = FilterState.Paused; runClock.Stop();
-            foreach (var f in filters.ToList()) f.Pause();
+            foreach (var f in filters.ToList()) { int hr = f.Pause(); if (hr < 0) { Stop(); return hr; } }
             return 0;
         }
         public int Stop()
