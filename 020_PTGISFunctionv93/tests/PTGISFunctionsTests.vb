@@ -107,4 +107,26 @@ Public Class PTGISFunctionsTests
         Assert.Equal("No Matching Feature", caption)
         AssertView(RunningMap(mapPath), 1100, 1000, 1500)
     End Sub
+
+    ' GF-1: under a window manager, which carries window states out after the call, LocateFeatures
+    ' (CheckInstance: minimise, then restore) leaves the ArcMap window restored with the features.
+    <Fact>
+    Public Sub LocateFeatures_LeavesArcMapRestoredUnderAWindowManager()
+        Dim wm As Process = Process.Start(New ProcessStartInfo("openbox") With {.UseShellExecute = False})
+        Try
+            Threading.Thread.Sleep(1000)
+            Dim caption As String = Nothing
+            Assert.True(Locate("Manholes", "MHID = 'MH-104'", 500, caption))
+            For i = 1 To 100
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Next
+            Dim rot As IAppROT = New AppROTClass
+            Dim arcMap = Enumerable.Range(0, rot.Count).Select(Function(i) rot(i)).First(Function(a) a.Templates.Count > 0 AndAlso a.Templates(0) = mapPath)
+            Assert.Equal(esriWindowState.esriWSNormal, CType(arcMap, IWindowPosition).State)
+        Finally
+            wm.Kill()
+            wm.WaitForExit()
+        End Try
+    End Sub
 End Class

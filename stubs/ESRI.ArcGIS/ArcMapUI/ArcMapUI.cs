@@ -99,9 +99,13 @@ namespace ESRI.ArcGIS.ArcMapUI
             }
             set
             {
-                window.WindowState = value == esriWindowState.esriWSMinimize ? System.Windows.Forms.FormWindowState.Minimized
+                var state = value == esriWindowState.esriWSMinimize ? System.Windows.Forms.FormWindowState.Minimized
                     : value == esriWindowState.esriWSMaximize ? System.Windows.Forms.FormWindowState.Maximized
                     : System.Windows.Forms.FormWindowState.Normal;
+                window.WindowState = state;
+                // The window manager carries the change out after this returns; a change made at once after it
+                // (minimise, then restore) would start from the old state and be lost: wait for it, a second at most.
+                for (int i = 0; i < 100 && window.WindowState != state; i++) { System.Windows.Forms.Application.DoEvents(); System.Threading.Thread.Sleep(10); }
             }
         }
     }
