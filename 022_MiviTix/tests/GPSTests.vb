@@ -246,6 +246,9 @@ Public Class GPSTests
         Assert.Equal(StopBits.Two, gps.mobjPort.StopBits)
         Assert.Equal(Handshake.None, gps.mobjPort.Handshake)
         gps.COMPortClose()
+        ' With parity the line opens again, as the host opens it after GPSConfigure's Test Connection.
+        Assert.True(gps.COMPortOpen(mobjLine.PortPath))
+        gps.COMPortClose()
         ' Back to the defaults for the next run.
         Using dlg As New ConfigureComm()
             dlg.Show()
