@@ -186,6 +186,12 @@ Public Class OverlayJobTests
             Try
                 overlay.GroutPressure.ZeroPressure()
                 Assert.True(u.WaitFor("{pz}"))
+                ' The title still reaches the unit after the zero.
+                overlay.TitleInfo.Text = "MH-12 to MH-13"
+                overlay.Style = IGOB.OverlayStyle.TitleOnly
+                overlay.Refresh(IDataRow.ValueType.Normal, True)
+                Until(Function() u.ScreenText.Contains("MH-12 to MH-13"))
+                Assert.Contains("MH-12 to MH-13", u.ScreenText)
             Finally
                 overlay.ReleaseObject()
             End Try

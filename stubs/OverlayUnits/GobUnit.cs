@@ -2,7 +2,8 @@
 // "}" commands in code page 1252 text. "{S" asks for the version, "{M" the number of fonts and
 // graphics, "{J"/"{K" which are fonts and graphics, "{N" the current font, "{R"/"{T" its columns
 // and rows (digits reversed), "{Fnnn" selects a font, "{P±nnnnn" presets the counter in tenths,
-// "{Q" asks for the counter, "{Ccrr" places text, "{AE" clears the screen.
+// "{Q" asks for the counter, "{Ccrr" places text, "{AE" clears the screen; a lower-case command
+// ("{zm}", "{pz}") runs to its "}".
 using System;
 using System.Text;
 
@@ -109,11 +110,12 @@ namespace OverlayUnits
                         if (rest.Length < 3) { placing = wasPlacing; return i; }
                         i += 3;
                         break;
-                    case 'z':
+                    case char _ when char.IsLower(k):   // "{zm}", "{pz}", ...: up to their "}"
                     {
                         int close = s.IndexOf('}', i);
                         if (close < 0) { placing = wasPlacing; return i; }
                         if (s.Substring(i, close - i + 1) == "{zm}") Send("{zm0}");
+                        Command(s.Substring(i + 1, close - i - 1));
                         i = close + 1;
                         break;
                     }
@@ -132,6 +134,8 @@ namespace OverlayUnits
 
         /// <summary>"}x...}" settings (sensor recording, lateral, location line); most only change what the unit shows.</summary>
         protected virtual void Setting(string body) { }
+        /// <summary>"{x...}" commands ("{pz}" zeroes the pressure).</summary>
+        protected virtual void Command(string body) { }
         protected virtual void StopReporting() { }
         /// <summary>"{Q": the counter is asked for (answered, or streamed from now on).</summary>
         protected abstract void Query();

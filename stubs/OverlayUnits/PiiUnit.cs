@@ -1,7 +1,7 @@
 // Stand-in for the Pii overlay unit (57600 8N1, XON/XOFF). After "{Q" it streams the counter as
 // "{fnnnnnn}" (tenths) and, while the program has switched their recording on ("}pw}", "}iw}",
-// "}gw}"), the pressure "{p..}" and inclination "{i..}" as 12-bit counts and the volume "{g....}"
-// as a big-endian float; "}5}" stops the stream.
+// "}gw}"), the pressure "{p..}" (above the zero that "{pz}" sets) and inclination "{i..}" as 12-bit
+// counts and the volume "{g....}" as a big-endian float; "}5}" stops the stream.
 using System;
 
 namespace OverlayUnits
@@ -17,12 +17,19 @@ namespace OverlayUnits
         public double PressureMax { get; set; } = 100;
         public double InclinationMin { get; set; } = -5;
         public double InclinationMax { get; set; } = 5;
+        /// <summary>The pressure that "{pz}" took as zero.</summary>
+        public double PressureZero { get; private set; }
 
         public PiiUnit(string port) : base(port) { }
         public PiiUnit(SerialLine line) : base(line) { }
 
         protected override void Query() => streaming = true;
         protected override void StopReporting() => streaming = false;
+
+        protected override void Command(string body)
+        {
+            if (body == "pz") PressureZero = Pressure;
+        }
 
         protected override void Setting(string body)
         {
@@ -43,7 +50,7 @@ namespace OverlayUnits
             if (!streaming) return;
             long tenths = (long)Math.Round(Counter * 10);
             Send("{f" + (tenths < 0 ? "-" + (-tenths).ToString("00000") : tenths.ToString("000000")) + "}");
-            if (pressureOn) SendCount("{p", Pressure / PressureMax);
+            if (pressureOn) SendCount("{p", (Pressure - PressureZero) / PressureMax);
             if (inclinationOn) SendCount("{i", (Inclination - InclinationMin) / (InclinationMax - InclinationMin));
             if (volumeOn)
             {
