@@ -468,6 +468,8 @@ Public Class PTDetailGrid
         Next
 
         dgvDetails.AutoResizeColumnHeadersHeight()
+        ' Mono sizes the band to the header font alone, and draws no header text in a band lower than its height plus 4.
+        dgvDetails.ColumnHeadersHeight = Math.Max(dgvDetails.ColumnHeadersHeight, dgvDetails.ColumnHeadersDefaultCellStyle.Font.Height + 4)
         Exit Sub
 
 ErrorHandler:

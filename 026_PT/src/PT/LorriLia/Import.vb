@@ -793,6 +793,7 @@ Partial Friend Class Import
         Dim strFields As String = ""
         Dim strData As String = ""
         Dim strDataComplete As String = ""
+        Dim strKeptFields As String = ""
         Dim intType As PTHeaderOCX.enuInspectionType = 0
         Dim intRows As Integer = 0
 
@@ -835,6 +836,7 @@ Partial Friend Class Import
                     Loop While Not strInput.Contains("[Inspection End]")
                     ' A block is kept only when it supplied both FIELDS= and DATA= lines.
                     If strData.Length > 0 And strFields.Length > 0 Then
+                        strKeptFields = strFields
                         If strDataComplete.Length <= 0 Then
                             strDataComplete = strData
                             intRows = 1
@@ -853,7 +855,7 @@ Partial Friend Class Import
                 Dim strCol() As String
                 Dim intCol As Integer
 
-                For Each strColumn In strFields.Split(";"c)
+                For Each strColumn In strKeptFields.Split(";"c)
                     dtHeader.Columns.Add(strColumn, GetType(String))
                 Next
                 strRow = strDataComplete.Split(New String() {vbCrLf}, StringSplitOptions.None)

@@ -50,7 +50,7 @@ Partial Public Class RalnoVo
         mobjPanorama.AutoSave = My.Settings.AutoSave
     End Sub
 
-    ''' <summary>Makes the Aries panomorph viewer, drawing into the panomorph and unfolded pictures, and its video player.</summary>
+    ''' <summary>Makes the Aries panomorph viewer, drawing into the panomorph and unfolded pictures, and its video player (shown in the video picture).</summary>
     Private Sub CreatePanomorphObjects()
         If mobjPanomorph IsNot Nothing Then mobjPanomorph.Dispose()
         If mobjPlayback IsNot Nothing Then mobjPlayback.Dispose()
@@ -61,6 +61,10 @@ Partial Public Class RalnoVo
         mobjPanomorph.AccelDivisor = My.Settings.AccelDivisor
         mobjPanomorph.PlayRate = My.Settings.PlayRate
         mobjPlayback = New PT.Media.PTPlayback
+        ' The video shows in picPanomorphVideo; a double click on it plays or pauses as on the picture.
+        mobjPlayback.Rendering.Dock = DockStyle.Fill
+        picPanomorphVideo.Controls.Add(mobjPlayback.Rendering)
+        AddHandler mobjPlayback.Rendering.DoubleClick, AddressOf mobjPanomorph_DoubleClick
     End Sub
 
     ''' <summary>Makes the DigiSewer scanner link; Initialize starts its engine from the program's folder.</summary>

@@ -220,6 +220,19 @@ Partial Public Class RalnoVo
                     mobjPanorama.ShowPanoramo()
                     lblPanoramo1.Text = Path.GetFileName(strIPF)
                 End If
+            ElseIf My.Settings.LicensedProduct = My.MySettings.Products.Aries AndAlso mobjPanomorph IsNot Nothing Then
+                ' Aries: the header's video (the MACP header's for a MACP manhole; beside the file when
+                ' relative) plays in the video view, and the pipe image (APF) of the same name beside it
+                ' loads into the viewer in the background.
+                Dim strVideo As String = If(mbolMACP, MacpHeader.VideoPath, ctlHeaderInfo.MPEGPath)
+                If strVideo.Length > 0 AndAlso Not Path.IsPathRooted(strVideo) Then strVideo = Path.Combine(Path.GetDirectoryName(DBPath), strVideo)
+                mobjPanomorph.UnloadPipe()
+                mobjPanomorph.NavigationString = ""
+                mobjPlayback.MediaFilePath = strVideo
+                If strVideo.Length > 0 Then
+                    lblPanoramo1.Text = Path.GetFileName(strVideo)
+                    If Not wrkLoadPanomorphImage.IsBusy Then wrkLoadPanomorphImage.RunWorkerAsync(Path.ChangeExtension(strVideo, ".apf"))
+                End If
             End If
 
             mbolOkToFillHeaderFromLast = NewInspection

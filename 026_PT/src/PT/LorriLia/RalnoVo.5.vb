@@ -485,7 +485,7 @@ Partial Public Class RalnoVo
             conInspect.Open()
 
             comInspect = conInspect.CreateCommand
-            comInspect.CommandText = "DELETE FROM MHRuns WHERE InspectionID = ?"
+            comInspect.CommandText = "DELETE FROM MHRuns WHERE MHRunID = ?"
             ' OleDb binds "?" placeholders by position, so the parameter name is not matched. Only
             ' the order of added parameters matters.
             comInspect.Parameters.AddWithValue("@InspectionID", intInspectionIDToDelete)

@@ -303,8 +303,8 @@ Public Class PTDetailGrid
         Set(value As DataTable)
             If Not IsNothing(value) Then
 
-                ' Rows are sized to the font plus 2 pixels.
-                dgvDetails.RowTemplate.Height = dgvDetails.Font.Height + 2
+                ' Mono's grid draws no cell text in rows lower than the font height plus 4.
+                dgvDetails.RowTemplate.Height = dgvDetails.Font.Height + 4
 
 
                 ' Selection events are suppressed while columns are regenerated. Otherwise
@@ -521,6 +521,8 @@ Public Class PTDetailGrid
         dgvDetails.ClearSelection()
 
         dgvDetails.AutoResizeColumnHeadersHeight()
+        ' Mono sizes the band to the header font alone, and draws no header text in a band lower than its height plus 4.
+        dgvDetails.ColumnHeadersHeight = Math.Max(dgvDetails.ColumnHeadersHeight, dgvDetails.ColumnHeadersDefaultCellStyle.Font.Height + 4)
         Exit Sub
 bye:
         Select Case Err.Number
@@ -854,6 +856,8 @@ bye:
         Next
 
         dgvDetails.AutoResizeColumnHeadersHeight()
+        ' Mono sizes the band to the header font alone, and draws no header text in a band lower than its height plus 4.
+        dgvDetails.ColumnHeadersHeight = Math.Max(dgvDetails.ColumnHeadersHeight, dgvDetails.ColumnHeadersDefaultCellStyle.Font.Height + 4)
         Exit Sub
 bye:
         Select Case Err.Number
