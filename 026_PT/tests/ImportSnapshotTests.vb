@@ -111,7 +111,8 @@ Public Class ImportSnapshotTests
     Public Sub PTH_keeps_the_blocks_of_the_inspection_type_and_their_customer()
         Dim source = TextFile("headers.pth",
             "[Inspection Begin]", "TYPE=1", "FIELDS=Street;City", "DATA=Manhole Rd;Nowhere", "[Inspection End]",
-            "[Inspection Begin]", "TYPE=2", "CUSTOMER=Springfield Works", "FIELDS=Street;City;Upstream_MH", "DATA=Main St;Springfield;MH-7", "[Inspection End]")
+            "[Inspection Begin]", "TYPE=2", "CUSTOMER=Springfield Works", "FIELDS=Street;City;Upstream_MH", "DATA=Main St;Springfield;MH-7", "[Inspection End]",
+            "[Inspection Begin]", "TYPE=1", "FIELDS=Street", "DATA=Back Lane", "[Inspection End]")
         Using w = Inspection(False)
             Dim pthCustomer As String = Nothing
             Dim dt = RunImport(w, source, after:=Sub(f) pthCustomer = f.PTHCustomer)
@@ -271,11 +272,12 @@ Public Class ImportSnapshotTests
         If Not IO.File.Exists(video) Then
             Process.Start("ffmpeg", "-loglevel error -y -f lavfi -i testsrc=size=320x240:rate=10 -t 3 -c:v mjpeg """ & video & """").WaitForExit()
         End If
-        Using w = Inspection(True)
-            SetField(w, "mbolMACP", True)
-            Dim playback As Object = Member(Of Object)(w, "mobjPlayback")
-            playback.MediaFilePath = video
-            Assert.True(CBool(playback.Play()))
+        Dim data = DataFile("component.ptd", Template, "INSERT INTO Manholes (MHID, Video_File) VALUES (1, 'component.avi')")
+        Using w = MainWindow(show:=True)
+            w.ProcessCommandLine(New ObjectModel.ReadOnlyCollection(Of String)({data}))
+            Dim playback = Member(Of PT.Media.PTPlayback)(w, "mobjPlayback")
+            w.toggPanomorph.SelectOption(2)
+            Invoke(w, "mobjPanomorph_DoubleClick", w.picPanomorphVideo, EventArgs.Empty)
             Threading.Thread.Sleep(800)
             Application.DoEvents()
             Invoke(w, "RegulateUI")

@@ -74,6 +74,14 @@ Public Class InspectionJobTests
                 Application.DoEvents()
                 Assert.Equal(1, w.lvwDetails.DataSource.Rows.Count)
                 Assert.Equal(location, CDbl(Scalar(db, "SELECT Footage FROM Details")), 3)
+                ' The list draws its header (light on black) and its row (dark on white).
+                Dim dgv = w.lvwDetails.dgvDetails
+                Using bmp As New Drawing.Bitmap(dgv.Width, dgv.Height)
+                    dgv.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+                    Dim header = dgv.ColumnHeadersHeight, row = dgv.Rows(0).Height
+                    Assert.Contains(Enumerable.Range(0, bmp.Width), Function(x) Enumerable.Range(0, header).Any(Function(y) bmp.GetPixel(x, y).R > 200))
+                    Assert.Contains(Enumerable.Range(0, bmp.Width), Function(x) Enumerable.Range(header, row).Any(Function(y) bmp.GetPixel(x, y).R < 60))
+                End Using
             End Using
         Finally
             DropLibrary("PrismaTag")
@@ -95,6 +103,10 @@ Public Class InspectionJobTests
                 w.tsbSaveInletOutlet.PerformClick()
                 Assert.Equal(1, w.lvwInletOutlets.ListCount)
                 Assert.Equal(1, w.ctlInletOutletPosition.DataLineCount())
+                w.lvwInletOutlets.SelectedIndex = 0
+                WithDialogs(Sub(f) f.Close(), Sub() w.tsbDeleteInletOutlet.PerformClick())
+                Assert.Equal(0, CInt(Scalar(db, "SELECT COUNT(*) FROM MHRuns")))
+                Assert.Equal(0, w.lvwInletOutlets.ListCount)
             End Using
         Finally
             DropLibrary("PrismaManhole")

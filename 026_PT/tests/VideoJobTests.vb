@@ -128,25 +128,63 @@ Public Class VideoJobTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub PR22_panomorph_video_view_plays_and_pauses_on_double_click()
-        Dim video = Path.Combine(Path.GetTempPath(), "prisma-panomorph.avi")
-        Using p = Process.Start(New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i testsrc2=size=160x120:rate=25 -t 2 -c:v mpeg4 " & video) With {.UseShellExecute = False})
+    ''' <summary>An Aries inspection file Name.ptd (one run) whose header names the video Name.avi beside it
+    ''' (2 s at 25 fps), with the pipe image Name.apf: 2 m of pipe, the video 1 s a metre.</summary>
+    Friend Shared Function AriesInspection(name As String) As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "prisma-aries")
+        Directory.CreateDirectory(dir)
+        Dim video = Path.Combine(dir, name & ".avi")
+        Using p = Process.Start(New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i testsrc2=size=160x120:rate=25 -t 2 -c:v mpeg4 """ & video & """") With {.UseShellExecute = False})
             p.WaitForExit()
         End Using
+        Using bmp As New Bitmap(90, 180)
+            Using g = Graphics.FromImage(bmp)
+                g.Clear(Color.Gray)
+                g.FillRectangle(Brushes.Red, 0, 90, 90, 4)
+            End Using
+            Using pipe = PT.Media.PanomorphBitmap.FromImage(bmp, "0,0" & vbCrLf & "1,10000000" & vbCrLf & "2,20000000" & vbCrLf)
+                Assert.True(pipe.ToFile(Path.Combine(dir, name & ".apf"), Global.TORVOTEC.Media.IRenviDex.ImageFormat.JPEG))
+            End Using
+        End Using
+        Dim db = Path.Combine(dir, name & ".ptd")
+        IO.File.Copy(Path.Combine(CommonFiles, "LorriLia Templates", "NASSCOv6.ptm"), db, True)
+        Using conn As New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & db)
+            conn.Open()
+            Using cmd As New OleDb.OleDbCommand("INSERT INTO Runs (RunID, MPEGPath) VALUES (1, ?)", conn)
+                cmd.Parameters.AddWithValue("@MPEGPath", name & ".avi")
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Return db
+    End Function
+
+    <Fact>
+    Public Sub PR22_PR14_an_opened_Aries_inspection_plays_its_video_loads_its_pipe_and_tags_at_the_video_s_place()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.Aries
+        Dim db = AriesInspection("aries run")
         Using w = MainWindow(show:=True)
+            w.ProcessCommandLine(New ObjectModel.ReadOnlyCollection(Of String)({db}))
+            Dim pipe = Member(Of PT.Media.RenviDex)(w, "mobjPanomorph")
+            For i = 1 To 50
+                If pipe.EndLocation > 0 Then Exit For
+                Threading.Thread.Sleep(100)
+                Application.DoEvents()
+            Next
+            Assert.Equal(2.0F, pipe.EndLocation)
             Dim playback = Member(Of PT.Media.PTPlayback)(w, "mobjPlayback")
-            playback.MediaFilePath = video
-            Invoke(w, "tsbPanomorph_Click", 2)
+            w.toggPanomorph.SelectOption(2)
             Assert.True(w.picPanomorphVideo.Visible)
-            Assert.False(w.picPanomorph.Visible)
             Invoke(w, "mobjPanomorph_DoubleClick", w.picPanomorphVideo, EventArgs.Empty)
             Assert.Equal(PT.Media.IPTPlayback.State.Running, playback.PlaybackState)
+            Threading.Thread.Sleep(1500)
             Invoke(w, "mobjPanomorph_DoubleClick", w.picPanomorphVideo, EventArgs.Empty)
             Assert.Equal(PT.Media.IPTPlayback.State.Paused, playback.PlaybackState)
-            Invoke(w, "tsbPanomorph_Click", 1)
+            ' Back on the pipe, at the place the video reached; F6 tags there.
+            w.toggPanomorph.SelectOption(1)
             Assert.True(w.picPanomorph.Visible)
+            Assert.True(pipe.Location >= 1.0F)
+            Invoke(w, "PTPanoramo_KeyDown", w, New KeyEventArgs(Keys.F6))
+            Assert.Equal(pipe.Location, w.ctlDetail.iLocation)
         End Using
     End Sub
 

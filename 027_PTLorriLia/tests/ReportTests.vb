@@ -188,6 +188,11 @@ Public Class ReportTests
         Assert.Equal("12", crack.Cells("Clock").FormattedValue)
         Assert.Equal("Crack Longitudinal", crack.Cells("Description").FormattedValue)
         Assert.Equal("Structural", crack.Cells("Category").FormattedValue)
+        ' The header band (light text on black) shows its text.
+        Using bmp As New Drawing.Bitmap(dgv.Width, dgv.Height)
+            dgv.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Assert.Contains(Enumerable.Range(0, bmp.Width), Function(x) Enumerable.Range(0, dgv.ColumnHeadersHeight).Any(Function(y) bmp.GetPixel(x, y).R > 200))
+        End Using
     End Sub
 
     <Fact>
