@@ -233,6 +233,9 @@ Partial Public Class RalnoVo
                     lblPanoramo1.Text = Path.GetFileName(strVideo)
                     If Not wrkLoadPanomorphImage.IsBusy Then wrkLoadPanomorphImage.RunWorkerAsync(Path.ChangeExtension(strVideo, ".apf"))
                 End If
+                ' The 3D / Video / Zoom bar switches between the pipe and the video; the pipe shows first.
+                toggPanomorph.Visible = True
+                toggPanomorph.SelectOption(1)
             End If
 
             mbolOkToFillHeaderFromLast = NewInspection
