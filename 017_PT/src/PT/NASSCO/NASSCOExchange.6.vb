@@ -531,6 +531,7 @@ ErrorHandler:
             'item is the PLACPGrade object ID. If an item is found with a matching key already in the collection
             'then that item is skipped. If an item is merged then the value is used.
             mcolIDLink = New Dictionary(Of String, Long)
+            mcolLatLink = New Dictionary(Of Long, Long)
 
             mrsPACPInspections = New ADOR.Recordset
             strSQL = "SELECT * FROM Inspections"

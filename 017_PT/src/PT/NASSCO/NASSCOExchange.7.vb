@@ -268,7 +268,12 @@ VBErrorHandler:
                     End If
                 End If
 
-                If bSkipLACPimport = False Then
+                If bSkipLACPimport = False AndAlso mcolLatLink.ContainsKey(lngInspectionID) Then
+                    ' A lateral imported with its pipe above: its connection gets the conditions here
+                    ' and is not looked up again as a duplicate.
+                    mImportLog.WriteLine("• Lateral Inspection:  Lateral " & mrsLACPInspections.Fields("Lateral_Segment_Reference").Value.ToString() & " imported with its pipe")
+                    ImportLatInspection(mcolLatLink(lngInspectionID))
+                ElseIf bSkipLACPimport = False Then
                     'Get the inspection name to enter into the import log
                     strManholeNumber = mrsLACPInspections.Fields("Lateral_Segment_Reference").Value.ToString()
                     strInspectionDate = ""

@@ -107,6 +107,9 @@ Partial Public Class NASSCOExchange
 
                 'code for adding data to MainLaterals (the Junctures table.)
                 Call MainLateralJunction(mrsPTRuns.Fields("RunID").Value, mrsPTLatInspections.Fields("ConnectionID").Value)
+                ' The lateral pass fills this connection with its conditions rather than finding it
+                ' again as a duplicate.
+                mcolLatLink(CLng(lrs.Fields("InspectionID").Value)) = PTLatInspectionID
 
                 lrs.MoveNext()
             End While
@@ -137,6 +140,9 @@ Partial Public Class NASSCOExchange
 
                 rs.Fields("RunID").Value = RunID
                 rs.Fields("ConnectionID").Value = ConnectionID
+                ' The lateral's position on the run, as just imported into its Connections row.
+                rs.Fields("Distance").Value = mrsPTLatInspections.Fields("Distance").Value
+                rs.Fields("Clock_Position").Value = mrsPTLatInspections.Fields("Clock_Position").Value
                 rs.Update()
 
             End If

@@ -205,6 +205,7 @@ Partial Public Class NASSCOExchange
     Private mconPLACP As ADODB.Connection
     Private mconPT As ADODB.Connection
     Private mcolIDLink As Dictionary(Of String, Long)
+    Private mcolLatLink As Dictionary(Of Long, Long) ' LACP InspectionID → ConnectionID of this import
 
     Private mstrStatus As String
     Private mdupeBehavior As DuplicateBehaviorConstants

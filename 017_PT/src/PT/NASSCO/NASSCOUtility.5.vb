@@ -279,8 +279,10 @@ Partial Public Class NASSCOUtility
             pnlStatus.Text = "Exporting Pipeline Data…"
         End If
 
-        ' The flag is set before NASSCOValidate is called, so validation runs with it already set.
+        ' The flags are set before NASSCOValidate is called, so validation runs with them already
+        ' set; an import flag left from an earlier import is cleared, so no import follows.
         mbExportAfterValidating = True
+        mbImportAfterValidating = False
         NASSCOValidate(ptfilepath, False, True)
         If pgbValiateStruct.Value <> pgbValiateStruct.Maximum Then
 

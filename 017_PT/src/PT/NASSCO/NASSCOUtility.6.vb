@@ -405,7 +405,7 @@ Partial Public Class NASSCOUtility
                 pnlCancelValidation.Visible = False
 
                 ' Export only happens when vbOK ends up True. It starts False and is set only in
-                ' this block, so a plain validation or an import never exports.
+                ' this block, which a plain validation or an import skips: both clear the flag.
                 If mbExportAfterValidating Then
                     If mNV.InvalidSource Then
                         okpartial = False
@@ -734,6 +734,7 @@ Partial Public Class NASSCOUtility
         If bGo Then
             mstrValidationSourceFile = txtFile_NASSCOExchange.Text
             mbImportAfterValidating = True
+            mbExportAfterValidating = False
 
             If optMH.Checked Then
                 mNX.MACPDBPath = txtFile_NASSCOExchange.Text

@@ -111,6 +111,7 @@ Partial Public Class NASSCOUtility
                     End If
 
                 Next ptdFile
+                mNoMessages = False
 
                 StatusClear()
 
