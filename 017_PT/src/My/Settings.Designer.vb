@@ -24,6 +24,15 @@ Namespace My
         End If
     End Sub
 #End Region
+
+        ' Mono writes a setting that still holds its default, unset in this run, as a blank value:
+        ' each is set to the value it holds before saving.
+        Public Overrides Sub Save()
+            For Each setting As Global.System.Configuration.SettingsProperty In Me.Properties
+                Me(setting.Name) = Me(setting.Name)
+            Next
+            MyBase.Save()
+        End Sub
         
         Public Shared ReadOnly Property [Default]() As MySettings
             Get
