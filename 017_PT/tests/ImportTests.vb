@@ -54,6 +54,19 @@ Public Class ImportTests
         Assert.Equal(2L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Details d JOIN Connections c ON d.ConnectionID = c.ConnectionID")))
     End Sub
 
+    ' The lateral keeps its place on its pipe (RunsConns) and is one connection, which the lateral
+    ' pass fills with its conditions rather than finding it as a duplicate.
+    <Fact>
+    Public Sub An_imported_lateral_keeps_its_place_on_its_pipe()
+        Dim dir = NewFolder("nu10lateral")
+        Dim mdb = ExchangeFile(dir, False)
+        Exec(mdb, "UPDATE LACP_Inspections SET Tap_Location = '55', Clock_Position = 3")
+        Dim ptl = NewLibrary(dir)
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Assert.Equal("MH1|55.0|3", Scalar(ptl, "SELECT group_concat(r.Upstream_MH || '|' || rc.Distance || '|' || rc.Clock_Position) FROM RunsConns rc JOIN Runs r ON r.RunID = rc.RunID"))
+        Assert.Equal("1|2", Scalar(ptl, "SELECT COUNT(DISTINCT c.ConnectionID) || '|' || COUNT(d.DetailID) FROM Connections c LEFT JOIN Details d ON d.ConnectionID = c.ConnectionID"))
+    End Sub
+
     <Fact>
     Public Sub Manholes_with_connections_are_imported()
         Dim dir = NewFolder("nu10mh")
@@ -147,6 +160,54 @@ Public Class ImportTests
         Assert.Equal(1L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")))
         Assert.True(File.Exists(Path.Combine(archive, "run1.mpg")))
         Assert.Equal(sourceKept, File.Exists(video))
+    End Sub
+
+    ' After an export through the form, Import imports: the exchange file (here with a faulty
+    ' inspection) gets the import warning, not the export one, and the library is filled.
+    <Fact>
+    Public Sub After_an_export_the_form_imports()
+        Dim dir = NewFolder("nu10afterexport")
+        Dim ptd = LorriLiaFile(dir)
+        Dim mdb = Path.Combine(dir, "Out.mdb")
+        Dim ptl = NewLibrary(dir)
+        Dim shown As New List(Of String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility AndAlso Not TypeOf d Is PT.BRAREZA.PTAdminCode)
+                               If dlg Is Nothing Then Return
+                               shown.Add(dlg.GetType().Name)
+                               dlg.DialogResult = DialogResult.OK
+                           End Sub
+        t.Start()
+        Using f As New NASSCOUtility
+            f.Show()
+            Application.DoEvents()
+            UtilityJobTests.EnterAdminCodes(f, "M_IM2")
+            Ctl(Of RadioButton)(f, "optPipeline").Checked = True
+            Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = ptd
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Ctl(Of Button)(f, "cmdExport").PerformClick()
+            WaitFor(Function() File.Exists(mdb) AndAlso CLng(Scalar(mdb, "SELECT COUNT(*) FROM Inspections")) > 0)
+            Exec(mdb, "DELETE FROM Conditions WHERE PACP_Code = 'AMH' AND Distance = 0")
+            shown.Clear()
+            Ctl(Of RadioButton)(f, "optImport").Checked = True
+            Ctl(Of RadioButton)(f, "optMedia_Leave").Checked = True
+            Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = ptl
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Ctl(Of Button)(f, "cmdImport").PerformClick()
+            WaitFor(Function() CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")) > 0)
+        End Using
+        t.Dispose()
+        Assert.Equal({"ImportWarning"}, shown.ToArray())
+        Assert.Equal(1L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")))
+    End Sub
+
+    Private Shared Sub WaitFor(done As Func(Of Boolean))
+        Dim t = Now
+        While Not done() AndAlso (Now - t).TotalSeconds < 30
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
     End Sub
 
     ' NU-16: in scan mode one inspection of the exchange file is picked for validation and

@@ -41,8 +41,8 @@ Friend Module TestData
     Friend Function LorriLiaFile(dir As String) As String
         Dim ptd = Path.Combine(dir, "Project.ptd")
         File.Copy(LorriLiaTemplate, ptd, True)
-        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, Certificate_Number, Owner, [Date], Upstream_MH, Downstream_MH, Direction_of_Survey, [Height_(Diameter)], Width, Shape, Material, Sewer_Use, Length_Surveyed, Purpose) VALUES (1,'Ann','U-123-456','City','2020-05-01','MH1','MH2','D',12,12,'C','VCP','SS',100,'A');" &
-                  "INSERT INTO Runs (RunID, Surveyor_Name, [Date], Upstream_MH, Downstream_MH, [Height_(Diameter)], Shape, Material) VALUES (2,'Bob','2020-05-02','MH2','MH3',12,'C','VCP');" &
+        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, Certificate_Number, Owner, [Date], Upstream_MH, Downstream_MH, Direction_of_Survey, [Height_(Diameter)], Width, Shape, Material, Sewer_Use, Length_Surveyed, Purpose) VALUES (1,'Ann','U-123-456','City','2020-05-01','MH1','MH2','D',12,12,'Circular','VCP','SS',100,'A');" &
+                  "INSERT INTO Runs (RunID, Surveyor_Name, [Date], Upstream_MH, Downstream_MH, [Height_(Diameter)], Shape, Material) VALUES (2,'Bob','2020-05-02','MH2','MH3',12,'Circular','VCP');" &
                   "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Position_From) VALUES (1,1,'AMH',0,NULL),(3,1,'CL',10,3),(4,1,'AMH',100,NULL);" &
                   "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage) VALUES (5,2,'CC',-3);" &
                   "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Percentage) VALUES (2,1,'MWL',0,5),(6,2,'MWL',0,5);")
@@ -52,11 +52,11 @@ Friend Module TestData
     ''' <summary>The LorriLia file with a lateral of run 1 (ConnectionID 7) and a manhole (MHID 5) with two pipes.</summary>
     Friend Function FullLorriLiaFile(dir As String) As String
         Dim ptd = LorriLiaFile(dir)
-        Exec(ptd, "INSERT INTO Connections (ConnectionID, Lateral_Segment_Reference, Surveyed_By, [Date], Distance, Clock_Position, [Height_(Diameter)], Shape, Material) VALUES (7,'L1','Ann','2020-05-01',40,9,6,'C','PVC');" &
+        Exec(ptd, "INSERT INTO Connections (ConnectionID, Lateral_Segment_Reference, Surveyed_By, [Date], Distance, Clock_Position, [Height_(Diameter)], Shape, Material) VALUES (7,'L1','Ann','2020-05-01',40,9,6,'Circular','PVC');" &
                   "INSERT INTO RunsConns (RunID, ConnectionID, Distance, Clock_Position) VALUES (1,7,40,9);" &
                   "INSERT INTO Details (DetailID, ConnectionID, ConditionCode, Footage) VALUES (20,7,'AMH',0),(21,7,'CL',5);" &
                   "INSERT INTO Manholes (MHID, Manhole_Number, Surveyed_By, [Date], [Time]) VALUES (5,'MH9','Ann','2020-05-04','10:30');" &
-                  "INSERT INTO MHRuns (MHRunID, MHID, Pipe_Number, Clock_Position, Outgoing, Material, Shape, Diam_1, Special_Condition, Video_Path) VALUES (1,5,1,6,0,'PVC','C',8,'None',''),(2,5,2,12,1,'VCP','C',10,'None','');" &
+                  "INSERT INTO MHRuns (MHRunID, MHID, Pipe_Number, Clock_Position, Outgoing, Material, Shape, Diam_1, Special_Condition, Video_Path) VALUES (1,5,1,6,0,'PVC','Circular',8,'None',''),(2,5,2,12,1,'VCP','Circular',10,'None','');" &
                   "INSERT INTO Details (DetailID, MHID, ConditionCode, Footage, Component) VALUES (30,5,'MWL',1,'D');")
         Return ptd
     End Function

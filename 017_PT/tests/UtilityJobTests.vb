@@ -166,6 +166,22 @@ Public Class UtilityJobTests
         Assert.Contains("<setting name=""ExportVersionTarget""", File.ReadAllText(WaitForLog(log)))
     End Sub
 
+    ' NU-14: a first save writes each setting left at its default with that default (Mono wrote
+    ' it blank, and the next start read the blank).
+    <Fact>
+    Public Sub A_first_save_keeps_the_defaults_of_settings_not_set()
+        Dim type = GetType(NASSCOUtility).Assembly.GetType("My.MySettings")
+        Dim settings = CType(type.GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings.Save()
+        File.Delete(Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories).OrderBy(Function(f) File.GetLastWriteTime(f)).Last())
+        CType(Activator.CreateInstance(type, True), Configuration.ApplicationSettingsBase).Save()
+        Dim started = CType(Activator.CreateInstance(type, True), Configuration.ApplicationSettingsBase)
+        For Each setting As Configuration.SettingsProperty In started.Properties
+            Dim value = started(setting.Name)
+            If CStr(setting.DefaultValue) <> "" Then Assert.True(CStr(started.PropertyValues(setting.Name).SerializedValue) <> "", setting.Name & " was saved blank")
+        Next
+    End Sub
+
     ''' <summary>Puts a program of that name first on PATH; it notes the file it is given.</summary>
     Private Shared Function StandIn(dir As String, name As String) As String
         Dim program = Path.Combine(dir, name)

@@ -10,7 +10,7 @@ Public Class ValidationTests
     End Class
 
     ''' <summary>Runs the procedural validation the utility starts and waits for FileValidated.</summary>
-    Private Shared Function Validate(ptd As String, Optional proceduralOnly As Boolean = True) As Result
+    Private Shared Function Validate(ptd As String, Optional proceduralOnly As Boolean = True, Optional macp As Boolean = False) As Result
         Dim done As New Threading.ManualResetEvent(False)
         Dim v As New NASSCOValidate
         AddHandler v.FileValidated, Sub(f, a) done.Set()
@@ -19,7 +19,7 @@ Public Class ValidationTests
         v.ValidationMajorVersion = 6
         v.NoMessages = True
         v.ProceduralOnly = proceduralOnly
-        v.ValidateNASSCOData(False)
+        v.ValidateNASSCOData(macp)
         Dim t = Now
         While Not done.WaitOne(50) AndAlso (Now - t).TotalSeconds < 60
             Application.DoEvents()
@@ -49,15 +49,23 @@ Public Class ValidationTests
     <Fact>
     Public Sub Procedural_rules_on_good_and_bad_rows()
         Dim ptd = LorriLiaFile(NewFolder("rules"))
-        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, [Date], Upstream_MH, Downstream_MH, [Height_(Diameter)], Width, Shape, Material) VALUES (3,'Cy','2020-05-03','MH3','MH4',12,12,'C','VCP');" &
+        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, [Date], Upstream_MH, Downstream_MH, [Height_(Diameter)], Width, Shape, Material) VALUES (3,'Cy','2020-05-03','MH3','MH4',12,12,'Circular','VCP');" &
                   "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage) VALUES (10,3,'AMH',0),(12,3,'AMH',50),(13,3,'OBR',60);INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Percentage) VALUES (11,3,'MWL',0,5);")
         Dim r = Validate(ptd)
         Assert.Empty(ProblemsOf(r, 1))
         Dim bad = ProblemsOf(r, 2)
         Assert.Contains(bad, Function(p) p.Contains("start with an Access Point"))
         Assert.Contains(bad, Function(p) p.Contains("[CC]") AndAlso p.Contains("clock position"))
-        Assert.Contains(bad, Function(p) p.Contains("non-zero Pipe Width"))
         Assert.Contains(ProblemsOf(r, 3), Function(p) p.Contains("beyond the ending access point"))
+    End Sub
+
+    ' NU-8: a circular pipe (Shape as the header control, exporter and importer write it) needs
+    ' no width, nor a circular manhole connection a Diam_2.
+    <Fact>
+    Public Sub Circular_pipes_and_connections_need_one_dimension()
+        Dim ptd = FullLorriLiaFile(NewFolder("nu8circular"))
+        Assert.DoesNotContain(ProblemsOf(Validate(ptd), 2), Function(p) p.Contains("Pipe Width"))
+        Assert.DoesNotContain(ProblemsOf(Validate(ptd, macp:=True), 5), Function(p) p.Contains("Diam_2"))
     End Sub
 
     ' The structural pass (through the Jet stand-in) runs beside the procedural one and the
