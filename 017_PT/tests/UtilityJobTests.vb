@@ -166,6 +166,34 @@ Public Class UtilityJobTests
         Assert.Contains("<setting name=""ExportVersionTarget""", File.ReadAllText(WaitForLog(log)))
     End Sub
 
+    ' NU-15: after an export, a double-click on the status shows the export log in Notepad.
+    <Fact>
+    Public Sub Status_shows_the_last_export_log_in_Notepad()
+        Dim dir = NewFolder("nu15log")
+        Dim log = StandIn(dir, "notepad.exe")
+        Dim mdb = Path.Combine(dir, "Out.mdb")
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility)
+                               If dlg IsNot Nothing Then dlg.DialogResult = DialogResult.OK
+                           End Sub
+        t.Start()
+        Using f = Started()
+            Ctl(Of RadioButton)(f, "optPipeline").Checked = True
+            Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = LorriLiaFile(dir)
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Ctl(Of Button)(f, "cmdExport").PerformClick()
+            While Not File.Exists(mdb) OrElse CLng(Scalar(mdb, "SELECT COUNT(*) FROM Inspections")) = 0
+                Application.DoEvents()
+            End While
+            Invoke(f, "pnlStatus_DoubleClick", f, EventArgs.Empty)
+        End Using
+        t.Dispose()
+        Dim shown = WaitForLog(log).Replace("\", "/")
+        Assert.EndsWith("PACP+LACP Export.log", shown)
+        Assert.True(File.Exists(shown), shown)
+    End Sub
+
     ' NU-14: a first save writes each setting left at its default with that default (Mono wrote
     ' it blank, and the next start read the blank).
     <Fact>

@@ -397,7 +397,8 @@ Partial Public Class NASSCOUtility
     Private Sub pnlStatus_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles pnlStatus.DoubleClick
         If IO.File.Exists(mstrMessageFile) Then
             Dim myInfo As New ProcessStartInfo
-            myInfo.Arguments = mstrMessageFile
+            ' Quoted: Mono reads a bare \ in the arguments as an escape and drops it.
+            myInfo.Arguments = """" & mstrMessageFile & """"
             myInfo.FileName = "notepad.exe"
 
             Process.Start(myInfo)
