@@ -36,6 +36,24 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub PR1_licence_dialog_closed_after_a_wrong_code_ends_the_gate_and_shows_its_cancel_button()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Using w = MainWindow()
+            Dim tries As Integer = 0
+            Dim cancelShown As Boolean = True
+            Dim args As Object() = {5, True}
+            WithDialogs(Sub(f)
+                            Dim lic = TryCast(f, License)
+                            If lic IsNot Nothing Then tries += 1 : cancelShown = cancelShown AndAlso lic.ClientRectangle.Contains(lic.cmdCancel.Bounds)
+                            If tries = 2 Then f.Close() Else AnswerLicence(f, If(tries = 1, "0000-1111-2222-3333", Nothing))
+                        End Sub,
+                        Sub() Invoke(w, "LicenseProduct", args))
+            Assert.Equal(2, tries)
+            Assert.True(cancelShown)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PR1_start_behind_the_gate_lists_templates_and_sets_the_menus()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim lib1 = NewLibrary("PrismaStart")

@@ -351,6 +351,9 @@ Partial Public Class RalnoVo
                 bolTopMost = False
                 SplashScreenTopMost(False)
 
+                ' Mono's ShowDialog keeps the last result, so a dialog shown again and closed from its
+                ' title bar would hand back the previous OK.
+                objLicense.DialogResult = Windows.Forms.DialogResult.None
                 If objLicense.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit While
 
                 Dim strError_Code_3 As String

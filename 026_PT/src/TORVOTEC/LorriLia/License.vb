@@ -150,6 +150,9 @@ Friend Class License
         Dim k As Integer
         Dim tbNewField As System.Windows.Forms.TextBox
         Try
+            ' Under Mono the form's auto-scaling sizes the form (running Resize) before it scales the
+            ' children, so the layout is run again on the scaled form.
+            frmLicense_Resize(Me, EventArgs.Empty)
             Me.Text = My.Application.Info.Title & " - Register License"
             lblInvalidCode.Text = "Invalid " & My.Application.Info.Title & " Activation Code"
 
