@@ -56,7 +56,7 @@ Public Class CodeValidate
     End Function
 
     ''' <summary>The activation code for a customer's serial number (the vendor's side).</summary>
-    Public Shared Function ProduceLicenseKey(ByVal Code As String, ByVal Product As String, ByVal [Mod] As Integer, ByVal Period As Integer, ByVal RegCode As String) As String
+    Friend Shared Function ProduceLicenseKey(ByVal Code As String, ByVal Product As String, ByVal [Mod] As Integer, ByVal Period As Integer, ByVal RegCode As String) As String
         Try
             If String.IsNullOrEmpty(Code) OrElse String.IsNullOrEmpty(Product) Then Return ""
             Dim strKey As String = ([Mod] And &HFFFF).ToString("X4") & (Period And &HFFFF).ToString("X4")

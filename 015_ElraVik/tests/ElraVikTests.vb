@@ -15,12 +15,13 @@ Public Class ElraVikTests
     End Sub
 
     ' EV-2: the machine's hardware ID is nine characters (xxxx-xxxx); the key function stays shut
-    ' without its passphrase.
+    ' without its passphrase, and no other public member makes a key.
     <Fact>
     Public Sub FingerPrintGivesNineCharacterIdAndKeyComNeedsPassphrase()
         Dim objFingerPrint As New FingerPrint
         Assert.Matches("^[0-9A-F]{4}-[0-9A-F]{4}$", FingerPrint.Value())
         Assert.Equal("", objFingerPrint.KeyCom("wrong", "A01B-09B0", "I", 3, 0))
+        Assert.Null(GetType(CodeValidate).GetMethod("ProduceLicenseKey"))
     End Sub
 
     ' EV-3: a client's commands reach the server's DataReceived and come back with its reply, also
