@@ -65,20 +65,27 @@ Friend Module Behind
         Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Northwind Systems\LorriLia Scan\Prefs\" & name, False)
     End Sub
 
-    ''' <summary>Runs Job while a timer answers each modal dialog it opens with Answer.</summary>
+    ''' <summary>Runs Job while a timer answers each modal dialog it opens with Answer. A modal box that
+    ''' opens inside an answer (nothing answers it) is closed with that dialog, and the test fails.</summary>
     Friend Sub WithDialogs(answer As Action(Of Form), job As Action)
         Dim answered As New Dictionary(Of Form, DateTime)
-        Using tmr As New Timer With {.Interval = 300}
+        Dim answering As Form = Nothing, stuck As String = Nothing
+        Using tmr As New Timer With {.Interval = 300}, watch As New Timer With {.Interval = 500}
             AddHandler tmr.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                          If f.Modal AndAlso f.Visible AndAlso (Not answered.ContainsKey(f) OrElse (DateTime.Now - answered(f)).TotalSeconds > 1) Then
                                              answered(f) = DateTime.Now
-                                             answer(f)
+                                             answering = f : answer(f) : answering = Nothing
                                          End If
                                      Next
                                  End Sub
-            tmr.Start()
+            AddHandler watch.Tick, Sub()
+                                       Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) answering IsNot Nothing AndAlso f.Modal AndAlso f.Visible AndAlso Not answered.ContainsKey(f))
+                                       If box IsNot Nothing Then stuck = box.Text : box.Close() : answering.Close()
+                                   End Sub
+            tmr.Start() : watch.Start()
             job()
         End Using
+        If stuck IsNot Nothing Then Throw New Xunit.Sdk.XunitException("A box opened inside an answered dialog: " & stuck)
     End Sub
 End Module
