@@ -141,7 +141,7 @@ Partial Public Class RalnoVo
                         Case PTHeaderOCX.enuInspectionType.ptMainline
                             'Start a New MainLine Inspection with the last used database
                             'locate the last used database for mainline, and set is as current context
-                            For Each objItem As PTToolstripMenuItem In mnuFileMainline.DropDownItems
+                            For Each objItem As PTToolstripMenuItem In mnuFileMainlineNew.DropDownItems
                                 ' Matches by file name without extension, ignoring case. The
                                 ' stored name "sewer" matches C:\DB\Sewer.mdb. Only the first
                                 ' match is tried, even if the upgrade fails.
@@ -157,7 +157,7 @@ Partial Public Class RalnoVo
                         Case PTHeaderOCX.enuInspectionType.ptManhole
                             'Start a New Manhole Inspection with the last used database
                             'locate the last used database for manhole, and set it as current context
-                            For Each objItem As PTToolstripMenuItem In mnuFileManhole.DropDownItems
+                            For Each objItem As PTToolstripMenuItem In mnuFileManholeNew.DropDownItems
                                 If Path.GetFileNameWithoutExtension(objItem.DBPath).ToUpper = My.Settings.LastInspection.Name.ToUpper Then
                                     If PTPACPUpgrade(objItem.DBPath) = True Then
                                         Call StartNewInspection(objItem.DBPath, InspectionType.Manhole)
