@@ -503,6 +503,7 @@ Partial Class RalnoVo
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tpgHeader.BackColor = System.Drawing.Color.Transparent
+        Me.tpgHeader.ContextMenuStrip = Me.mnuPopupHeader
         Me.tpgHeader.Controls.Add(Me.ctlHeaderInfo)
         Me.tpgHeader.ForeColor = System.Drawing.SystemColors.ControlText
         Me.HelpProvider1.SetHelpKeyword(Me.tpgHeader, "2602")
@@ -536,6 +537,7 @@ Partial Class RalnoVo
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tpgInletOutlet.BackColor = System.Drawing.Color.Transparent
+        Me.tpgInletOutlet.ContextMenuStrip = Me.mnuPopupHeader
         Me.tpgInletOutlet.Controls.Add(Me.spltInletOutlet)
         Me.HelpProvider1.SetHelpKeyword(Me.tpgInletOutlet, "2602")
         Me.HelpProvider1.SetHelpNavigator(Me.tpgInletOutlet, System.Windows.Forms.HelpNavigator.TopicId)
@@ -698,6 +700,7 @@ Partial Class RalnoVo
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.tpgIncident.BackColor = System.Drawing.Color.Transparent
+        Me.tpgIncident.ContextMenuStrip = Me.mnuPopupIncident
         Me.tpgIncident.Controls.Add(Me.ctlDetail)
         Me.HelpProvider1.SetHelpKeyword(Me.tpgIncident, "2602")
         Me.HelpProvider1.SetHelpNavigator(Me.tpgIncident, System.Windows.Forms.HelpNavigator.TopicId)
