@@ -534,11 +534,11 @@ Partial Public Class RalnoVo
         Exit Sub
     End Sub
 
-    Private Sub tsbUnfoldedView_Click(sender As Object, e As System.EventArgs) Handles tsbUnfoldedView.Click
+    Private Sub tsbUnfoldedView_Click(sender As Object, e As System.EventArgs) Handles tsbUnfoldedView.Click, mnuToolsShowUnfoldedView.Click
         ShowUnfoldedView()
     End Sub
 
-    Private Sub tsbMIRAVELSettings_Click(sender As Object, e As EventArgs) Handles tsbMIRAVELSettings.Click
+    Private Sub tsbMIRAVELSettings_Click(sender As Object, e As EventArgs) Handles tsbMIRAVELSettings.Click, mnuToolsPanoramoSettings.Click
         PanoramoSettings()
     End Sub
 
