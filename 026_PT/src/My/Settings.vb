@@ -13,6 +13,14 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>Mono writes a setting that is not read, or keeps its default, as a blank value, so each is set to its value before a save.</summary>
+        Public Overrides Sub Save()
+            For Each prop As Global.System.Configuration.SettingsProperty In Me.Properties
+                Me(prop.Name) = Me(prop.Name)
+            Next
+            MyBase.Save()
+        End Sub
+
         ''' <summary>The product the program runs as and is licensed for.</summary>
         Public Enum Products
             None
