@@ -162,6 +162,50 @@ Public Class InspectionJobTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub PR5_F3_starts_a_new_inspection_from_the_last_template()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaF3")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Mainline")
+                w.ctlHeaderInfo.Runs.Fields("Street").Data = "Elm Street"
+                Assert.True(CBool(Invoke(w, "SaveData")))
+                WithDialogs(Sub(f) Answer(f, "Yes"), Sub() Invoke(w, "PTPanoramo_KeyDown", w, New KeyEventArgs(Keys.F3)))
+                Assert.NotEqual(db, w.slblStagingPath.Text)
+                Assert.Equal("PrismaF3.ptd", Path.GetFileName(w.slblStagingPath.Text))
+            End Using
+        Finally
+            DropLibrary("PrismaF3")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR18_right_click_on_the_header_and_incident_pages_opens_their_menus()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaPopup")
+        Try
+            Using w = MainWindow(show:=True)
+                NewInspection(w, file, "Mainline")
+                Dim shown As New List(Of String)
+                For Each page In {1, 2}
+                    Invoke(w, "tabData_SelectedIndexChanged", page)
+                    Dim menu = If(page = 1, w.tpgHeader, w.tpgIncident).ContextMenuStrip
+                    WithDialogs(Sub(f)
+                                    shown.Add(f.Text)
+                                    f.Close()
+                                End Sub, Sub()
+                                             menu.Show(w, Drawing.Point.Empty)
+                                             menu.Items(0).PerformClick()
+                                         End Sub)
+                Next
+                Assert.Equal({"Header Sort Order", "Incident Configuration"}, shown)
+            End Using
+        Finally
+            DropLibrary("PrismaPopup")
+        End Try
+    End Sub
+
     ''' <summary>Answers a file dialog with File (its name box and Open button); other dialogs are noted and closed.</summary>
     Private Shared Sub PickFile(f As Form, file As String, shown As List(Of String))
         Dim all = Descendants(f).ToList()
@@ -204,6 +248,29 @@ Public Class InspectionJobTests
             End Using
         Finally
             DropLibrary("PrismaIPF")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PR19_PR20_tools_menu_shows_the_unfolded_view_and_the_panoramo_settings()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaTools")
+        Dim film = VideoJobTests.MakeFilm("prisma-tools", 4, False)
+        Try
+            Using w = MainWindow(show:=True)
+                Dim item = w.mnuFileMainlineNewIPF.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text.ToUpper() = "PRISMATOOLS")
+                Dim shown As New List(Of String)
+                WithDialogs(Sub(f) PickFile(f, film, shown), Sub() item.PerformClick())
+                WithDialogs(Sub(f)
+                                shown.Add(f.Text)
+                                f.Close()
+                            End Sub, Sub() w.mnuToolsPanoramoSettings.PerformClick())
+                w.mnuToolsShowUnfoldedView.PerformClick()
+                Assert.Single(shown)
+                Assert.True(Member(Of Form)(w, "mfrmUnfoldedView").Visible)
+            End Using
+        Finally
+            DropLibrary("PrismaTools")
         End Try
     End Sub
 

@@ -290,6 +290,18 @@ Public Class JobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PR23_a_save_keeps_the_defaults_of_the_settings_not_read_in_that_run()
+        ' Fresh settings: Mono keeps this run's user.config under a folder named after the app domain.
+        For Each config In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories).Where(Function(f) f.Contains(AppDomain.CurrentDomain.FriendlyName & "_"))
+            IO.File.Delete(config)
+        Next
+        Dim run As New Global.My.MySettings()
+        Assert.Equal(Global.My.MySettings.Products.None, run.LicensedProduct)
+        run.Save()
+        Assert.Equal("C:\Program Files\MIRAVEL\MIRAVEL Scanner.exe", New Global.My.MySettings().MIRAVELScannerLocation)
+    End Sub
+
     ''' <summary>A message box's title and text.</summary>
     Private Shared Function Said(f As Form) As String
         Return f.Text & ": " & String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) CStr(x.GetValue(f))))
