@@ -36,6 +36,24 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub PR1_licence_dialog_closed_after_a_wrong_code_ends_the_gate_and_shows_its_cancel_button()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Using w = MainWindow()
+            Dim tries As Integer = 0
+            Dim cancelShown As Boolean = True
+            Dim args As Object() = {5, True}
+            WithDialogs(Sub(f)
+                            Dim lic = TryCast(f, License)
+                            If lic IsNot Nothing Then tries += 1 : cancelShown = cancelShown AndAlso lic.ClientRectangle.Contains(lic.cmdCancel.Bounds)
+                            If tries = 2 Then f.Close() Else AnswerLicence(f, If(tries = 1, "0000-1111-2222-3333", Nothing))
+                        End Sub,
+                        Sub() Invoke(w, "LicenseProduct", args))
+            Assert.Equal(2, tries)
+            Assert.True(cancelShown)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PR1_start_behind_the_gate_lists_templates_and_sets_the_menus()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim lib1 = NewLibrary("PrismaStart")
@@ -270,6 +288,18 @@ Public Class JobTests
             Invoke(w, "mnuToolsOverrideIPFTypeCheck_Click", w, EventArgs.Empty)
             Assert.False(Global.My.MySettings.Default.OverrideIPFTypeCheck)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PR23_a_save_keeps_the_defaults_of_the_settings_not_read_in_that_run()
+        ' Fresh settings: Mono keeps this run's user.config under a folder named after the app domain.
+        For Each config In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories).Where(Function(f) f.Contains(AppDomain.CurrentDomain.FriendlyName & "_"))
+            IO.File.Delete(config)
+        Next
+        Dim run As New Global.My.MySettings()
+        Assert.Equal(Global.My.MySettings.Products.None, run.LicensedProduct)
+        run.Save()
+        Assert.Equal("C:\Program Files\MIRAVEL\MIRAVEL Scanner.exe", New Global.My.MySettings().MIRAVELScannerLocation)
     End Sub
 
     ''' <summary>A message box's title and text.</summary>
