@@ -20,6 +20,15 @@ Namespace My
             End Get
         End Property
 
+        Protected Overrides Sub OnSettingsSaving(ByVal sender As Object, ByVal e As Global.System.ComponentModel.CancelEventArgs)
+            ' Mono writes every setting, one not set in this run as a blank value that the next
+            ' start reads instead of the default: each is set to its value so that it is written.
+            For Each value As Global.System.Configuration.SettingsPropertyValue In PropertyValues
+                value.PropertyValue = value.PropertyValue
+            Next
+            MyBase.OnSettingsSaving(sender, e)
+        End Sub
+
         <Global.System.Configuration.UserScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("False")> _
         Public Property AutoDelete() As Boolean

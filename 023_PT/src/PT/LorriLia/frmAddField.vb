@@ -235,7 +235,9 @@ Public Class frmAddField
             Next
 
             ' make sure textbox lines are truncated to the DB field length
-            txtFieldValues.Text = result
+            ' Only a changed text is set back: setting it puts the caret at the start, and Mono's
+            ' Enter inserts a bare line feed, which differs from the rebuilt text.
+            If result <> String.Join(ControlChars.NewLine, txtFieldValues.Lines) Then txtFieldValues.Text = result
 
         End If
 

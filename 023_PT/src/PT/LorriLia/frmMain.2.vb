@@ -81,6 +81,7 @@ Partial Public Class frmMain
 			If My.Settings.Location.X = 0 And My.Settings.Location.Y = 0 Then
 				Me.StartPosition = FormStartPosition.CenterScreen
 			Else
+				Me.StartPosition = FormStartPosition.Manual ' Mono centres a CenterScreen form after Load
 				Me.Location = My.Settings.Location
 			End If
 

@@ -748,6 +748,8 @@ End Sub
 
         Dim config As System.Configuration.Configuration
         Dim startInfo As System.Diagnostics.ProcessStartInfo
+        Dim filePath As String
+        Dim monoProvider As Type
 
         NETLog.LogMenuSelection(mnuHelpSettings.Text, "Help", "")
 
@@ -755,12 +757,16 @@ End Sub
         ' file exists only after settings have been saved at least once, so otherwise nothing
         ' opens.
         config = System.Configuration.ConfigurationManager.OpenExeConfiguration(System.Configuration.ConfigurationUserLevel.PerUserRoamingAndLocal)
+        filePath = config.FilePath
+        ' Under Mono that path is a placeholder; its settings provider names the file it keeps.
+        monoProvider = GetType(System.Configuration.SettingsProvider).Assembly.GetType("System.Configuration.CustomizableFileSettingsProvider")
+        If monoProvider IsNot Nothing Then filePath = CStr(monoProvider.GetProperty("UserLocalFullPath", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing, Nothing))
 
-        If File.Exists(config.FilePath) Then
+        If File.Exists(filePath) Then
 
             startInfo = New System.Diagnostics.ProcessStartInfo
 
-            startInfo.Arguments = config.FilePath
+            startInfo.Arguments = filePath
             startInfo.FileName = "notepad.exe"
             System.Diagnostics.Process.Start(startInfo)
 

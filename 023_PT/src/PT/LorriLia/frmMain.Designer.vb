@@ -585,6 +585,7 @@ Partial Class frmMain
         Me.txtArchiveDir.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.txtArchiveDir.ContextMenuStrip = Me.cmnuText
+        Me.txtArchiveDir.ContextMenu = Nothing ' Mono's TextBox has its own menu, which it shows before ContextMenuStrip
         Me.txtArchiveDir.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.txtArchiveDir.Location = New System.Drawing.Point(120, 64)
         Me.txtArchiveDir.Multiline = True
