@@ -78,6 +78,14 @@ Friend Module Fixture
         End Get
     End Property
 
+    ' The user.config that Mono's settings provider keeps for this process.
+    Friend ReadOnly Property SettingsFile As String
+        Get
+            Dim provider As Type = GetType(Configuration.SettingsProvider).Assembly.GetType("System.Configuration.CustomizableFileSettingsProvider")
+            Return CStr(provider.GetProperty("UserLocalFullPath", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing, Nothing))
+        End Get
+    End Property
+
     Friend Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 60)
         Dim limit As DateTime = DateTime.Now.AddSeconds(seconds)
         Do Until done() OrElse DateTime.Now > limit

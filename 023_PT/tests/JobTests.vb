@@ -20,6 +20,29 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub LA01_Start_OpensWhereTheWindowWasLeft()
+        Dim archive As String = Path.Combine(NewRoot(), "Archive")
+        Dim f As frmMain = NewForm("", archive, Nothing)
+        f.Location = New Drawing.Point(37, 41)
+        f.Close()
+        f = NewForm("", archive, Nothing)
+        Try
+            Assert.Equal(New Drawing.Point(37, 41), f.Location)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LA01_Start_ReadsTheDefaultOfASettingNeverSet()
+        File.Delete(SettingsFile)
+        Global.My.MySettings.Default.Reload()
+        NewForm("", Path.Combine(NewRoot(), "Archive"), Nothing).Close()
+        Global.My.MySettings.Default.Reload()
+        Assert.Equal("Year", Global.My.MySettings.Default.GroupChronoLevel)
+    End Sub
+
+    <Fact>
     Public Sub LA02_StagingPaths_SavedOnCloseAndReadAtStart()
         Dim root As String = NewRoot()
         Dim staging As String = Path.Combine(root, "Staging")
@@ -31,6 +54,25 @@ Public Class JobTests
             Assert.True(item.Checked)
         Finally
             f.lvwStagingPaths.Items.Clear()
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LA02_StagingPaths_UncheckingOneKeepsOnlyTheOthersInspections()
+        Dim rootA As String = NewRoot(), rootB As String = NewRoot()
+        MakeInspection(rootA, "MH1_MH2", "MH1", "MH2", 1)
+        MakeInspection(rootB, "MH2_MH3", "MH2", "MH3", 2)
+        MakeInspection(rootB, "MH3_MH4", "MH3", "MH4", 3)
+        Dim f As frmMain = NewForm("", Path.Combine(rootA, "Archive"), Path.Combine(rootA, "Staging"))
+        Try
+            Dim b As ListViewItem = f.lvwStagingPaths.Items.Add(Path.Combine(rootB, "Staging"), Path.Combine(rootB, "Staging"), "")
+            b.Checked = True
+            Find(f)
+            Assert.Equal(3, f.lvwInspections.Items.Count)
+            b.Checked = False
+            Assert.Equal({"MH1_MH2"}, f.lvwInspections.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Finally
             f.Close()
         End Try
     End Sub
@@ -64,6 +106,20 @@ Public Class JobTests
             Invoke(f, "mnuTextPaste_Click", f, EventArgs.Empty)
             Assert.Equal(archive, f.txtArchiveDir.Text)
         Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LA04_Archive_RightClickShowsCopyPaste()
+        Dim f As frmMain = NewForm("", Path.Combine(NewRoot(), "Archive"), Nothing)
+        Try
+            ' Were Mono's own text-box menu shown, its loop would hold the test: emptied as it pops up, it returns at once.
+            AddHandler CType(GetField(f.txtArchiveDir, "menu"), ContextMenu).Popup, Sub(s, e) CType(s, ContextMenu).MenuItems.Clear()
+            Invoke(f.txtArchiveDir, "WndProc", Message.Create(f.txtArchiveDir.Handle, &H7B, f.txtArchiveDir.Handle, New IntPtr(-1)))
+            Assert.True(f.cmnuText.Visible)
+        Finally
+            f.cmnuText.Close()
             f.Close()
         End Try
     End Sub
@@ -230,6 +286,26 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub LA12_AddField_TypedValuesStoredInTheOrderTyped()
+        Dim libFile As String = MakeLibrary(Path.Combine(NewRoot(), "Lib.ptl"))
+        Dim f As frmMain = NewForm(libFile, "", Nothing)
+        Try
+            Using a As New frmAddField()
+                a.Show()
+                a.txtFieldName.Text = "Shift"
+                ' Typed as Mono's X11 driver hands keys to the box: one WM_CHAR each, Enter as CR.
+                For Each c As Char In "Day" & vbCr & "Night"
+                    Invoke(a.txtFieldValues, "WndProc", Message.Create(a.txtFieldValues.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero))
+                Next
+                a.cmdAdd.PerformClick()
+            End Using
+            Assert.Equal("Day;||;Night;||", CStr(Scalar(libFile, "SELECT FieldValue FROM FieldValues WHERE FieldName = 'Shift'")))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LA13_Options_SavedWithKeyFieldsWrittenToLibrary()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
@@ -308,6 +384,24 @@ Public Class JobTests
                 Application.DoEvents()
                 Assert.True(d.Visible)
             End Using
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LA15_Help_AdvancedSettingsOpensTheSavedSettingsFile()
+        Dim root As String = NewRoot()
+        Dim log As String = Path.Combine(root, "Programs.log")
+        Environment.SetEnvironmentVariable("PROGRAMS_LOG", log)
+        Environment.SetEnvironmentVariable("PATH", ProgramsFolder & ":" & Environment.GetEnvironmentVariable("PATH"))
+        NewForm("", Path.Combine(root, "Archive"), Nothing).Close()
+        Dim f As frmMain = NewForm("", Path.Combine(root, "Archive"), Nothing)
+        Try
+            Invoke(f, "mnuHelpSettings_Click", f, EventArgs.Empty)
+            Pump(Function() File.Exists(log), 10)
+            Dim opened As String = File.ReadAllLines(log).Single().Substring("notepad.exe ".Length)
+            Assert.Contains("<setting name=""MRUArchiveDir""", File.ReadAllText(opened))
         Finally
             f.Close()
         End Try
