@@ -154,6 +154,31 @@ namespace AxPTHeaderOCX.Tests
         private bool NoMessage = false;
 
         [Fact]
+        public void SaveRefusesALetterInANumberFieldWithItsMessage()
+        {
+            int id = 1;
+            Open(enuInspectionType.Mainline, ref id);
+            Box("Sheet_Number").Text = "x7";
+            string message = null;
+            Timer timer = new Timer { Interval = 200 };
+            timer.Tick += delegate
+            {
+                Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Text == "Header");
+                if (box == null) return;
+                timer.Stop();
+                // Mono's message box draws its text itself, from this field.
+                message = (string)box.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(box);
+                box.Close();
+            };
+            timer.Start();
+            int runID = -1, mhid = -1;
+            Assert.False(header.SaveData(ref runID, false, ref mhid));
+            timer.Dispose();
+            Assert.Contains("The value of Sheet Number is not valid.", message);
+            Assert.Equal(3, Convert.ToInt32(InspectionFile.Read(path, "SELECT Sheet_Number FROM Runs WHERE RunID = ?", 1)));
+        }
+
+        [Fact]
         public void AFieldWithAValueListGetsAListBox()
         {
             int id = 1;

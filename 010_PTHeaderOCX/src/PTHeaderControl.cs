@@ -145,6 +145,9 @@ namespace PTHeaderOCX
 				lngRunID = id;
 				return true;
 			}
+			// A value its column refuses is reported here too, not thrown, when AutoValidate is off.
+			bool showMessage = true;
+			if (!autoValidate && !Validate(ref showMessage)) return false;
 			string key;
 			string tableName = TableOf(inspectionType, out key);
 			if (inspectionType == enuInspectionType.MHRuns && lngMHRunMHID >= 0 && run.Field("MHID") != null) run.Field("MHID").Data = lngMHRunMHID;
