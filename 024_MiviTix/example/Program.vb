@@ -5,7 +5,7 @@ Imports System.IO
 ''' (made here from ManholeSample.sql, with the logic file from LogicSample.sql beside the program) and
 ''' carries out its jobs, printing what comes back. Options: --gps PORT (a port the dialog lists, e.g.
 ''' /dev/ttyUSB24) also sets the GPS port in the Configure GPS dialog and reads a fix with Get GPS (run it under stubs/GPSReceiver); --keep leaves the
-''' window open at the end.
+''' window open at the end, with a Save button.
 ''' </summary>
 Module Program
 
@@ -89,6 +89,10 @@ Module Program
         End If
 
         If args.Contains("--keep") Then
+            ' The host's Save for what is edited in the window; prints the dates as the file holds them.
+            Dim cmdSave As New Button With {.Text = "Save", .Dock = DockStyle.Bottom}
+            AddHandler cmdSave.Click, Sub() Console.WriteLine("Save: " & Header.Save(intID) & ", MHID " & intID & ", in the file Date '" & ReadBack(strFile, intID, "Date") & "', Date_Cleaned '" & ReadBack(strFile, intID, "Date_Cleaned") & "'")
+            frm.Controls.Add(cmdSave)
             Application.Run(frm)
         Else
             frm.Close()

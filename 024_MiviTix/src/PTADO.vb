@@ -615,9 +615,13 @@ Friend Class GaldeVio
             Return Nothing
         End Get
         Set(ByVal newValue As System.DateTime)
-            ' A zero-tick value only hides the date. The base Value keeps its previous date.
+            ' A zero-tick value hides the date (the base Value keeps its previous date) and, when a
+            ' date was showing, raises ValueChanged as a changed date does; the blank is redrawn.
             If newValue.Ticks = 0 Then
+                Dim bolShown As Boolean = Me.Value.Ticks > 0
                 CustomFormat = " "
+                Invalidate()
+                If bolShown Then MyBase.OnValueChanged(EventArgs.Empty)
             Else
                 ' The format is restored before assigning, because assigning an unchanged date
                 ' raises no ValueChanged.

@@ -118,6 +118,20 @@ Public Class MACPHeaderTests
         Assert.Equal(1, mctl.MHID)
     End Sub
 
+    ' MH-2: Backspace on a date field empties the date shown, the field and the saved record.
+    <Fact>
+    Public Sub BackspaceEmptiesADateAndItsRecord()
+        Execute("UPDATE Manholes SET Date_Cleaned = '2024-03-20' WHERE MHID = 1")
+        Load()
+        Dim dtp As DateTimePicker = Ctl(Of DateTimePicker)("txtDateCleaned")
+        Assert.Equal(New Date(2024, 3, 20), CDate(Data("Date_Cleaned")))
+        GetType(Control).GetMethod("OnKeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dtp, {New KeyPressEventArgs(ChrW(8))})
+        Assert.Equal("", Data("Date_Cleaned"))
+        Dim intID As Integer
+        Assert.True(mctl.Save(intID))
+        Assert.Equal("", ReadBack(1, "Date_Cleaned"))
+    End Sub
+
     ' A new record starts blank, combos too.
     <Fact>
     Public Sub AddNewClearsTextAndCombos()
