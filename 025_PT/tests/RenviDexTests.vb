@@ -179,9 +179,9 @@ Public Class RenviDexTests
             Using result As New PanomorphBitmap(target)
                 Assert.Equal(bmp.Height, result.TotalHeight)
                 Assert.Equal("0,0,0" & vbCrLf & "1,0,1000" & vbCrLf & "2,0,2000" & vbCrLf, result.Data)
-                ' The strips are cut from one picture, so even the blended rows match it. The tiles
-                ' come bottom first, the highest-numbered strip's end first.
-                AssertSamePixels(bmp, result.Images.Reverse().ToArray, 2)
+                ' The strips are cut from one picture, so even the blended rows match it, top tile
+                ' (strip 0, where the positions start) first.
+                AssertSamePixels(bmp, result.Images, 2)
             End Using
         End Using
         Assert.Empty(Directory.GetFiles(folder, "*output.bmp"))

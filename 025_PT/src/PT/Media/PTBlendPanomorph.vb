@@ -212,7 +212,7 @@ Namespace PT.Media
                 If lbmpSingle IsNot Nothing Then
                     ' Flushes what is left after the last strip; the topmost tile is clipped to
                     ' the remaining rows, e.g. 450 rows at width 500 gives one 500x450 tile.
-                    For i As Integer = 0 To CInt(Math.Floor(lbmpSingle.Height / lbmpSingle.Width))
+                    For i As Integer = 0 To CInt(Math.Ceiling(lbmpSingle.Height / lbmpSingle.Width)) - 1
                         Dim lnewRec As New Rectangle(0, lbmpSingle.Height - (lbmpSingle.Width * (i + 1)), lbmpSingle.Width, lbmpSingle.Width)
                         If lnewRec.Y < 0 Then
                             lnewRec.Height = lbmpSingle.Width + lnewRec.Y
@@ -233,6 +233,9 @@ Namespace PT.Media
                     ' ascending file-number order.
                     lstrData = File.ReadAllText(lstrPosFiles(i)) & lstrData
                 Next
+                ' The tiles were cut bottom first; they are handed on top first, as FromImage cuts
+                ' a picture and as the position data run (start first).
+                lbmpBlendImages.Reverse()
                 e.Result = PanomorphBitmap.FromImages(lbmpBlendImages.ToArray, lstrData)
             Catch ex As Exception
                 If lbmpSingle IsNot Nothing Then

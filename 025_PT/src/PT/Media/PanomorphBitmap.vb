@@ -624,9 +624,10 @@ Public Class PanomorphBitmap
                         End If
 
                         'If we need to rearrange the image...
-                        If Version = FileVersion.MultiFile OrElse Me.mImages.Length < Math.Ceiling(Me.mintTotalHeight / Me.mintTotalWidth) Then
-                            ' Version 1 tiles may have any heights, and version 2 tiles may be
-                            ' stacked runs of squares. They are drawn one under another into a
+                        If Version = FileVersion.MultiFile OrElse Me.mImages.Length < Math.Ceiling(Me.mintTotalHeight / Me.mintTotalWidth) OrElse (Me.mImages.Length > 0 AndAlso Me.mImages(0).Height < Math.Min(Me.mintTotalWidth, Me.mintTotalHeight)) Then
+                            ' Version 1 tiles may have any heights, version 2 tiles may be stacked
+                            ' runs of squares, and a blended pipe's top tile holds only the rows
+                            ' left above its squares. They are drawn one under another into a
                             ' single image of the full size, then recut into TotalWidth-square tiles.
                             Using objNewImage As New Bitmap(mintTotalWidth, mintTotalHeight, PixelFormat)
                                 Using objGraphics As Graphics = Drawing.Graphics.FromImage(objNewImage)
