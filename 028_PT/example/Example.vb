@@ -23,7 +23,8 @@ Module Example
                 Using live As New PTLive
                     live.CurrentVideoDevice = PTLive.VideoDevices(0)
                     live.ShowProperties()
-                    Console.WriteLine("video codec after dialog: " & If(live.VideoCodec Is Nothing, "none", live.VideoCodec.Format.ToString))
+                    Console.WriteLine("video codec after dialog: " & If(live.VideoCodec Is Nothing, "none", live.VideoCodec.Format.ToString & ", format " & live.VideoCodec.CurrentCodecIndex & ", bitrate " & live.VideoCodec.Bitrate))
+                    Console.WriteLine("video device after dialog: " & live.CurrentVideoDevice.CurrentMediaType.ToString & ", frame rate " & live.CurrentVideoDevice.FrameRate)
                 End Using
         End Select
     End Sub

@@ -1,3 +1,6 @@
+Imports System.Collections.Generic
+Imports System.Linq
+Imports System.Windows.Forms
 Imports System.IO
 Imports System.Threading
 
@@ -69,6 +72,39 @@ Public Class MediaTests
         Dim m As IAudioCodec = HelperFunctions.IAudioCodecFromString(HelperFunctions.IAudioCodecToString(mp3))
         Assert.Equal(IAudioCodec.AudioBitrate.OneTwentyEight, m.Bitrate)
         Assert.Equal(IAudioCodec.AudioMode.Mono, m.Mode)
+    End Sub
+
+    ' MD-4: choosing a codec in the Properties dialog (each handler shows the HourGlass, which sends
+    ' user32's SendMessage to the active form, where a window manager makes one) fills its
+    ' formats, and OK hands the choice to the PTLive. Error boxes are noted and closed.
+    <Fact>
+    Public Sub Properties_ChoosingACodecFillsItsFormatsAndComesBack()
+        Dim errors As New List(Of String), format As Object = Nothing, chosen As Boolean = False
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                     If f.Text = "Error" Then errors.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))) : f.Close() : Exit Sub
+                                 Next
+                                 Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
+                                 If dlg Is Nothing OrElse chosen Then Exit Sub
+                                 chosen = True
+                                 ' Posted, so the timer still runs while an error box waits.
+                                 dlg.BeginInvoke(New MethodInvoker(Sub()
+                                                                       Dim codecs As ComboBox = dlg.Controls.Find("cboVideoCodecs", True)(0)
+                                                                       codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is WindowsMediaVideo)
+                                                                       format = DirectCast(dlg.Controls.Find("cboVideoFormats", True)(0), ComboBox).SelectedItem
+                                                                       DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                   End Sub))
+                             End Sub
+        Using live As New PTLive
+            live.CurrentVideoDevice = PTLive.VideoDevices(0)
+            tmr.Start()
+            live.ShowProperties()
+            tmr.Dispose()
+            Assert.Empty(errors)
+            Assert.NotNull(format)
+            Assert.IsType(Of WindowsMediaVideo)(live.VideoCodec)
+        End Using
     End Sub
 
     <Fact>

@@ -1,6 +1,7 @@
 /* Stand-in for the Windows system DLLs the product declares (kernel32 GetTickCount, shlwapi
- * PathRelativePathTo), as one small native library (libWin32.so) that a program's .config maps
- * each DLL name to with <dllmap>. Strings arrive as UTF-8 (CharSet Auto/Ansi under Mono). */
+ * PathRelativePathTo, user32 SendMessage), as one small native library (libWin32.so) that a
+ * program's or library's .config maps each DLL name to with <dllmap>. Strings arrive as UTF-8
+ * (CharSet Auto/Ansi under Mono). */
 #include <string.h>
 #include <time.h>
 #include <stdint.h>
@@ -90,3 +91,15 @@ int PathRelativePathTo(char *pszPath, const char *pszFrom, int dwAttrFrom, const
 
 int PathRelativePathToA(char *pszPath, const char *pszFrom, int dwAttrFrom, const char *pszTo, int dwAttrTo)
 { return relative_path(pszPath, pszFrom, dwAttrFrom, pszTo, dwAttrTo); }
+
+/* user32 SendMessage(hWnd, msg, wParam, lParam), as 028's HourGlass declares it (32-bit values).
+ * Under Mono a window's messages are handled inside Windows Forms (managed code), which a native
+ * library cannot reach, so no window procedure sees the message and the answer is 0, as Windows
+ * gives for a message nothing processed. The one message the product sends, WM_SETCURSOR after
+ * Application.UseWaitCursor changed, is left to Mono's Windows Forms, which sets the open forms'
+ * cursors itself when UseWaitCursor changes. */
+int32_t SendMessage(int32_t hWnd, uint32_t msg, int32_t wParam, int32_t lParam)
+{
+    (void)hWnd; (void)msg; (void)wParam; (void)lParam;
+    return 0;
+}

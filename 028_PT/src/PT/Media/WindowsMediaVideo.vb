@@ -26,7 +26,9 @@ Public Class WindowsMediaVideo
 
 #Region "Declarations"
     Private mibf As IBaseFilter
-    Private mintVideoBitrate As Integer
+    ' Starts inside BitrateMinimum..BitrateMaximum, as the Vitec codecs do; the Properties dialog
+    ' puts it on its bitrate slider.
+    Private mintVideoBitrate As Integer = 1150
     Private mintCodecIndex As Integer
     Private msizeVideoSize As Size
     Private msngFrameRate As Single
