@@ -78,6 +78,7 @@ public sealed class SerialLine : IDisposable
         {
             var rest = data.Skip(done).ToArray();
             long n = (long)write(master, rest, (IntPtr)rest.Length);
+            if (n <= 0 && stopping) return; // a device's thread writing while the line closes
             if (n <= 0) throw new IOException("Line write failed: errno " + Marshal.GetLastWin32Error());
             done += (int)n;
         }
