@@ -30,7 +30,7 @@ namespace OverlayUnits
         public readonly Dictionary<int, int> CounterUnits = new Dictionary<int, int>();
 
         public MiravelUnit(string port) : this(SerialLine.Open(port)) { OwnsLine = true; }
-        public MiravelUnit(SerialLine line) : base(line, parity: true) { }
+        public MiravelUnit(SerialLine line) : base(line) { }
 
         protected override void Receive(byte[] data)
         {

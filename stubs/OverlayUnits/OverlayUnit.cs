@@ -4,7 +4,6 @@
 // and a log of every byte received. Each unit class answers its own protocol on a SerialLine.
 using System;
 using System.Collections.Generic;
-using System.Runtime.InteropServices;
 using System.Text;
 using System.Threading;
 
@@ -13,7 +12,6 @@ namespace OverlayUnits
     public abstract class OverlayUnit : IDisposable
     {
         protected readonly SerialLine Line;
-        readonly int slave = -1;
         protected bool OwnsLine { get; set; }
         readonly StringBuilder received = new StringBuilder();
         readonly Timer mover;
@@ -34,10 +32,9 @@ namespace OverlayUnits
 
         protected OverlayUnit(string port) : this(SerialLine.Open(port)) { OwnsLine = true; }
 
-        protected OverlayUnit(SerialLine line, bool parity = false)
+        protected OverlayUnit(SerialLine line)
         {
             Line = line;
-            if (parity) slave = open(line.SlavePath, 2 | 0x100);
             Line.Start(OnBytes);
             mover = new Timer(_ => Tick(), null, 200, 200);
         }
@@ -81,26 +78,6 @@ namespace OverlayUnits
             lock (gate) received.Append(SerialLine.Ansi.GetString(data));
             try { Receive(data); }
             catch (Exception e) { Console.Error.WriteLine(GetType().Name + ": " + e.Message); }
-            KeepReopenable();
-        }
-
-        [DllImport("libc")] static extern int open(string path, int flags);
-        [DllImport("libc")] static extern int close(int fd);
-        [DllImport("libc")] static extern int tcgetattr(int fd, byte[] termios);
-        [DllImport("libc")] static extern int tcsetattr(int fd, int action, byte[] termios);
-        [DllImport("libc")] static extern int cfsetspeed(byte[] termios, uint speed);
-
-        /// <summary>
-        /// A pty drops the parity bit of the line settings, so when the program opens a parity line a
-        /// second time its settings ask for no change, and tcsetattr (so SerialPort.Open) fails with
-        /// EINVAL. A unit on a parity line keeps the pty's recorded speed at 9600 (which a pty ignores),
-        /// so each open of the program changes something.
-        /// </summary>
-        void KeepReopenable()
-        {
-            if (slave < 0) return;
-            var t = new byte[256];
-            if (tcgetattr(slave, t) == 0 && cfsetspeed(t, 13 /* B9600 */) == 0) tcsetattr(slave, 0, t);
         }
 
         /// <summary>Handles a burst of bytes from the program.</summary>
@@ -109,7 +86,6 @@ namespace OverlayUnits
         /// <summary>Every 200 ms: the counter and the sensors move, and a streaming unit reports.</summary>
         protected virtual void Tick()
         {
-            KeepReopenable();
             if (!Moving) return;
             ticks++;
             Counter = Math.Round(Counter + Step, 2);
@@ -124,7 +100,6 @@ namespace OverlayUnits
         public virtual void Dispose()
         {
             mover.Dispose();
-            if (slave >= 0) close(slave);
             if (OwnsLine) Line.Dispose();
         }
 

@@ -13,7 +13,7 @@ namespace OverlayUnits
         int row, column;
 
         public VL2000Unit(string port) : this(SerialLine.Open(port)) { OwnsLine = true; }
-        public VL2000Unit(SerialLine line) : base(line, parity: true) { }
+        public VL2000Unit(SerialLine line) : base(line) { }
 
         protected override void Receive(byte[] data)
         {
