@@ -64,14 +64,20 @@ Public Class JobTests
         MakeInspection(rootA, "MH1_MH2", "MH1", "MH2", 1)
         MakeInspection(rootB, "MH2_MH3", "MH2", "MH3", 2)
         MakeInspection(rootB, "MH3_MH4", "MH3", "MH4", 3)
+        ' The second path's name starts with the first's.
+        Directory.Move(Path.Combine(rootB, "Staging"), Path.Combine(rootA, "StagingB"))
         Dim f As frmMain = NewForm("", Path.Combine(rootA, "Archive"), Path.Combine(rootA, "Staging"))
         Try
-            Dim b As ListViewItem = f.lvwStagingPaths.Items.Add(Path.Combine(rootB, "Staging"), Path.Combine(rootB, "Staging"), "")
+            Dim b As ListViewItem = f.lvwStagingPaths.Items.Add(Path.Combine(rootA, "StagingB"), Path.Combine(rootA, "StagingB"), "")
             b.Checked = True
             Find(f)
             Assert.Equal(3, f.lvwInspections.Items.Count)
             b.Checked = False
             Assert.Equal({"MH1_MH2"}, f.lvwInspections.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+            b.Checked = True
+            Find(f)
+            f.lvwStagingPaths.Items(0).Checked = False
+            Assert.Equal({"MH2_MH3", "MH3_MH4"}, f.lvwInspections.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
         Finally
             f.Close()
         End Try

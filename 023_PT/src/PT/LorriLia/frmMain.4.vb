@@ -211,9 +211,8 @@ Partial Public Class frmMain
                 Cursor.Current = Cursors.WaitCursor 'it takes a moment to load, let's be sure the person knows it's working
                 ' A copy is walked: Mono's Items is the live list, so a removal would skip the next item.
                 For Each lvwInspection As ListViewItem In lvwInspections.Items.Cast(Of ListViewItem).ToArray()
-                    ' This is a plain prefix match, so "C:\Stage" also matches items under
-                    ' "C:\Stage2".
-                    If lvwInspection.Name.StartsWith(strPath) Then
+                    ' The path is matched as a folder, so "C:\Stage" leaves items under "C:\Stage2".
+                    If lvwInspection.Name.StartsWith(strPath.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar) Then
                         lvwInspection.Remove()
                     End If
                 Next
