@@ -107,6 +107,11 @@ Public Class InspectionJobTests
                 WithDialogs(Sub(f) f.Close(), Sub() w.tsbDeleteInletOutlet.PerformClick())
                 Assert.Equal(0, CInt(Scalar(db, "SELECT COUNT(*) FROM MHRuns")))
                 Assert.Equal(0, w.lvwInletOutlets.ListCount)
+                w.tsbAddInletOutlet.PerformClick()
+                w.ctlInletOutletHeader.Runs.Fields("Clock_Position").Data = "6"
+                w.tsbSaveInletOutlet.PerformClick()
+                Assert.Equal(6, CInt(Scalar(db, "SELECT Clock_Position FROM MHRuns")))
+                Assert.Equal(1, w.lvwInletOutlets.ListCount)
             End Using
         Finally
             DropLibrary("PrismaManhole")

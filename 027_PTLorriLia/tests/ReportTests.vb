@@ -188,10 +188,13 @@ Public Class ReportTests
         Assert.Equal("12", crack.Cells("Clock").FormattedValue)
         Assert.Equal("Crack Longitudinal", crack.Cells("Description").FormattedValue)
         Assert.Equal("Structural", crack.Cells("Category").FormattedValue)
-        ' The header band (light text on black) shows its text.
+        ' The header band (light text on black) and the Code column (dark text on a light cell) show
+        ' their text; the cell is placed before the drawing, which sizes the columns afresh.
+        Dim code As Drawing.Rectangle = dgv.GetCellDisplayRectangle(dgv.Columns("Code").Index, 0, False)
         Using bmp As New Drawing.Bitmap(dgv.Width, dgv.Height)
             dgv.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
             Assert.Contains(Enumerable.Range(0, bmp.Width), Function(x) Enumerable.Range(0, dgv.ColumnHeadersHeight).Any(Function(y) bmp.GetPixel(x, y).R > 200))
+            Assert.Contains(Enumerable.Range(code.Left + 4, code.Width - 8), Function(x) Enumerable.Range(code.Top + 2, code.Height - 4).Any(Function(y) bmp.GetPixel(x, y).R < 100))
         End Using
     End Sub
 

@@ -436,6 +436,8 @@ Public Class PTDetailGrid
         ' The color columns hold 32-bit ARGB integers. The alpha byte must be set, because a value
         ' with zero alpha draws as transparent text.
         For Each row As DataGridViewRow In dgvDetails.Rows
+            ' Mono draws no cell text in rows lower than the cell font's height plus 4; the Code column's is the tallest.
+            row.Height = Math.Max(row.Height, csCode.Font.Height + 4)
             If dgvDetails.Columns.Contains("ConditionCategories.Color") Then
                 iColor = CInt(row.Cells("ConditionCategories.Color").Value)
                 row.Cells("Category").Style.ForeColor = Color.FromArgb(iColor)

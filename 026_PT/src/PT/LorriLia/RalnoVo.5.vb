@@ -493,6 +493,9 @@ Partial Public Class RalnoVo
             comInspect.Transaction = traDelete
             comInspect.ExecuteNonQuery()
             traDelete.Commit()
+            Dim connInletOutlet As New ADODB.Connection
+            connInletOutlet.Open(JetConnection & ctlHeaderInfo.DBPath)
+            ctlInletOutletHeader.ConnData = connInletOutlet
 
             Call SetInletOutletList()
             RegulateUI()
