@@ -52,6 +52,8 @@ Public Class ImportTests
         Assert.Equal("AMH,MWL,CL,AMH", Scalar(ptl, "SELECT group_concat(ConditionCode) FROM (SELECT ConditionCode FROM Details d JOIN Runs r ON d.RunID = r.RunID WHERE r.Upstream_MH = 'MH1' ORDER BY DetailID)"))
         Assert.Equal("L1", Scalar(ptl, "SELECT Lateral_Segment_Reference FROM Connections"))
         Assert.Equal(2L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Details d JOIN Connections c ON d.ConnectionID = c.ConnectionID")))
+        ' A time alone stays a time (on Jet's day zero) through the exchange file.
+        Assert.Equal(#12/30/1899 9:15:00 AM#, Scalar(ptl, "SELECT [Time] FROM Runs WHERE Upstream_MH = 'MH1'"))
     End Sub
 
     ' The lateral keeps its place on its pipe (RunsConns) and is one connection, which the lateral

@@ -41,7 +41,7 @@ Friend Module TestData
     Friend Function LorriLiaFile(dir As String) As String
         Dim ptd = Path.Combine(dir, "Project.ptd")
         File.Copy(LorriLiaTemplate, ptd, True)
-        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, Certificate_Number, Owner, [Date], Upstream_MH, Downstream_MH, Direction_of_Survey, [Height_(Diameter)], Width, Shape, Material, Sewer_Use, Length_Surveyed, Purpose) VALUES (1,'Ann','U-123-456','City','2020-05-01','MH1','MH2','D',12,12,'Circular','VCP','SS',100,'A');" &
+        Exec(ptd, "INSERT INTO Runs (RunID, Surveyor_Name, Certificate_Number, Owner, [Date], [Time], Upstream_MH, Downstream_MH, Direction_of_Survey, [Height_(Diameter)], Width, Shape, Material, Sewer_Use, Length_Surveyed, Purpose) VALUES (1,'Ann','U-123-456','City','2020-05-01','09:15','MH1','MH2','D',12,12,'Circular','VCP','SS',100,'A');" &
                   "INSERT INTO Runs (RunID, Surveyor_Name, [Date], Upstream_MH, Downstream_MH, [Height_(Diameter)], Shape, Material) VALUES (2,'Bob','2020-05-02','MH2','MH3',12,'Circular','VCP');" &
                   "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Position_From) VALUES (1,1,'AMH',0,NULL),(3,1,'CL',10,3),(4,1,'AMH',100,NULL);" &
                   "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage) VALUES (5,2,'CC',-3);" &

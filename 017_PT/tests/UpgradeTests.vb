@@ -5,7 +5,8 @@ Public Class UpgradeTests
 
     ' NU-9/NU-12: the MACP and LACP 6.0 stages move values through Jet's UPDATE … INNER JOIN
     ' (ChangeRequirenessField, Evidence_Surcharge, Channel_Installed, legacy FBEM/FBES codes,
-    ' Tap_Location) and UPDATE t AS A SET A.x.
+    ' Tap_Location) and UPDATE t AS A SET A.x, and add the LACP fitting codes to the template's
+    ' ConditionCodes.
     <Fact>
     Public Sub Upgrade_of_an_older_file_moves_its_values_into_the_version_6_columns()
         Dim ptd = Path.Combine(NewFolder("upgrade"), "Old.ptd")
@@ -13,7 +14,6 @@ Public Class UpgradeTests
         ' The template as MACP/LACP 5 had it: yes/no surcharge and channel, lateral Tap_Location
         ' and Measured_From, without the columns that 6.0 adds.
         Exec(ptd, "UPDATE Variables SET VariableValue = '5' WHERE VariableName IN ('MACPMajorVersion', 'LACPMajorVersion');" &
-                  "ALTER TABLE ConditionCodes ADD COLUMN Used BIT DEFAULT 1;" &
                   String.Concat({"Cover_Type_Hatch_Single", "Cover_Type_Hatch_Double", "Cover_Condition_Restraint_Missing", "Cover_Condition_Restraint_Defective",
                                  "Insert_Condition_Corroded", "Adjustment_Ring_Material", "Seal_Condition_Missing", "InspectionLevel", "AdditionalComponentInfo",
                                  "Evidence_Surcharge", "Channel_Installed"}.Select(Function(c) "ALTER TABLE Manholes DROP COLUMN " & c & ";")) &
@@ -41,6 +41,7 @@ Public Class UpgradeTests
         Assert.Equal("Yes/Not known/INVALID", Scalar(ptd, "SELECT Evidence_Surcharge || '/' || Channel_Installed || '/' || MH_Use FROM Manholes"))
         Assert.Equal("MGO Old; Legacy Code: FBEM|MGO Legacy Code: FBES", Scalar(ptd, "SELECT group_concat(ConditionCode || ' ' || Comment, '|') FROM Details"))
         Assert.Equal("12.0/Upstream/INVALID", Scalar(ptd, "SELECT Distance || '/' || Start_Manhole || '/' || Lateral_Segment_Reference FROM Connections"))
+        Assert.Equal(16L, CLng(Scalar(ptd, "SELECT COUNT(*) FROM ConditionCodes WHERE ConditionCode LIKE 'FBE__%' AND Used")))
     End Sub
 
 End Class

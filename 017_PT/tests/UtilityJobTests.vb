@@ -194,6 +194,33 @@ Public Class UtilityJobTests
         Assert.True(File.Exists(shown), shown)
     End Sub
 
+    ' NU-9: an export with the LorriLia data-file box empty shows why the file did not open and
+    ' ends there; the utility keeps running.
+    <Fact>
+    Public Sub Export_without_a_data_file_shows_the_error_and_the_utility_keeps_running()
+        Dim messages As New List(Of String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso d.GetType().Name = "MessageBoxForm")
+                               If box Is Nothing Then Return
+                               messages.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+                               AllButtons(box).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
+                           End Sub
+        t.Start()
+        Dim mdb = Path.Combine(NewFolder("nu9empty"), "Out.mdb")
+        Using f = Started()
+            Ctl(Of RadioButton)(f, "optPipeline").Checked = True
+            Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = ""
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Ctl(Of Button)(f, "cmdExport").PerformClick()
+            Application.DoEvents()
+            Assert.True(f.Visible)
+        End Using
+        t.Dispose()
+        Assert.Equal({"Error opening database file : Could not find file ''."}, messages.ToArray())
+        Assert.False(File.Exists(mdb))
+    End Sub
+
     ' NU-14: a first save writes each setting left at its default with that default (Mono wrote
     ' it blank, and the next start read the blank).
     <Fact>

@@ -60,12 +60,16 @@ Public Class ValidationTests
     End Sub
 
     ' NU-8: a circular pipe (Shape as the header control, exporter and importer write it) needs
-    ' no width, nor a circular manhole connection a Diam_2.
+    ' no width, nor a circular manhole connection a Diam_2; a square cover (the template's
+    ' Cover_Shape list offers it) is a valid shape.
     <Fact>
-    Public Sub Circular_pipes_and_connections_need_one_dimension()
+    Public Sub Circular_pipes_and_connections_need_one_dimension_and_a_square_cover_is_valid()
         Dim ptd = FullLorriLiaFile(NewFolder("nu8circular"))
+        Exec(ptd, "UPDATE Manholes SET Cover_Shape = 'Square'")
         Assert.DoesNotContain(ProblemsOf(Validate(ptd), 2), Function(p) p.Contains("Pipe Width"))
-        Assert.DoesNotContain(ProblemsOf(Validate(ptd, macp:=True), 5), Function(p) p.Contains("Diam_2"))
+        Dim manhole = ProblemsOf(Validate(ptd, False, True), 5)
+        Assert.DoesNotContain(manhole, Function(p) p.Contains("Diam_2"))
+        Assert.DoesNotContain(manhole, Function(p) p.Contains("Cover Shape"))
     End Sub
 
     ' The structural pass (through the Jet stand-in) runs beside the procedural one and the

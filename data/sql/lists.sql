@@ -23,6 +23,8 @@ INSERT INTO _lists VALUES
  ('Shape','Egg Shaped','E',22,'Valid_Shapes'),
  ('Shape','Oval','O',22,'Valid_Shapes'),
  ('Shape','Rectangular','R',22,'Valid_Shapes'),
+ ('Shape','Square','S',22,'Valid_Shapes'),
+ ('Shape','Trapezoidal','T',22,'Valid_Shapes'),
  ('Shape','Other','Z',22,'Valid_Shapes'),
  ('Sewer_Use','Combined','CB',6,'Valid_Sewer_Uses'),
  ('Sewer_Use','Sanitary','SS',6,'Valid_Sewer_Uses'),

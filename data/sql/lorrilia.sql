@@ -27,6 +27,7 @@ CREATE TABLE ConditionCodes (
   ConditionCode TEXT(10) PRIMARY KEY NOT NULL,
   Description TEXT(255),
   ConditionCategory TEXT(50),
+  Used BIT DEFAULT 1,
   Structural BIT DEFAULT 0,
   ModifierRequired BIT DEFAULT 0,
   Color INT DEFAULT -16777216,

@@ -666,6 +666,8 @@ Namespace ADODB
                 row.BeginEdit()
                 _edit = EditModeEnum.adEditInProgress
             End If
+            Dim d As DateTime
+            If column.DataType Is GetType(DateTime) AndAlso TypeOf value Is String AndAlso JetSql.TryJetDate(CStr(value), d) Then value = d
             row(column) = If(value Is Nothing, DBNull.Value, value)
         End Sub
 

@@ -87,6 +87,9 @@ Friend Module JetSchema
     ''' <summary>One value of a reader, as the declared type gives it; a value that does not fit comes back as stored.</summary>
     Friend Function ReadValue(r As SQLiteDataReader, i As Integer) As Object
         If r.IsDBNull(i) Then Return DBNull.Value
+        Dim d As DateTime
+        ' A Date/Time stored as text is read as Jet reads it (the provider dates a time alone today).
+        If r.GetFieldType(i) Is GetType(DateTime) AndAlso r.GetFieldAffinity(i) = TypeAffinity.Text AndAlso JetSql.TryJetDate(r.GetString(i), d) Then Return d
         Try
             Return r.GetValue(i)
         Catch ex As Exception

@@ -163,11 +163,18 @@ Friend Module JetSql
 
     Friend Function DateLiteral(text As String) As String
         Dim d As DateTime
-        If Not DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, d) AndAlso
-           Not DateTime.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.None, d) Then
+        If Not TryJetDate(text, d) Then
             Return "'" & text.Replace("'", "''") & "'"
         End If
         Return "'" & d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) & "'"
+    End Function
+
+    ''' <summary>Text read as a Jet Date/Time: a time without a date falls on Jet's day zero, 30 Dec 1899.</summary>
+    Friend Function TryJetDate(text As String, ByRef d As DateTime) As Boolean
+        If Not DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.NoCurrentDateDefault, d) AndAlso
+           Not DateTime.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.NoCurrentDateDefault, d) Then Return False
+        If d.Date = DateTime.MinValue Then d = New DateTime(1899, 12, 30).Add(d.TimeOfDay)
+        Return True
     End Function
 
     ''' <summary>Splits a batch at its top-level semicolons.</summary>

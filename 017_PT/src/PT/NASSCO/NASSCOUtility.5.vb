@@ -209,7 +209,12 @@ Partial Public Class NASSCOUtility
         With frm
             ' The upgrade runs first so the PT database supports custom fields before
             ' CustomFieldAdd is called.
-            .LorriLiaPACPDB = ptfilepath
+            Try
+                .LorriLiaPACPDB = ptfilepath
+            Catch ex As Runtime.InteropServices.COMException
+                ' The setter has shown why the file did not open; the export ends here.
+                Exit Sub
+            End Try
             .UpgradeDB()
 
             'add missing custom fields here

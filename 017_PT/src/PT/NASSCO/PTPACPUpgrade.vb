@@ -100,9 +100,9 @@ Public Class PTPACPUpgrade
                     Call mconPT.Open()
                 Else
                     MessageBox.Show("Error opening database file " & Value & ": " & exCom.Message)
-                    ' On any other open error the connection is released. The Variables queries
-                    ' below still run against it.
-                    mconPT = Nothing
+                    ' On any other open error, after the message, the error goes on to the caller
+                    ' and the Variables queries below do not run.
+                    Throw
                 End If
             End Try
 
