@@ -65,11 +65,14 @@ Public Class ValidationTests
     <Fact>
     Public Sub Circular_pipes_and_connections_need_one_dimension_and_a_square_cover_is_valid()
         Dim ptd = FullLorriLiaFile(NewFolder("nu8circular"))
-        Exec(ptd, "UPDATE Manholes SET Cover_Shape = 'Square'")
+        ' A square cover, and a value from each MACP list that the exchange template checks.
+        Exec(ptd, "UPDATE Manholes SET Cover_Shape = 'Square', Evidence_Surcharge = 'No', Cover_Insert_Type = 'Plastic', Cover_Frame_Fit = 'Good', " &
+             "Hole_Diameter = '<= 1/2 inch (13mm)', Frame_Seal_Inflow = 'Infil Weeper', Chimney_InI = 'None', Cone_Type = 'Flattop', " &
+             "Channel_Installed = 'Yes', Channel_Type = 'Formed', Channel_Exposure = 'Closed', Bench_Lining = 'Epoxy'")
         Assert.DoesNotContain(ProblemsOf(Validate(ptd), 2), Function(p) p.Contains("Pipe Width"))
         Dim manhole = ProblemsOf(Validate(ptd, False, True), 5)
         Assert.DoesNotContain(manhole, Function(p) p.Contains("Diam_2"))
-        Assert.DoesNotContain(manhole, Function(p) p.Contains("Cover Shape"))
+        Assert.DoesNotContain(manhole, Function(p) p.Contains("Invalid"))
     End Sub
 
     ' The structural pass (through the Jet stand-in) runs beside the procedural one and the

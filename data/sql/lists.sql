@@ -85,12 +85,12 @@ INSERT INTO _lists VALUES
  ('Inspection_Status','Remote Inspection','',1,'Valid_MH_Inspection_Status'),
  ('Inspection_Status','Surcharged/Debris','',1,'Valid_MH_Inspection_Status'),
  ('Inspection_Status','Surface Inspection','',1,'Valid_MH_Inspection_Status'),
- ('Evidence_Surcharge','Yes','Y',1,NULL),
- ('Evidence_Surcharge','No','N',1,NULL),
- ('Evidence_Surcharge','Not known','Z',1,NULL),
- ('Channel_Installed','Yes','Y',1,NULL),
- ('Channel_Installed','No','N',1,NULL),
- ('Channel_Installed','Not Known','Z',1,NULL),
+ ('Evidence_Surcharge','Yes','Y',1,'Valid_CI_EOS'),
+ ('Evidence_Surcharge','No','N',1,'Valid_CI_EOS'),
+ ('Evidence_Surcharge','Not known','Z',1,'Valid_CI_EOS'),
+ ('Channel_Installed','Yes','Y',1,'Valid_CI_EOS'),
+ ('Channel_Installed','No','N',1,'Valid_CI_EOS'),
+ ('Channel_Installed','Not Known','Z',1,'Valid_CI_EOS'),
  ('Bench_Present','Yes','Y',1,'Valid_MH_Bench_Present'),
  ('Bench_Present','No','N',1,'Valid_MH_Bench_Present'),
  ('Bench_Present','Not Known','Z',1,'Valid_MH_Bench_Present'),
@@ -106,6 +106,28 @@ INSERT INTO _lists VALUES
  ('Cover_Shape','Rectangular','R',1,NULL),
  ('Cover_Shape','Square','S',1,NULL),
  ('Cover_Shape','Other','Z',1,NULL),
+ ('Cover_Frame_Fit','Oversized','',1,'Valid_MH_Cover_Frame_Fit'),
+ ('Cover_Frame_Fit','Good','',1,'Valid_MH_Cover_Frame_Fit'),
+ ('Cover_Frame_Fit','Undersized','',1,'Valid_MH_Cover_Frame_Fit'),
+ ('Cover_Frame_Fit','Rocks/Wobbles','',1,'Valid_MH_Cover_Frame_Fit'),
+ ('Cover_Insert_Type','Plastic','',1,'Valid_MH_Cover_Insert_Types'),
+ ('Cover_Insert_Type','Metal','',1,'Valid_MH_Cover_Insert_Types'),
+ ('Cover_Insert_Type','Other','',1,'Valid_MH_Cover_Insert_Types'),
+ ('Hole_Diameter','<= 1/2 inch (13mm)','',1,'Valid_MH_Cover_Hole_Diameter'),
+ ('Hole_Diameter','> 1/2 inch (13mm) <= 1 inch (25mm)','',1,'Valid_MH_Cover_Hole_Diameter'),
+ ('Hole_Diameter','> 1 inch (25mm) <= 1 1/2 inch (38mm)','',1,'Valid_MH_Cover_Hole_Diameter'),
+ ('Hole_Diameter','> 1 1/2 inch (38mm) <= 2 inch(50mm)','',1,'Valid_MH_Cover_Hole_Diameter'),
+ ('Hole_Diameter','> 2 inch (50mm)','',1,'Valid_MH_Cover_Hole_Diameter'),
+ ('Cone_Type','Flattop','',1,'Valid_MH_Cone_Types'),
+ ('Cone_Type','Conical centered','',1,'Valid_MH_Cone_Types'),
+ ('Cone_Type','Conical off centered','',1,'Valid_MH_Cone_Types'),
+ ('Channel_Exposure','Fully Opened','',1,'Valid_MH_Channel_Exposures'),
+ ('Channel_Exposure','Partially Opened','',1,'Valid_MH_Channel_Exposures'),
+ ('Channel_Exposure','Closed','',1,'Valid_MH_Channel_Exposures'),
+ ('Channel_Type','Pipe','',1,'Valid_MH_Channel_Types'),
+ ('Channel_Type','Formed','',1,'Valid_MH_Channel_Types'),
+ ('Channel_Type','Precast','',1,'Valid_MH_Channel_Types'),
+ ('Channel_Type','Insert','',1,'Valid_MH_Channel_Types'),
  ('Step_Material','Brick','B',1,'Valid_MH_Step_Materials'),
  ('Step_Material','Metal','M',1,'Valid_MH_Step_Materials'),
  ('Step_Material','Other','Z',1,'Valid_MH_Step_Materials'),
@@ -134,6 +156,19 @@ INSERT INTO _lists SELECT f.n, m.v, m.c, 1, 'Valid_CVARFR_Materials' FROM
   UNION ALL SELECT 'Ductile Iron','DI' UNION ALL SELECT 'Fiberglass Reinforced','FR' UNION ALL SELECT 'Polyethylene','PE'
   UNION ALL SELECT 'Plastic/Steel Composite','PSC' UNION ALL SELECT 'Polyvinyl Chloride','PVC' UNION ALL SELECT 'Steel','S'
   UNION ALL SELECT 'Not Known','XXX' UNION ALL SELECT 'Other','ZZZ') m;
+
+-- Inflow/infiltration (two fields) and linings (seven fields), as the MACP header offers them.
+INSERT INTO _lists SELECT f.n, m.v, '', 1, 'Valid_MH_Inflow_Infiltration' FROM
+ (SELECT 'Frame_Seal_Inflow' n UNION ALL SELECT 'Chimney_InI') f,
+ (SELECT 'None' v UNION ALL SELECT 'Infil Stained' UNION ALL SELECT 'Infil Weeper' UNION ALL SELECT 'Infil Dripper'
+  UNION ALL SELECT 'Infil Runner' UNION ALL SELECT 'Infil Gusher') m;
+INSERT INTO _lists SELECT f.n, m.v, '', 1, 'Valid_MH_Linings' FROM
+ (SELECT 'Bench_Lining' n UNION ALL SELECT 'Wall_Lining_Interior' UNION ALL SELECT 'Wall_Lining_Exterior'
+  UNION ALL SELECT 'Chimney_Lining_Interior' UNION ALL SELECT 'Chimney_Lining_Exterior'
+  UNION ALL SELECT 'Cone_Lining_Interior' UNION ALL SELECT 'Cone_Lining_Exterior') f,
+ (SELECT 'None - No Coating' v UNION ALL SELECT 'Cementitious' UNION ALL SELECT 'Epoxy' UNION ALL SELECT 'Polymer'
+  UNION ALL SELECT 'Plastic' UNION ALL SELECT 'Rubber' UNION ALL SELECT 'Cured in Place' UNION ALL SELECT 'Fiberglass'
+  UNION ALL SELECT 'Bitumastic' UNION ALL SELECT 'Other') m;
 
 -- Observation codes: code, description, category, structural, manhole, connection, continuous
 -- allowed, joint allowed, value 1, value 2, percent, clock at, clock to.

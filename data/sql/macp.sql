@@ -233,6 +233,15 @@ CREATE TABLE Valid_MH_Step_Materials (Value TEXT(64) PRIMARY KEY NOT NULL, Code 
 CREATE TABLE Valid_MH_Pipe_Seal_Conditions (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
 CREATE TABLE Valid_MH_Pipe_Direction (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
 CREATE TABLE Valid_MH_Pipe_Special_Conditions (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_CI_EOS (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Cover_Frame_Fit (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Cover_Insert_Types (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Cover_Hole_Diameter (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Cone_Types (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Channel_Exposures (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Channel_Types (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Inflow_Infiltration (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_MH_Linings (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
 INSERT INTO Valid_Materials SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Materials';
 INSERT INTO Valid_Shapes SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Shapes';
 INSERT INTO Valid_Sewer_Uses SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Sewer_Uses';
@@ -249,3 +258,12 @@ INSERT INTO Valid_MH_Step_Materials SELECT DISTINCT Value, Code FROM _lists WHER
 INSERT INTO Valid_MH_Pipe_Seal_Conditions SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Pipe_Seal_Conditions';
 INSERT INTO Valid_MH_Pipe_Direction SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Pipe_Direction';
 INSERT INTO Valid_MH_Pipe_Special_Conditions SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Pipe_Special_Conditions';
+INSERT INTO Valid_CI_EOS SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_CI_EOS';
+INSERT INTO Valid_MH_Cover_Frame_Fit SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Cover_Frame_Fit';
+INSERT INTO Valid_MH_Cover_Insert_Types SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Cover_Insert_Types';
+INSERT INTO Valid_MH_Cover_Hole_Diameter SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Cover_Hole_Diameter';
+INSERT INTO Valid_MH_Cone_Types SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Cone_Types';
+INSERT INTO Valid_MH_Channel_Exposures SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Channel_Exposures';
+INSERT INTO Valid_MH_Channel_Types SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Channel_Types';
+INSERT INTO Valid_MH_Inflow_Infiltration SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Inflow_Infiltration';
+INSERT INTO Valid_MH_Linings SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Linings';
