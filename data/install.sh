@@ -31,7 +31,8 @@ make() { # make FILE SCRIPT... [-- SQL]: one sqlite3 session over the shared lis
         files="$files $sql/$1"; shift
     done
     rm -f "$out"
-    { cat $files; printf '%s\n' "$extra"; } | sqlite3 -bail "$out"
+    # Jet compares text without case: each text column gets SQLite's NOCASE collation.
+    { cat $files; printf '%s\n' "$extra"; } | sed -E 's/ (TEXT(\([0-9]+\))?)([,) ]|$)/ \1 COLLATE NOCASE\3/g' | sqlite3 -bail "$out"
 }
 
 make NASSCOv6.src lorrilia.sql lorrilia_rows.sql

@@ -4,7 +4,7 @@ Imports PT.NASSCO
 Public Class ExportTests
 
     ''' <summary>Runs an export through NASSCOExchange and waits for InspectionsExchanged.</summary>
-    Private Shared Sub Export(nx As NASSCOExchange, macp As Boolean)
+    Friend Shared Sub Export(nx As NASSCOExchange, macp As Boolean)
         Dim done As Boolean
         AddHandler nx.InspectionsExchanged, Sub(p, a) done = True
         If macp Then nx.MACPExport() Else nx.PLACPExport()

@@ -10,11 +10,11 @@ Public Class ValidationTests
     End Class
 
     ''' <summary>Runs the procedural validation the utility starts and waits for FileValidated.</summary>
-    Private Shared Function Validate(ptd As String, Optional proceduralOnly As Boolean = True, Optional macp As Boolean = False) As Result
+    Private Shared Function Validate(ptd As String, Optional proceduralOnly As Boolean = True, Optional macp As Boolean = False, Optional native As Boolean = True) As Result
         Dim done As New Threading.ManualResetEvent(False)
         Dim v As New NASSCOValidate
         AddHandler v.FileValidated, Sub(f, a) done.Set()
-        v.LorriLiaNative = True
+        v.LorriLiaNative = native
         v.FileToValidate = ptd
         v.ValidationMajorVersion = 6
         v.NoMessages = True
@@ -61,18 +61,34 @@ Public Class ValidationTests
 
     ' NU-8: a circular pipe (Shape as the header control, exporter and importer write it) needs
     ' no width, nor a circular manhole connection a Diam_2; a square cover (the template's
-    ' Cover_Shape list offers it) is a valid shape.
+    ' Cover_Shape list offers it) is a valid shape. A manhole entered in the MACP header is valid,
+    ' whatever the case of its values (Jet compares without case), and so are its exported
+    ' connections; a value in no list is not.
     <Fact>
     Public Sub Circular_pipes_and_connections_need_one_dimension_and_a_square_cover_is_valid()
-        Dim ptd = FullLorriLiaFile(NewFolder("nu8circular"))
+        Dim dir = NewFolder("nu8circular")
+        Dim ptd = FullLorriLiaFile(dir)
         ' A square cover, and a value from each MACP list that the exchange template checks.
         Exec(ptd, "UPDATE Manholes SET Cover_Shape = 'Square', Evidence_Surcharge = 'No', Cover_Insert_Type = 'Plastic', Cover_Frame_Fit = 'Good', " &
              "Hole_Diameter = '<= 1/2 inch (13mm)', Frame_Seal_Inflow = 'Infil Weeper', Chimney_InI = 'None', Cone_Type = 'Flattop', " &
-             "Channel_Installed = 'Yes', Channel_Type = 'Formed', Channel_Exposure = 'Closed', Bench_Lining = 'Epoxy'")
+             "Channel_Installed = 'Not Known', Channel_Type = 'Formed', Channel_Exposure = 'Closed', Bench_Lining = 'Epoxy', " &
+             "Weather = 'Damp', Location_Code = 'Woods', [Pre-Cleaning] = 'Jetting', Bench_Present = 'Partial', Access_Type = 'Wet Well', " &
+             "GPS_Accuracy = 'Nearest Meter', MH_Use = 'Force Main', Potential_for_Runoff = 'Sheeting', Purpose = 'Not known';" &
+             "INSERT INTO Manholes (MHID, Manhole_Number, Surveyed_By, [Date], [Time], Weather) VALUES (6,'MH8','Ann','2020-05-04','11:30','Foggy')")
         Assert.DoesNotContain(ProblemsOf(Validate(ptd), 2), Function(p) p.Contains("Pipe Width"))
-        Dim manhole = ProblemsOf(Validate(ptd, False, True), 5)
+        Dim r = Validate(ptd, False, True)
+        Dim manhole = ProblemsOf(r, 5)
         Assert.DoesNotContain(manhole, Function(p) p.Contains("Diam_2"))
         Assert.DoesNotContain(manhole, Function(p) p.Contains("Invalid"))
+        Assert.Contains("Invalid Weather value: 'Foggy'", ProblemsOf(r, 6))
+        Dim mdb = Path.Combine(dir, "MH.mdb")
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.LorriLiaDBPath = ptd
+            nx.MACPDBPath = mdb
+            ExportTests.Export(nx, True)
+        End Using
+        Assert.DoesNotContain(Validate(mdb, False, True, False).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString), Function(p) p.Contains("Invalid Pipe Direction"))
     End Sub
 
     ' The structural pass (through the Jet stand-in) runs beside the procedural one and the

@@ -25,10 +25,11 @@ INSERT INTO Variables (VariableName, VariableValue) VALUES
  ('DuplicateKeyMHField','Manhole_Number;Date'),
  ('DuplicateKeyLateralFields','Lateral_Segment_Reference;Date');
 
--- One row per field and inspection type: "Display;|CODE|;…" in list order.
+-- One row per field (the programs read one a table): "Display;|CODE|;…" in list order, under the
+-- widest inspection type of its values (a field's manhole-only values join its list for all).
 INSERT INTO FieldValues (FieldName, FieldValue, Typed_Value, InspectionType)
-SELECT FieldName, group_concat(Value || ';|' || Code || '|', ';'), 0, InspectionType
-FROM (SELECT * FROM _lists ORDER BY rowid) GROUP BY FieldName, InspectionType ORDER BY min(rowid);
+SELECT FieldName, group_concat(Value || ';|' || Code || '|', ';'), 0, max(InspectionType)
+FROM (SELECT * FROM _lists ORDER BY rowid) GROUP BY FieldName ORDER BY min(rowid);
 
 INSERT INTO ConditionCategories (ConditionCategory, Used, Color, Print) VALUES
  ('Structural',1,-65536,1), ('Operation and Maintenance',1,-256,1),

@@ -242,6 +242,9 @@ CREATE TABLE Valid_MH_Channel_Exposures (Value TEXT(64) PRIMARY KEY NOT NULL, Co
 CREATE TABLE Valid_MH_Channel_Types (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
 CREATE TABLE Valid_MH_Inflow_Infiltration (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
 CREATE TABLE Valid_MH_Linings (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Locations (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE [Valid_Pre-Cleaning] (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
+CREATE TABLE Valid_Weather (Value TEXT(64) PRIMARY KEY NOT NULL, Code TEXT(10));
 INSERT INTO Valid_Materials SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Materials';
 INSERT INTO Valid_Shapes SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Shapes';
 INSERT INTO Valid_Sewer_Uses SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Sewer_Uses';
@@ -267,3 +270,6 @@ INSERT INTO Valid_MH_Channel_Exposures SELECT DISTINCT Value, Code FROM _lists W
 INSERT INTO Valid_MH_Channel_Types SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Channel_Types';
 INSERT INTO Valid_MH_Inflow_Infiltration SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Inflow_Infiltration';
 INSERT INTO Valid_MH_Linings SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_MH_Linings';
+INSERT INTO Valid_Locations SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Locations';
+INSERT INTO [Valid_Pre-Cleaning] SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Pre-Cleaning';
+INSERT INTO Valid_Weather SELECT DISTINCT Value, Code FROM _lists WHERE ValidTable = 'Valid_Weather';

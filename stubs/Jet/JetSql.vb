@@ -210,6 +210,8 @@ Friend Module JetSql
         {"OLEOBJECT", "BLOB"}, {"LONGBINARY", "BLOB"}, {"GENERAL", "BLOB"}, {"IMAGE", "BLOB"},
         {"STRING", "VARCHAR"}, {"ALPHANUMERIC", "VARCHAR"}}
 
+    Private ReadOnly TextTypes As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"TEXT", "VARCHAR", "CHAR", "NVARCHAR", "NCHAR"}
+
     Private ReadOnly CounterTypes As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"COUNTER", "AUTOINCREMENT", "IDENTITY"}
 
     Private ReadOnly Keywords As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
@@ -287,6 +289,16 @@ Friend Module JetSql
                 End If
                 Dim mapped As String = Nothing
                 outp.Add(If(TypeMap.TryGetValue(t.Text, mapped), New Token(Tk.Word, mapped), t))
+                If TextTypes.Contains(outp(outp.Count - 1).Text) Then
+                    ' Jet compares text without case: the column takes SQLite's NOCASE, after its size.
+                    Dim n As Integer = NextSolid(stmt, i + 1)
+                    If n >= 0 AndAlso stmt(n).Text = "(" Then
+                        While stmt(n).Text <> ")" : n += 1 : End While
+                        outp.AddRange(stmt.GetRange(i + 1, n - i))
+                        i = n
+                    End If
+                    outp.Add(New Token(Tk.Word, " COLLATE NOCASE"))
+                End If
             Else
                 outp.Add(t)
             End If
