@@ -88,7 +88,9 @@ Public Class ValidationTests
             nx.MACPDBPath = mdb
             ExportTests.Export(nx, True)
         End Using
-        Assert.DoesNotContain(Validate(mdb, False, True, False).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString), Function(p) p.Contains("Invalid Pipe Direction"))
+        Dim exchange = Validate(mdb, False, True, False)
+        Assert.DoesNotContain(exchange.Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString), Function(p) p.Contains("Invalid Pipe Direction"))
+        Assert.DoesNotContain("Item cannot be found", File.ReadAllText(exchange.Validator.ValidationLogFileName))
     End Sub
 
     ' The structural pass (through the Jet stand-in) runs beside the procedural one and the

@@ -312,6 +312,9 @@ Partial Public Class NASSCOValidate
                         Else
                             strNumberField = "Direction"
                         End If
+                        ' An exchange file holds a connection's sizes as Height and Width.
+                        Dim strDiam1 As String = If(mbValidateLorriLia, "Diam_1", "Height")
+                        Dim strDiam2 As String = If(mbValidateLorriLia, "Diam_2", "Width")
                         ' The direction column name also differs by schema. The resulting name
                         ' prefixes every connection message.
                         strConnection = MACPConnectionName(rsConnects.Fields("Pipe_Number"), rsConnects.Fields(strNumberField))
@@ -366,7 +369,7 @@ Partial Public Class NASSCOValidate
                                     If F.Value.ToString <> "Circular" Then
 
                                         'Throw a flag if there is no diam_2 field, but only if this isn't circular.
-                                        If Not HasData(rsConnects.Fields("Diam_2").Value) Then
+                                        If Not HasData(rsConnects.Fields(strDiam2).Value) Then
 
                                             ' A Square connection missing Diam_2 is logged under
                                             ' dpProceduralFoolish instead of dpProcedural.
@@ -386,15 +389,15 @@ Partial Public Class NASSCOValidate
                                 ' mismatch is flagged only for Square or Circular. For example,
                                 ' Circular with Diam_1 24 and Diam_2 18 logs "[24×18]". A null
                                 ' Shape reads as "", so it skips the mismatch test.
-                                If HasData(rsConnects.Fields("Diam_2").Value) Then
+                                If HasData(rsConnects.Fields(strDiam2).Value) Then
 
-                                    If Not HasData(rsConnects.Fields("Diam_1").Value) Then
+                                    If Not HasData(rsConnects.Fields(strDiam1).Value) Then
                                         strCleaning = "Manhole connections cannot have a width dimension (Diam_2) without also specifying a height dimension (Diam_1)."
                                         LogDataProblem(mCurrentInspectionNameProc, strCleaning, DataProblem.dpProcedural, True, InspectionTypes.itMHConnection, lngInspectionID)
 
-                                    ElseIf (F.Value.ToString = "Square" Or F.Value.ToString = "Circular") AndAlso CSng(rsConnects.Fields("Diam_2").Value) <> CSng(rsConnects.Fields("Diam_1").Value) Then
+                                    ElseIf (F.Value.ToString = "Square" Or F.Value.ToString = "Circular") AndAlso CSng(rsConnects.Fields(strDiam2).Value) <> CSng(rsConnects.Fields(strDiam1).Value) Then
                                         strCleaning = "Manhole connections cannot have two different size dimensions"
-                                        strCleaning &= " [" & rsConnects.Fields("Diam_1").Value.ToString & "×" & rsConnects.Fields("Diam_2").Value.ToString & "] "
+                                        strCleaning &= " [" & rsConnects.Fields(strDiam1).Value.ToString & "×" & rsConnects.Fields(strDiam2).Value.ToString & "] "
                                         strCleaning &= "and be '" & F.Value.ToString() & "'."
                                         LogDataProblem(mCurrentInspectionNameProc, strCleaning, DataProblem.dpProcedural, True, InspectionTypes.itMHConnection, lngInspectionID)
                                     End If
