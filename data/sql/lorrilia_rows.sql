@@ -25,7 +25,7 @@ INSERT INTO Variables (VariableName, VariableValue) VALUES
  ('DuplicateKeyMHField','Manhole_Number;Date'),
  ('DuplicateKeyLateralFields','Lateral_Segment_Reference;Date');
 
--- One row per field (the programs read one a table): "Display;|CODE|;…" in list order, under the
+-- One row per field, as the programs read one a field: "Display;|CODE|;…" in list order, under the
 -- widest inspection type of its values (a field's manhole-only values join its list for all).
 INSERT INTO FieldValues (FieldName, FieldValue, Typed_Value, InspectionType)
 SELECT FieldName, group_concat(Value || ';|' || Code || '|', ';'), 0, max(InspectionType)

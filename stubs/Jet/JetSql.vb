@@ -220,8 +220,8 @@ Friend Module JetSql
 
     ''' <summary>
     ''' Translates one Jet statement to SQLite: #dates#, &amp; (and + beside text) concatenation,
-    ''' UPDATE … INNER JOIN, DISTINCTROW, TOP n, Jet type names in DDL, COUNTER columns, and ? or
-    ''' @name parameters (bound by position).
+    ''' UPDATE … INNER JOIN, DISTINCTROW, TOP n, Jet type names in DDL (text columns compare
+    ''' without case), COUNTER columns, and ? or @name parameters (bound by position).
     ''' </summary>
     Friend Function Translate(stmt As List(Of Token)) As String
         stmt = UpdateJoin(stmt)
