@@ -292,7 +292,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR25_demo_header_then_report_preview_prints_the_open_manhole_inspection_to_a_PDF()
+    Public Sub PR25_demo_header_and_an_inlet_then_report_preview_prints_the_open_manhole_inspection_to_a_PDF()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.AutoSave = True
         Dim file = NewLibrary("PrismaReport")
@@ -301,6 +301,13 @@ Public Class InspectionJobTests
                 Dim db = NewInspection(w, file, "Manhole")
                 Invoke(w, "mnuDebugLoadDemoHeader_Click", w, EventArgs.Empty)
                 Assert.Equal("Any Street", Member(Of TextBox)(w.MacpHeader, "txtStreet").Text)
+                ' An inlet whose Outgoing box is never touched, then an outlet.
+                w.ctlInletOutletHeader.Runs.Fields("Clock_Position").Data = "3"
+                w.tsbSaveInletOutlet.PerformClick()
+                w.tsbAddInletOutlet.PerformClick()
+                w.ctlInletOutletHeader.Runs.Fields("Clock_Position").Data = "9"
+                w.ctlInletOutletHeader.Runs.Fields("Outgoing").Data = "True"
+                w.tsbSaveInletOutlet.PerformClick()
                 Dim shown As New List(Of String)
                 WithDialogs(Sub(f)
                                 shown.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
@@ -311,6 +318,7 @@ Public Class InspectionJobTests
                 Assert.Single(pdfs)
                 Assert.StartsWith("%PDF", IO.File.ReadAllText(pdfs(0)).Substring(0, 4))
                 Assert.Equal("Any Street", CStr(Scalar(db, "SELECT Street FROM Manholes")))
+                Assert.Equal(0, CInt(Scalar(db, "SELECT Outgoing FROM MHRuns WHERE Clock_Position = 3")))
             End Using
         Finally
             DropLibrary("PrismaReport")

@@ -894,6 +894,7 @@ Namespace ADODB
                 End If
                 Try
                     cmd.ExecuteNonQuery()
+                    If mode <> EditModeEnum.adEditDelete Then JetSql.YesNoNullsToNo(db, _conn.Transaction, _baseTable)
                 Catch ex As SQLiteException
                     Throw New COMException(ex.Message, &H80004005)
                 End Try

@@ -435,6 +435,8 @@ Friend Module JetSql
                     Return reader.RecordsAffected
                 End If
                 affected += Math.Max(0, cmd.ExecuteNonQuery())
+                Dim written As List(Of Token) = Solid(stmt)
+                If written.Count > 2 AndAlso (written(0).IsWord("INSERT") OrElse written(0).IsWord("UPDATE")) Then YesNoNullsToNo(conn, tx, written(If(written(0).IsWord("INSERT"), 2, 1)).Name())
             Catch ex As SQLiteException
                 Throw New OleDb.OleDbException(ex)
             Finally
@@ -564,6 +566,13 @@ Friend Module JetSql
         Using cmd As New SQLiteCommand(sql, conn, tx)
             cmd.ExecuteNonQuery()
         End Using
+    End Sub
+
+    ''' <summary>Jet keeps no Null in a Yes/No column: after a write to the table, a Null in a BIT column is stored as No.</summary>
+    Friend Sub YesNoNullsToNo(conn As SQLiteConnection, tx As SQLiteTransaction, table As String)
+        Dim sets As Object = Scalar(conn, tx, "SELECT group_concat('[' || name || '] = IFNULL([' || name || '], 0)', ', ') || ' WHERE ' || group_concat('[' || name || '] IS NULL', ' OR ') " &
+                                    "FROM pragma_table_info(?) WHERE type = 'BIT' COLLATE NOCASE", table)
+        If sets IsNot Nothing Then Exec(conn, tx, "UPDATE [" & table & "] SET " & CStr(sets))
     End Sub
 
     Friend Function Scalar(conn As SQLiteConnection, tx As SQLiteTransaction, sql As String, ParamArray values() As Object) As Object
