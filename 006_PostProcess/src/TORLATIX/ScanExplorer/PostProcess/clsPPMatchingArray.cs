@@ -25,6 +25,8 @@ namespace TORLATIX.ScanExplorer.PostProcess
 
         cPPMatching[] m_match;
 
+        float[, ,] m_ochanges;
+
         bool m_atleastoneSSfile = false;
         public bool atleastoneSSfile
         {
@@ -362,7 +364,7 @@ namespace TORLATIX.ScanExplorer.PostProcess
 
             float[, ,] brightdiff = new float[image_height, image_width, 3];
             float[, ,] changes = new float[image_height, split_factor, 3];
-            float[, ,] ochanges = new float[image_height, split_factor, 3];
+            float[, ,] ochanges = m_ochanges ?? new float[image_height, split_factor, 3];
             SortedList my_sorted_list = new SortedList();
             float[, ,] brightnessImage2 = clsPPImages.m_image2original.GetBrightness();
 
@@ -618,9 +620,10 @@ namespace TORLATIX.ScanExplorer.PostProcess
                 }
             }
             if (err_Reset > image_height)
-                changes = ochanges;
+                changes = (float[, ,])ochanges.Clone();
             else
                 ochanges = changes;
+            m_ochanges = (float[, ,])ochanges.Clone();
 
             // adapt the column changes to the brightness difference of the first column
             for (int i = 0; i < 3; i++)
