@@ -81,6 +81,37 @@ namespace PostProcess.Tests
             }
         }
 
+        // PP-2
+        [Fact]
+        public void BandsAfterTheSecondKeepTheirBrightnessCorrection()
+        {
+            using (Scans s = new Scans(6, 360, 0, lamp: 60))
+            {
+                clsPostProcess pp = new clsPostProcess(new[] { Args(s) });
+                frmPostProcess form = Start(pp);
+                Priv.Click(form, "btnStart_Click", DialogResult.OK);
+                // The strip starts at wall column 20, so band i's lit middle lies at strip column 360 * i + 180.
+                clsBMP strip = new clsBMP(Path.Combine(s.Dir, "newSS0000_000000_001000_1000.jpg"));
+                Assert.True(Excess(strip, s, 900) < Excess(strip, s, 540));
+            }
+        }
+
+        /// <summary>Mean brightness of the textured rows of a strip above the wall, over 20 columns from column x0.</summary>
+        private static double Excess(clsBMP strip, Scans s, int x0)
+        {
+            System.Drawing.Bitmap b = strip.ToBitmap();
+            double sum = 0; int n = 0;
+            for (int y = 120; y < Scans.H - 120; y += 2)
+                for (int x = x0; x < x0 + 20; x++)
+                {
+                    System.Drawing.Color c = b.GetPixel(x, y);
+                    int p = 3 * (y * s.Length + x + 20);
+                    sum += c.R + c.G + c.B - s.Wall[p] - s.Wall[p + 1] - s.Wall[p + 2];
+                    n += 3;
+                }
+            return sum / n;
+        }
+
         /// <summary>Mean absolute difference of the textured rows of a strip to the wall from column offset on.</summary>
         private static double MeanDiff(clsBMP strip, Scans s, int offset)
         {

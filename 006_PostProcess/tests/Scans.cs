@@ -17,7 +17,8 @@ namespace PostProcess.Tests
         public byte[] Wall; // RGB, Length x H
         public int Length;
 
-        public Scans(int count, int step, int rollPerBand, int seed = 7)
+        /// <param name="lamp">how much brighter a lamp makes the middle of every band than its edges</param>
+        public Scans(int count, int step, int rollPerBand, int seed = 7, int lamp = 0)
         {
             Root = Path.Combine(Path.GetTempPath(), "pptest_" + Guid.NewGuid().ToString("N"));
             Dir = Path.Combine(Root, "SCANS");
@@ -47,6 +48,8 @@ namespace PostProcess.Tests
                 int roll = rollPerBand * i;
                 for (int y = 0; y < H; y++)
                     Buffer.BlockCopy(Wall, 3 * (y * Length + i * step), band, 3 * ((y + roll) % H) * W, 3 * W);
+                for (int p = 0; p < band.Length; p++)
+                    band[p] = (byte)Math.Min(255, band[p] + (int)(lamp * Math.Sin(Math.PI * (p / 3 % W) / W)));
                 Save(band, W, H, Path.Combine(Dir, string.Format("SA_{0:D6}.jpg", i * step)));
             }
         }
