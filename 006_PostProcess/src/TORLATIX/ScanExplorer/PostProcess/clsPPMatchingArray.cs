@@ -448,11 +448,11 @@ namespace TORLATIX.ScanExplorer.PostProcess
                     y_val = ((float[])my_sorted_list.GetByIndex(k))[i];
                     y_val1 = ((float[])my_sorted_list.GetByIndex(k + 1))[i];
                     diffy = y_val1 - y_val;
-                    deltay = (float)diffy / cols;
+                    deltay = diffy / cols;
                     int j = 0;
                     for (int ii = idx; ii < idx1; ii++)
                     {
-                        brightdiff[ii, 0, i] = (float)((float[])my_sorted_list.GetByIndex(k))[i] + j * deltay;                        
+                        brightdiff[ii, 0, i] = ((float[])my_sorted_list.GetByIndex(k))[i] + j * deltay;                        
                         j++;
                     }
                 }
@@ -466,7 +466,7 @@ namespace TORLATIX.ScanExplorer.PostProcess
                 y_val = ((float[])my_sorted_list.GetByIndex(my_sorted_list.Count - 1))[i];
                 y_val1 = ((float[])my_sorted_list.GetByIndex(0))[i];
                 diffy = y_val1 - y_val;
-                deltay = (float)diffy / cols;
+                deltay = diffy / cols;
                 int counter = 0;
                 for (int j = idx; j < clsPPImages.m_image1original.height; j++)
                 {
@@ -721,7 +721,7 @@ namespace TORLATIX.ScanExplorer.PostProcess
                 }
                 tvector = new tvec[2];
                 tvector[0].yPos = 50;
-                tvector[1].yPos = (int)height-50;
+                tvector[1].yPos = height-50;
                 for (int j = 0; j < tvector.Length; j++)
                 {
                     tvector[j].vec = new Point (0, 0);
@@ -740,7 +740,7 @@ namespace TORLATIX.ScanExplorer.PostProcess
                 CalcBrightnessdiff(tvector, translation, framesize, samplenumber);
             }
 
-            float[] firstcolumn = new float[(int)height];            
+            float[] firstcolumn = new float[height];            
             for (int i = 0; i < height; i++)
                 firstcolumn[i] = translation[i].X;
             // The median X shift is folded into the overlap, and the per-row field keeps only the
@@ -749,26 +749,26 @@ namespace TORLATIX.ScanExplorer.PostProcess
 
             m_config.overlap -= (int)median;
             m_config.WriteToLogfile(m_config.overlap.ToString() + ";");
-            float smallOval = float.MaxValue;
+            float smallestX = float.MaxValue;
             for (int i = 0; i < height; i++)
             {
                 translation[i].X -= (int)median;
-                if (translation[i].X < smallOval)
-                    smallOval = translation[i].X;
+                if (translation[i].X < smallestX)
+                    smallestX = translation[i].X;
             }
             if (m_config.consoleoutput) Console.WriteLine("Overlap = " + m_config.overlap);
             
             // iDiff is the output width needed to hold the widest row, derived from the most
             // negative residual shift. Each row is resampled with step width/(width - shift). For
             // example, width 1000 with shift -10 gives a step of about 0.990.
-            float diff = (float)(width - smallOval);
+            float diff = width - smallestX;
             int iDiff = (int)Math.Ceiling(diff);
             float skalier = width / diff;
             float deltaStart = (float)width / diff / 2;
 
             PointF[,] connectTranslation = new PointF[height, iDiff];
             float deltapoint = 0;
-            float xpoint = 0;
+            float ypoint = 0;
 
             for (int k = 0; k < height; k++) // Zeilen
             {
@@ -788,16 +788,16 @@ namespace TORLATIX.ScanExplorer.PostProcess
                     }
                     else
                     {
-                        connectTranslation[k, f].X = (float)(connectTranslation[k, f + 1].X) - skalier;
+                        connectTranslation[k, f].X = connectTranslation[k, f + 1].X - skalier;
                     }
                    
-                    xpoint = k - (float)(iDiff - 1 - f) * deltapoint;
-                    if (xpoint < 0)
-                        connectTranslation[k, f].Y = (float)xpoint + (float)height;
-                    else if (xpoint > height)
-                        connectTranslation[k, f].Y = (float)xpoint - (float)height;
+                    ypoint = k - (float)(iDiff - 1 - f) * deltapoint;
+                    if (ypoint < 0)
+                        connectTranslation[k, f].Y = ypoint + (float)height;
+                    else if (ypoint > height)
+                        connectTranslation[k, f].Y = ypoint - (float)height;
                     else
-                        connectTranslation[k, f].Y = (float)xpoint;
+                        connectTranslation[k, f].Y = ypoint;
                 }
             }
 
