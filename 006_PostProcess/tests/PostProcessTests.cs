@@ -31,7 +31,6 @@ namespace PostProcess.Tests
             return Directory.GetFiles(dir, pattern).Select(Path.GetFileName).OrderBy(n => n).ToArray();
         }
 
-        // PP-1
         [Theory]
         [InlineData("")]
         [InlineData("/tmp;15;2")]
@@ -49,7 +48,6 @@ namespace PostProcess.Tests
             form.Dispose();
         }
 
-        // PP-2
         [Fact]
         public void StartStitchesScansIntoStripsWithLogQualityAndFrontViews()
         {
@@ -81,7 +79,6 @@ namespace PostProcess.Tests
             }
         }
 
-        // PP-2
         [Fact]
         public void BandsAfterTheSecondKeepTheirBrightnessCorrection()
         {
@@ -128,7 +125,6 @@ namespace PostProcess.Tests
             return sum / n;
         }
 
-        // PP-3
         [Theory]
         [InlineData(DialogResult.Yes)]
         [InlineData(DialogResult.No)]
@@ -154,7 +150,6 @@ namespace PostProcess.Tests
             }
         }
 
-        // PP-3
         [Fact]
         public void FewerThanTwoScansShowNotEnoughSA()
         {
