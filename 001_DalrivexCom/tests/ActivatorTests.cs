@@ -10,7 +10,7 @@ namespace DalrivexCom.Tests
     {
     }
 
-    // DX-1: a class is created from a server file by its CLSID, without registration.
+    // A class is created from a server file by its CLSID, without registration.
     public class ActivatorTests
     {
         [Fact]

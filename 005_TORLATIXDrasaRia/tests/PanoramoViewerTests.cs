@@ -6,7 +6,7 @@ using Xunit;
 
 namespace TORLATIX.DrasaRia.Tests
 {
-    // DR-1: the embedded viewer server, made through DllCreate, driven through PanoramoViewer_bi.
+    // The embedded viewer server, made through DllCreate, driven through PanoramoViewer_bi.
     public class PanoramoViewerTests
     {
         [Fact]
