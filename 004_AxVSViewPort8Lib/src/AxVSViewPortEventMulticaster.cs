@@ -17,33 +17,27 @@ namespace AxVSViewPort8Lib {
         }
         
         public virtual void Click() {
-            System.EventArgs e = new System.EventArgs();
-            this.parent.RaiseOnClickEvent(parent, e);
+            this.parent.RaiseOnClickEvent(parent, new System.EventArgs());
         }
         
         public virtual void DblClick() {
-            System.EventArgs e = new System.EventArgs();
-            this.parent.RaiseOnDblClick(parent, e);
+            this.parent.RaiseOnDblClick(parent, new System.EventArgs());
         }
         
         public virtual void MouseDown(short button, short shift, float x, float y) {
-            _IVSViewPortEvents_MouseDownEvent e = new _IVSViewPortEvents_MouseDownEvent(button, shift, x, y);
-            this.parent.RaiseOnMouseDownEvent(parent, e);
+            this.parent.RaiseOnMouseDownEvent(parent, new _IVSViewPortEvents_MouseDownEvent(button, shift, x, y));
         }
         
         public virtual void MouseMove(short button, short shift, float x, float y) {
-            _IVSViewPortEvents_MouseMoveEvent e = new _IVSViewPortEvents_MouseMoveEvent(button, shift, x, y);
-            this.parent.RaiseOnMouseMoveEvent(parent, e);
+            this.parent.RaiseOnMouseMoveEvent(parent, new _IVSViewPortEvents_MouseMoveEvent(button, shift, x, y));
         }
         
         public virtual void MouseUp(short button, short shift, float x, float y) {
-            _IVSViewPortEvents_MouseUpEvent e = new _IVSViewPortEvents_MouseUpEvent(button, shift, x, y);
-            this.parent.RaiseOnMouseUpEvent(parent, e);
+            this.parent.RaiseOnMouseUpEvent(parent, new _IVSViewPortEvents_MouseUpEvent(button, shift, x, y));
         }
         
         public virtual void Scroll() {
-            System.EventArgs e = new System.EventArgs();
-            this.parent.RaiseOnScroll(parent, e);
+            this.parent.RaiseOnScroll(parent, new System.EventArgs());
         }
     }
 }
