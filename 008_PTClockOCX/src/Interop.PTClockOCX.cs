@@ -16,7 +16,7 @@ namespace PTClockOCX
             // A failing HRESULT surfaces as an exception before the assignment below, so
             // m_ConnectionPoint stays null and the next add retries Init.
             this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp2, out tmp);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp));
+            this.m_ConnectionPoint = tmp;
             // A fresh list pairs with the fresh connection point; remove methods null both
             // together, so either both exist or neither does.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
