@@ -8,7 +8,7 @@ Module Program
     Function Main() As Integer
         Dim intFailures As Integer = 0
 
-        ' SR-1: PTSerial
+        ' PTSerial
         Using objSerial As New PTSerial()
             Dim objArrived As New ManualResetEvent(False)
             AddHandler objSerial.Receive, Sub() objArrived.Set()
@@ -25,7 +25,7 @@ Module Program
             objSerial.PortOpen = False
         End Using
 
-        ' SK-1: PTSock with a loopback peer that answers "ACK <text>"
+        ' PTSock with a loopback peer that answers "ACK <text>"
         Dim objListener As New TcpListener(IPAddress.Loopback, 0)
         objListener.Start()
         Dim objPeer As New Thread(Sub()
@@ -46,7 +46,7 @@ Module Program
         End Using
         objListener.Stop()
 
-        ' ML-1: MelroTec, an HTML mail to two recipients with an attachment
+        ' MelroTec, an HTML mail to two recipients with an attachment
         Dim strAttachment As String = Path.Combine(Path.GetTempPath(), "inspection-report.txt")
         File.WriteAllText(strAttachment, "Pipe MH1-MH2: 3 observations" & Environment.NewLine)
         Dim objMail As New MelroTec()

@@ -43,7 +43,7 @@ Public Class MelroTecTests
         If Directory.Exists(mstrDir) Then Directory.Delete(mstrDir, True)
     End Sub
 
-    ' ML-1: an HTML mail to ';'-separated recipients with an attachment, through the set server.
+    ' An HTML mail to ';'-separated recipients with an attachment, through the set server.
     <Fact>
     Public Sub SendsHtmlMailToEveryRecipientWithTheAttachment()
         Dim objSink = StartSink()

@@ -35,7 +35,7 @@ Public Class PTSerialTests
         If mstrDir IsNot Nothing Then Directory.Delete(mstrDir, True)
     End Sub
 
-    ' SR-1: settings, open, output, a Receive event with the device's reply as Input, close.
+    ' Settings, open, output, a Receive event with the device's reply as Input, close.
     <Fact>
     Public Sub OpenWriteAndReceiveTheDevicesReply()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return

@@ -4,7 +4,7 @@ Imports System.Text
 Imports System.Threading.Tasks
 
 Public Class PTSockTests
-    ' SK-1: connect to a listener, transmit with a reply, disconnect.
+    ' Connect to a listener, transmit with a reply, disconnect.
     <Fact>
     Public Sub TransmitGetsTheListenersReply()
         Dim listener As New TcpListener(IPAddress.Loopback, 0)

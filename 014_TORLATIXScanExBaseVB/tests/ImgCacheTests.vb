@@ -1,6 +1,6 @@
 Imports TORLATIX.Tech.Multimedia.ScanExplorer
 
-' SB-1: the image cache over side-scan images from files, a shared stream or an IPF film.
+' The image cache over side-scan images from files, a shared stream or an IPF film.
 Public Class ImgCacheTests
     Private ReadOnly m_dir As String = Path.Combine(Path.GetTempPath(), "ImgCacheTest_" & Guid.NewGuid.ToString("N"))
 

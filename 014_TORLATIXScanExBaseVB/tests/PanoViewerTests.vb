@@ -1,4 +1,4 @@
-' SB-1: the panorama viewer wrapper joined to 005's viewer.
+' The panorama viewer wrapper joined to 005's viewer.
 Public Class PanoViewerTests
     <Fact>
     Public Sub ShowAtADistance_ReadsItBack_FollowsTheMenu_AndSnapshots()

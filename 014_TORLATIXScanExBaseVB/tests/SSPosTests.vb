@@ -1,4 +1,4 @@
-' SB-1: side-scan positions and their conversions.
+' Side-scan positions and their conversions.
 Public Class SSPosTests
     Public Sub New()
         sSSPos.startH = 6 : sSSPos.maxUnfoldMM = 1200 : sSSPos.maxRadiusMM = 150

@@ -1,4 +1,4 @@
-' SB-1: analyser, print and layout settings lines; form state; print cell.
+' Analyser, print and layout settings lines; form state; print cell.
 Public Class SettingsTextTests
     <Fact>
     Public Sub AnalyserSettings_RoundTripThroughTheLine_AndAShortLineGivesTheFallbacks()

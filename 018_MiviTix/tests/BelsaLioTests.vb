@@ -1,4 +1,4 @@
-' BL-1: BelsaLio driving ScanExplorer (here its stand-in in stubs/ScanExplorer).
+' BelsaLio driving ScanExplorer (here its stand-in in stubs/ScanExplorer).
 Public Class BelsaLioTests
     Private Shared Function MakeProject(ByVal ParamArray lines() As String) As String
         Dim file As String = Path.Combine(Path.GetTempPath(), "BelsaLioTest_" & Guid.NewGuid.ToString("N") & ".prj")

@@ -1,4 +1,4 @@
-' The inspection program's part of GM-1: it makes a customer's data file (Customer.sql) and takes the
+' The inspection program's part of the GIS map: it makes a customer's data file (Customer.sql) and takes the
 ' map document Town.mxd, creates PTGISMap, sets customer, data file and map, shows the map, links GIS
 ' fields to the data file's columns in the field mapping dialog, selects features on the map and by
 ' an attribute search, and loads one into its header (LoadInfo, then Info). The steps a user takes in

@@ -32,7 +32,7 @@ Public Class TownFiles
     End Sub
 End Class
 
-' GM-1 through PTGISMap as the inspection program uses it, on the example's map document (Town.mxd,
+' The GIS map through PTGISMap as the inspection program uses it, on the example's map document (Town.mxd,
 ' the ArcGIS stand-in) and a customer data file made from its Customer.sql (the Jet stand-in). Each
 ' test has its own customer, as the settings are shared.
 Public Class PTGISMapTests

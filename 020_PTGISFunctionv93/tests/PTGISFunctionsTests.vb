@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 
-' GF-1 through PTGISFunctions, with ArcMap from stubs/ESRI.ArcGIS and the example's map document.
+' The GIS functions through PTGISFunctions, with ArcMap from stubs/ESRI.ArcGIS and the example's map document.
 Public Class PTGISFunctionsTests
     Private ReadOnly mapPath As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sample.mxd")
     Private ReadOnly gis As New PTGISFunctions()
@@ -60,7 +60,7 @@ Public Class PTGISFunctionsTests
 
     <Fact>
     Public Sub StartArcMap_StartsArcMapThatCheckInstanceFinds()
-        Dim copy As String = Path.Combine(Path.GetTempPath(), "GF1-" & Guid.NewGuid().ToString("N") & ".mxd")
+        Dim copy As String = Path.Combine(Path.GetTempPath(), "StartArcMap-" & Guid.NewGuid().ToString("N") & ".mxd")
         File.Copy(mapPath, copy)
         Try
             Assert.False(gis.CheckInstance(copy))
@@ -108,7 +108,7 @@ Public Class PTGISFunctionsTests
         AssertView(RunningMap(mapPath), 1100, 1000, 1500)
     End Sub
 
-    ' GF-1: under a window manager, which carries window states out after the call, LocateFeatures
+    ' Under a window manager, which carries window states out after the call, LocateFeatures
     ' (CheckInstance: minimise, then restore) leaves the ArcMap window restored with the features.
     <Fact>
     Public Sub LocateFeatures_LeavesArcMapRestoredUnderAWindowManager()

@@ -68,7 +68,7 @@ Public Class GPSTests
 
     Private Const GGA As String = "GPGGA,120000.00,5130.7500,N,00007.8000,W,1,08,0.9,100.0,M,47.0,M,,"
 
-    ' GP-1: open the receiver's port; its sentences give coordinates in the device's units.
+    ' Open the receiver's port; its sentences give coordinates in the device's units.
     <Fact>
     Public Sub OpenedDeviceRaisesTheReceiversCoordinates()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -171,7 +171,7 @@ Public Class GPSTests
         Return dlg
     End Function
 
-    ' GP-2: pick the port, test the connection, pick the units and decimals, OK.
+    ' Pick the port, test the connection, pick the units and decimals, OK.
     <Fact>
     Public Sub ConfigureDialogFindsTheReceiverAndSetsUnits()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -222,7 +222,7 @@ Public Class GPSTests
         End Using
     End Sub
 
-    ' GP-3: the port settings chosen in ConfigureComm are saved and used at the next open.
+    ' The port settings chosen in ConfigureComm are saved and used at the next open.
     <Fact>
     Public Sub ConfigureCommSavesThePortSettingsUsedAtOpen()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
