@@ -734,7 +734,7 @@ Public Class FrameID
             Using Stream As New FileStream(filepath, FileMode.Open, FileAccess.Read)
                 Using MD5 As New MD5CryptoServiceProvider
 
-                    Dim hash() As Byte = MD5.ComputeHash(CType(Stream, FileStream))
+                    Dim hash() As Byte = MD5.ComputeHash(Stream)
                     Return ByteArrayToString(hash)
                 End Using
             End Using

@@ -62,13 +62,13 @@ Public Class clsAnalyserSettings
             End If
 
             If sa.Length > 2 Then
-                Me.sLabelJoint = CStr(sa(2))
+                Me.sLabelJoint = sa(2)
             Else
                 Me.sLabelJoint = ""
             End If
 
             If sa.Length > 3 Then
-                Me.sLabelLateral = CStr(sa(3))
+                Me.sLabelLateral = sa(3)
             Else
                 Me.sLabelLateral = ""
             End If
@@ -113,13 +113,13 @@ Public Class clsAnalyserSettings
             End If
 
             If sa.Length > 10 Then
-                Me.sCodeJoint = CStr(sa(10))
+                Me.sCodeJoint = sa(10)
             Else
                 Me.sCodeJoint = ""
             End If
 
             If sa.Length > 11 Then
-                Me.sCodeLateral = CStr(sa(11))
+                Me.sCodeLateral = sa(11)
             Else
                 Me.sCodeLateral = ""
             End If

@@ -26,7 +26,7 @@ Public Structure sSSPos
                    Optional iRadiusMM As Int32 = -1)
         ' Metres become whole millimetres: 12.5 m gives 12500.
         _distMM = CType(fDistanceM * 1000, Int32)
-        Me.ClockH = CType(fClockHour, Single)
+        Me.ClockH = fClockHour
         Me.RadiusMM = iRadiusMM
         Exit Sub
     End Sub
