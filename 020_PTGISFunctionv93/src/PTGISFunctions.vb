@@ -333,7 +333,7 @@ Public Class PTGISFunctions
 
     Public Function VersionOK() As Boolean Implements IPTGISFunctions.VersionOK
         ' If AppROTClass cannot be created, this throws to the caller instead of returning.
-        Dim mxDocument As IAppROT = New AppROTClass
+        Dim appROT As IAppROT = New AppROTClass
         Return True
     End Function
 
