@@ -95,8 +95,7 @@ Public Class clsPanoViewer : Implements IDisposable
             m_iViewZoomWDeg.ToString & """"
         Try
             ' The viewer returns its window handle. Storing it keeps IsCreated true.
-            Dim hWnd As IntPtr = New IntPtr(m_oPanoViewer.Show(m_pHWndFrmFront.ToInt32(), bDoShow, sParams))
-            m_pHWnd = hWnd
+            m_pHWnd = New IntPtr(m_oPanoViewer.Show(m_pHWndFrmFront.ToInt32(), bDoShow, sParams))
             iShownDistMM = iDistMM
             Log("Show", "<Params: " & sParams)
         Catch ex As Exception
