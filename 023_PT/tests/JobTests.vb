@@ -1,11 +1,11 @@
-' One test per job of the Library Agent (LA-1 ... LA-15), through frmMain's own routines.
+' One test per job of the Library Agent, through frmMain's own routines.
 Imports PT.LorriLia
 
 <Collection("LibraryAgent")>
 Public Class JobTests
 
     <Fact>
-    Public Sub LA01_Start_SetsTitleLibraryAndArchive()
+    Public Sub Start_SetsTitleLibraryAndArchive()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Sewer.ptl"))
         Dim f As frmMain = NewForm(libFile, Path.Combine(root, "Archive"), Nothing)
@@ -20,7 +20,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA01_Start_OpensWhereTheWindowWasLeft()
+    Public Sub Start_OpensWhereTheWindowWasLeft()
         Dim archive As String = Path.Combine(NewRoot(), "Archive")
         Dim f As frmMain = NewForm("", archive, Nothing)
         f.Location = New Drawing.Point(37, 41)
@@ -34,7 +34,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA01_Start_ReadsTheDefaultOfASettingNeverSet()
+    Public Sub Start_ReadsTheDefaultOfASettingNeverSet()
         File.Delete(SettingsFile)
         Global.My.MySettings.Default.Reload()
         NewForm("", Path.Combine(NewRoot(), "Archive"), Nothing).Close()
@@ -43,7 +43,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA02_StagingPaths_SavedOnCloseAndReadAtStart()
+    Public Sub StagingPaths_SavedOnCloseAndReadAtStart()
         Dim root As String = NewRoot()
         Dim staging As String = Path.Combine(root, "Staging")
         Dim f As frmMain = NewForm("", Path.Combine(root, "Archive"), staging)
@@ -59,7 +59,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA02_StagingPaths_UncheckingOneKeepsOnlyTheOthersInspections()
+    Public Sub StagingPaths_UncheckingOneKeepsOnlyTheOthersInspections()
         Dim rootA As String = NewRoot(), rootB As String = NewRoot()
         MakeInspection(rootA, "MH1_MH2", "MH1", "MH2", 1)
         MakeInspection(rootB, "MH2_MH3", "MH2", "MH3", 2)
@@ -84,7 +84,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA03_Library_ChosenKeptAndCleared()
+    Public Sub Library_ChosenKeptAndCleared()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
         Dim f As frmMain = NewForm("", Path.Combine(root, "Archive"), Nothing)
@@ -101,7 +101,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA04_Archive_CopyClearPaste()
+    Public Sub Archive_CopyClearPaste()
         Dim root As String = NewRoot()
         Dim archive As String = Path.Combine(root, "Archive")
         Dim f As frmMain = NewForm("", archive, Nothing)
@@ -117,7 +117,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA04_Archive_RightClickShowsCopyPaste()
+    Public Sub Archive_RightClickShowsCopyPaste()
         Dim f As frmMain = NewForm("", Path.Combine(NewRoot(), "Archive"), Nothing)
         Try
             ' Were Mono's own text-box menu shown, its loop would hold the test: emptied as it pops up, it returns at once.
@@ -131,7 +131,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA05_Find_ByMostCommonTemplate()
+    Public Sub Find_ByMostCommonTemplate()
         Dim root As String = NewRoot()
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
         MakeInspection(root, "MH2_MH3", "MH2", "MH3", 2)
@@ -149,7 +149,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA06_StatusRefresh_NewAndAddedByKeyFields()
+    Public Sub StatusRefresh_NewAndAddedByKeyFields()
         Dim root As String = NewRoot()
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
         MakeInspection(root, "MH2_MH3", "MH2", "MH3", 2)
@@ -169,7 +169,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA07_Transfer_CopiesToArchiveAndAddsToLibrary()
+    Public Sub Transfer_CopiesToArchiveAndAddsToLibrary()
         Dim root As String = NewRoot()
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
         MakeInspection(root, "MH2_MH3", "MH2", "MH3", 2)
@@ -200,7 +200,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA08_CreateLibraryFromStaging()
+    Public Sub CreateLibraryFromStaging()
         Dim root As String = NewRoot()
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
         Dim libFile As String = Path.Combine(root, "New.ptl")
@@ -217,7 +217,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA09_Merge_AddsOnlyMissingInspections()
+    Public Sub Merge_AddsOnlyMissingInspections()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
         Exec(libFile, "INSERT INTO Runs (Upstream_MH, Downstream_MH, [Date]) VALUES ('MH1', 'MH2', #2024-03-01#)")
@@ -237,7 +237,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA10_UpdateStructure_CopiesLibraryIntoNewStructure()
+    Public Sub UpdateStructure_CopiesLibraryIntoNewStructure()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
         Exec(libFile, "INSERT INTO Runs (Upstream_MH, Downstream_MH, [Date]) VALUES ('MH1', 'MH2', #2024-03-01#)")
@@ -257,7 +257,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA11_Undo_ListsBackupsOfTheLibrary()
+    Public Sub Undo_ListsBackupsOfTheLibrary()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
         File.Copy(libFile, libFile & ".backup03-01-2024 10 20 30")
@@ -272,7 +272,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA12_AddField_AddsColumnAndPickList()
+    Public Sub AddField_AddsColumnAndPickList()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
         Dim f As frmMain = NewForm(libFile, Path.Combine(root, "Archive"), Nothing)
@@ -292,7 +292,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA12_AddField_TypedValuesStoredInTheOrderTyped()
+    Public Sub AddField_TypedValuesStoredInTheOrderTyped()
         Dim libFile As String = MakeLibrary(Path.Combine(NewRoot(), "Lib.ptl"))
         Dim f As frmMain = NewForm(libFile, "", Nothing)
         Try
@@ -312,7 +312,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA13_Options_SavedWithKeyFieldsWrittenToLibrary()
+    Public Sub Options_SavedWithKeyFieldsWrittenToLibrary()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
         Dim f As frmMain = NewForm(libFile, Path.Combine(root, "Archive"), Nothing)
@@ -336,7 +336,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA13_Options_MySQLTestReachesServer()
+    Public Sub Options_MySQLTestReachesServer()
         Global.My.MySettings.Default.MySQLServer = MySqlServer
         Global.My.MySettings.Default.MySQLDatabase = MySqlDatabase
         Using o As New frmOptions()
@@ -348,7 +348,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA14_ContextMenu_RestoreToNewAndOpenFolderAndSort()
+    Public Sub ContextMenu_RestoreToNewAndOpenFolderAndSort()
         Dim root As String = NewRoot()
         Dim ptd As String = MakeInspection(root, "MH2_MH3", "MH2", "MH3", 2)
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
@@ -374,7 +374,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA15_Help_LogAndAbout()
+    Public Sub Help_LogAndAbout()
         Dim root As String = NewRoot()
         Dim log As String = Path.Combine(root, "Programs.log")
         Environment.SetEnvironmentVariable("PROGRAMS_LOG", log)
@@ -396,7 +396,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub LA15_Help_AdvancedSettingsOpensTheSavedSettingsFile()
+    Public Sub Help_AdvancedSettingsOpensTheSavedSettingsFile()
         Dim root As String = NewRoot()
         Dim log As String = Path.Combine(root, "Programs.log")
         Environment.SetEnvironmentVariable("PROGRAMS_LOG", log)

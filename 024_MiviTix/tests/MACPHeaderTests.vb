@@ -85,7 +85,7 @@ Public Class MACPHeaderTests
         Return Convert.ToString(c.Tag)
     End Function
 
-    ' MH-1: load a record by MHID: text, combo, date, time, custom field.
+    ' Load a record by MHID: text, combo, date, time, custom field.
     <Fact>
     Public Sub LoadsTheRecordIntoTheFields()
         Load()
@@ -97,7 +97,7 @@ Public Class MACPHeaderTests
         Assert.False(mctl.HeaderChanged)
     End Sub
 
-    ' MH-1: save an edited record and a new one; the new ID comes back.
+    ' Save an edited record and a new one; the new ID comes back.
     <Fact>
     Public Sub SavesEditsAndNewRecords()
         Load()
@@ -118,7 +118,7 @@ Public Class MACPHeaderTests
         Assert.Equal(1, mctl.MHID)
     End Sub
 
-    ' MH-2: Backspace on a date field empties the date shown, the field and the saved record.
+    ' Backspace on a date field empties the date shown, the field and the saved record.
     <Fact>
     Public Sub BackspaceEmptiesADateAndItsRecord()
         Execute("UPDATE Manholes SET Date_Cleaned = '2024-03-20' WHERE MHID = 1")
