@@ -385,7 +385,7 @@ End Sub
 
     End Sub
 
-    Private Sub ToolStripStatusLabel1_DoubleClick(sender As System.Object, e As System.EventArgs) Handles pnlStatus.DoubleClick
+    Private Sub pnlStatus_DoubleClick(sender As System.Object, e As System.EventArgs) Handles pnlStatus.DoubleClick
 
         NETLog.ShellCustomLog()
 
@@ -406,13 +406,13 @@ End Sub
 
     End Sub
 
-    Private Sub mnuPopupStagingPaths_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuStagingPaths.Opening
+    Private Sub cmnuStagingPaths_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuStagingPaths.Opening
 
         mnuOpenStagingPath.Enabled = lvwStagingPaths.SelectedItems.Count > 0
 
     End Sub
 
-    Private Sub mnuPopupInspections_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuInspections.Opening
+    Private Sub cmnuInspections_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuInspections.Opening
 
         Call ContextMenuPrepare()
 
@@ -540,7 +540,7 @@ End Sub
 
     End Sub
 
-    Private Sub pgbPTDSearch_Click(sender As System.Object, e As System.EventArgs) Handles pgbTransfer.Click
+    Private Sub pgbTransfer_Click(sender As System.Object, e As System.EventArgs) Handles pgbTransfer.Click
 
         MessageBox.Show("pbgPTDSearch: " & pgbTransfer.Value)
 
@@ -697,14 +697,14 @@ End Sub
 
     End Sub
 
-    Private Sub UnloadAdminToolsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugUnloadTools.Click
+    Private Sub mnuDebugUnloadTools_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugUnloadTools.Click
 
         tsbDebug.Visible = False
         AHKStatus.Visible = False
 
     End Sub
 
-    Private Sub X600ToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugSize800.Click
+    Private Sub mnuDebugSize800_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugSize800.Click
 
         Me.Width = 800
         Me.Height = 600

@@ -1006,7 +1006,7 @@ Public Class frmOptions
 
     End Sub
 
-    Private Sub chkAutoSearch_CheckedChanged(sender As Object, e As EventArgs) Handles chkAutoFind.CheckedChanged
+    Private Sub chkAutoFind_CheckedChanged(sender As Object, e As EventArgs) Handles chkAutoFind.CheckedChanged
         UIRefresh()
     End Sub
     Private Sub optNoTransfer_CheckedChanged(sender As Object, e As EventArgs) Handles optNoTransfer.CheckedChanged
@@ -1021,7 +1021,7 @@ Public Class frmOptions
 
     End Sub
 
-    Private Sub ToolTip1_Popup(sender As Object, e As PopupEventArgs) Handles tt1.Popup
+    Private Sub tt1_Popup(sender As Object, e As PopupEventArgs) Handles tt1.Popup
 
     End Sub
 
