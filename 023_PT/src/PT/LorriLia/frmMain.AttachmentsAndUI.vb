@@ -607,9 +607,7 @@ Partial Public Class frmMain
         'Purpose: determine how many items are displayed in the list view
         'Created: 4/15/2006
 
-        Dim lCount As Long
-        lCount = SendMessage(lvwStagingPaths.Handle, 4136, 0, 0)
-        Return lCount
+        Return SendMessage(lvwStagingPaths.Handle, 4136, 0, 0)
 
     End Function
     Private Sub ContextMenuPrepare()

@@ -18,7 +18,6 @@ Public Class frmRegSettings
     'Generic program to get a registry value
     'Retrieves a value given the a string containing the subkey and value to retrieve
     Dim strKey As String
-    Dim retVal As String = ""
 
     Try
       If txtLocation.Text = "" Then
@@ -55,8 +54,7 @@ Public Class frmRegSettings
 
         Case Else
           Try
-            retVal = CStr(rKey.GetValue(strValueName, DefaultValue))
-            Return retVal
+            Return CStr(rKey.GetValue(strValueName, DefaultValue))
           Catch ex As Exception
             Return DefaultValue
           End Try
