@@ -40,7 +40,6 @@ Partial Public Class frmMain
         Dim strDBName As String
         Dim strInspectionFolder As String                       'the name of the inspection folder
         Dim strLibraryStatus As String                          'the foreign status of the Library with regard to the inspection
-        Dim strLibraryErrorMessage As String                    'an error message
         Dim strIconNameMH As String = ""                        'for pipe only, select the mh icon to use
 
         'Initializations
@@ -304,8 +303,7 @@ Partial Public Class frmMain
                                                 pnlStatus.Text = "Inspection found in Library: [" & strInspectionFolder & "]"
                                             Else
                                                 'no matches were found in the library so this is either a new library or maybe partial
-                                                strLibraryErrorMessage = "Inspection DOES NOT exist in the Library: [" & strInspectionFolder & "]"
-                                                pnlStatus.Text = strLibraryErrorMessage
+                                                pnlStatus.Text = "Inspection DOES NOT exist in the Library: [" & strInspectionFolder & "]"
                                                 If strLibraryStatus = "Added" Or strLibraryStatus = "Partial" Then
                                                     strLibraryStatus = "Partial"
                                                 Else

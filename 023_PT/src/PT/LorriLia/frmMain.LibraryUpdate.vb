@@ -14,7 +14,6 @@ Partial Public Class frmMain
     Private Sub mnuLibraryUpdateStructure_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLibraryUpdateStructure.Click
         Dim sourceLibrary As String = "'"
         Dim destinationLibrary As String
-        Dim dlgResponse As String = ""
         Dim libraryBackupPath As String
         destinationLibrary = Chr(34)
         libraryBackupPath = ""
@@ -49,8 +48,7 @@ Partial Public Class frmMain
                 ' GetFullPath resolves relative and ".." segments, so one file reached by two
                 ' spellings is still rejected.
                 If Path.GetFullPath(sourceLibrary) = Path.GetFullPath(txtLibrary.Text) Then
-                    dlgResponse = "A Library cannot be updated with itself; please choose an alternate inspection source."
-                    MessageBox.Show(dlgResponse, "Update Structure Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("A Library cannot be updated with itself; please choose an alternate inspection source.", "Update Structure Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
                     Cursor.Current = Cursors.WaitCursor
                     Application.DoEvents()

@@ -444,7 +444,6 @@ End Sub
 
         Dim strBackupPath As String
         Dim strSource As String
-        Dim strMessage As String
 
         NETLog.LogMenuSelection(mnuLibraryMerge.Text, "Library", "")
 
@@ -480,8 +479,7 @@ End Sub
                 ' plain strings, so the same file reached by a different letter case or a UNC path
                 ' is not caught.
                 If My.Settings.LibraryType <> DatabaseType.SQLServerType AndAlso Path.GetFullPath(strSource) = Path.GetFullPath(txtLibrary.Text) Then
-                    strMessage = "A Library cannot be merged with itself; please choose an alternate inspection source."
-                    MessageBox.Show(strMessage, "Merge Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("A Library cannot be merged with itself; please choose an alternate inspection source.", "Merge Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
 
                     ' DoEvents lets the wait cursor and status text paint before the long
