@@ -385,7 +385,7 @@ End Sub
 
     End Sub
 
-    Private Sub ToolStripStatusLabel1_DoubleClick(sender As System.Object, e As System.EventArgs) Handles pnlStatus.DoubleClick
+    Private Sub pnlStatus_DoubleClick(sender As System.Object, e As System.EventArgs) Handles pnlStatus.DoubleClick
 
         NETLog.ShellCustomLog()
 
@@ -406,13 +406,13 @@ End Sub
 
     End Sub
 
-    Private Sub mnuPopupStagingPaths_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuStagingPaths.Opening
+    Private Sub cmnuStagingPaths_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuStagingPaths.Opening
 
         mnuOpenStagingPath.Enabled = lvwStagingPaths.SelectedItems.Count > 0
 
     End Sub
 
-    Private Sub mnuPopupInspections_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuInspections.Opening
+    Private Sub cmnuInspections_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmnuInspections.Opening
 
         Call ContextMenuPrepare()
 
@@ -444,7 +444,6 @@ End Sub
 
         Dim strBackupPath As String
         Dim strSource As String
-        Dim strMessage As String
 
         NETLog.LogMenuSelection(mnuLibraryMerge.Text, "Library", "")
 
@@ -480,8 +479,7 @@ End Sub
                 ' plain strings, so the same file reached by a different letter case or a UNC path
                 ' is not caught.
                 If My.Settings.LibraryType <> DatabaseType.SQLServerType AndAlso Path.GetFullPath(strSource) = Path.GetFullPath(txtLibrary.Text) Then
-                    strMessage = "A Library cannot be merged with itself; please choose an alternate inspection source."
-                    MessageBox.Show(strMessage, "Merge Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("A Library cannot be merged with itself; please choose an alternate inspection source.", "Merge Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
 
                     ' DoEvents lets the wait cursor and status text paint before the long
@@ -540,7 +538,7 @@ End Sub
 
     End Sub
 
-    Private Sub pgbPTDSearch_Click(sender As System.Object, e As System.EventArgs) Handles pgbTransfer.Click
+    Private Sub pgbTransfer_Click(sender As System.Object, e As System.EventArgs) Handles pgbTransfer.Click
 
         MessageBox.Show("pbgPTDSearch: " & pgbTransfer.Value)
 
@@ -697,14 +695,14 @@ End Sub
 
     End Sub
 
-    Private Sub UnloadAdminToolsToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugUnloadTools.Click
+    Private Sub mnuDebugUnloadTools_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugUnloadTools.Click
 
         tsbDebug.Visible = False
         AHKStatus.Visible = False
 
     End Sub
 
-    Private Sub X600ToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugSize800.Click
+    Private Sub mnuDebugSize800_Click(sender As System.Object, e As System.EventArgs) Handles mnuDebugSize800.Click
 
         Me.Width = 800
         Me.Height = 600
