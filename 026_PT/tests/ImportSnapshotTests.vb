@@ -1,6 +1,6 @@
 Imports PT.LorriLia
 
-''' <summary>Header import from each source kind (PR-12) and snapshots into files and Attachments (PR-15).</summary>
+''' <summary>Header import from each source kind and snapshots into files and Attachments.</summary>
 <Collection("Prisma")>
 Public Class ImportSnapshotTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "prisma-import")
@@ -83,7 +83,7 @@ Public Class ImportSnapshotTests
     End Function
 
     <Fact>
-    Public Sub PR12_import_header_from_the_file_menu_fills_the_header()
+    Public Sub import_header_from_the_file_menu_fills_the_header()
         Dim source = DataFile("library.ptl", Template, "INSERT INTO Runs (RunID, Street, City, Upstream_MH) VALUES (7, 'Elm St', 'Shelbyville', 'MH-3')")
         Using w = Inspection(False)
             Dim shown As Boolean
@@ -236,7 +236,7 @@ Public Class ImportSnapshotTests
     End Function
 
     <Fact>
-    Public Sub PR15_digisewer_snapshot_moves_the_scanner_picture_beside_the_inspection_and_attaches_it()
+    Public Sub digisewer_snapshot_moves_the_scanner_picture_beside_the_inspection_and_attaches_it()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.DigiSewer
         Dim project = TextFile("scan.ini", "DISTANCE_START=0", "DISTANCE_END=50000")
         Using w = Inspection(False)
@@ -265,7 +265,7 @@ Public Class ImportSnapshotTests
     End Sub
 
     <Fact>
-    Public Sub PR15_component_snapshot_of_a_playing_video_is_attached_to_the_manhole()
+    Public Sub component_snapshot_of_a_playing_video_is_attached_to_the_manhole()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.Aries
         Dim video = Path.Combine(Dir, "component.avi")
         Directory.CreateDirectory(Dir)

@@ -1,6 +1,6 @@
 Imports PT.LorriLia
 
-''' <summary>Prisma's inspection jobs (PR-5, 7, 9, 10, 11, 13, 14, 16) behind the licence gate.</summary>
+''' <summary>Prisma's inspection jobs behind the licence gate.</summary>
 <Collection("Prisma")>
 Public Class InspectionJobTests
 
@@ -28,7 +28,7 @@ Public Class InspectionJobTests
     End Function
 
     <Fact>
-    Public Sub PR5_PR9_PR13_new_mainline_is_saved_and_F2_fills_the_next_header_from_it()
+    Public Sub new_mainline_is_saved_and_F2_fills_the_next_header_from_it()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.AutoSave = True
         Dim file = NewLibrary("PrismaMain")
@@ -58,7 +58,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR14_PR17_a_tagged_observation_is_saved_at_the_video_location_and_listed()
+    Public Sub a_tagged_observation_is_saved_at_the_video_location_and_listed()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim file = NewLibrary("PrismaTag")
         Try
@@ -89,7 +89,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR5_PR16_new_manhole_is_MACP_and_its_inlets_are_drawn_on_the_clock()
+    Public Sub new_manhole_is_MACP_and_its_inlets_are_drawn_on_the_clock()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim file = NewLibrary("PrismaManhole")
         Try
@@ -119,7 +119,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR7_PR10_open_from_the_command_line_and_abandon_a_new_inspection()
+    Public Sub open_from_the_command_line_and_abandon_a_new_inspection()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.AutoSave = True
         Dim file = NewLibrary("PrismaOpen")
@@ -144,7 +144,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR11_close_asks_to_save_and_deletes_the_staging_data_on_No()
+    Public Sub close_asks_to_save_and_deletes_the_staging_data_on_No()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.AutoSave = False
         Dim file = NewLibrary("PrismaClose")
@@ -165,7 +165,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR5_a_template_before_version_6_is_not_used_when_the_upgrade_is_declined()
+    Public Sub a_template_before_version_6_is_not_used_when_the_upgrade_is_declined()
         Dim file = NewLibrary("PrismaOld")
         Try
             VariableData.SetVariable(file, "PACPMajorVersion", "4")
@@ -180,7 +180,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR5_F3_starts_a_new_inspection_from_the_last_template()
+    Public Sub F3_starts_a_new_inspection_from_the_last_template()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim file = NewLibrary("PrismaF3")
         Try
@@ -198,7 +198,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR18_right_click_on_the_header_and_incident_pages_opens_their_menus()
+    Public Sub right_click_on_the_header_and_incident_pages_opens_their_menus()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim file = NewLibrary("PrismaPopup")
         Try
@@ -243,7 +243,7 @@ Public Class InspectionJobTests
     End Function
 
     <Fact>
-    Public Sub PR6_new_inspection_from_an_IPF_film_refuses_a_film_of_the_other_type()
+    Public Sub new_inspection_from_an_IPF_film_refuses_a_film_of_the_other_type()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.OverrideIPFTypeCheck = False
         Dim file = NewLibrary("PrismaIPF")
@@ -269,7 +269,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR19_PR20_tools_menu_shows_the_unfolded_view_and_the_panoramo_settings()
+    Public Sub tools_menu_shows_the_unfolded_view_and_the_panoramo_settings()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim file = NewLibrary("PrismaTools")
         Dim film = VideoJobTests.MakeFilm("prisma-tools", 4, False)
@@ -292,7 +292,7 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
-    Public Sub PR25_demo_header_and_an_inlet_then_report_preview_prints_the_open_manhole_inspection_to_a_PDF()
+    Public Sub demo_header_and_an_inlet_then_report_preview_prints_the_open_manhole_inspection_to_a_PDF()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.AutoSave = True
         Dim file = NewLibrary("PrismaReport")

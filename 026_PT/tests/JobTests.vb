@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 Imports PT.LorriLia
 
-''' <summary>Prisma's start, licence, about, settings and configuration jobs (PR-1…4, 8, 18, 24, 25).</summary>
+''' <summary>Prisma's start, licence, about, settings and configuration jobs.</summary>
 <Collection("Prisma")>
 Public Class JobTests
 
@@ -17,7 +17,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR1_licence_gate_refuses_an_unlicensed_machine_and_a_wrong_code()
+    Public Sub licence_gate_refuses_an_unlicensed_machine_and_a_wrong_code()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Using w = MainWindow()
             Dim tries As Integer = 0
@@ -36,7 +36,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR1_licence_dialog_closed_after_a_wrong_code_ends_the_gate_and_shows_its_cancel_button()
+    Public Sub licence_dialog_closed_after_a_wrong_code_ends_the_gate_and_shows_its_cancel_button()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Using w = MainWindow()
             Dim tries As Integer = 0
@@ -54,7 +54,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR1_start_behind_the_gate_lists_templates_and_sets_the_menus()
+    Public Sub start_behind_the_gate_lists_templates_and_sets_the_menus()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim lib1 = NewLibrary("PrismaStart")
         Try
@@ -73,7 +73,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR2_licence_dialog_takes_a_code_only_after_the_agreement()
+    Public Sub licence_dialog_takes_a_code_only_after_the_agreement()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Using lic As New License
             lic.EnableChangeProduct = False
@@ -102,7 +102,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR3_transfer_takes_the_shelf_number_and_gives_no_code_without_a_licence()
+    Public Sub transfer_takes_the_shelf_number_and_gives_no_code_without_a_licence()
         Using w = MainWindow()
             Dim shelf As String = Nothing
             Dim message As String = Nothing
@@ -125,7 +125,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR4_about_shows_hardware_id_version_expiry_and_checks_the_agreement()
+    Public Sub about_shows_hardware_id_version_expiry_and_checks_the_agreement()
         ' LibraryAgent (023) has a splash of the same name; Prisma's own is taken from its assembly.
         Using about = DirectCast(Activator.CreateInstance(GetType(RalnoVo).Assembly.GetType("PT.LorriLia.DraneDex")), Form)
             Dim about1 As Object = about
@@ -146,7 +146,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR8_associates_ptd_files_with_the_program()
+    Public Sub associates_ptd_files_with_the_program()
         Using w = MainWindow()
             Invoke(w, "mnuToolsAssociatePTD_Click", w, EventArgs.Empty)
             Assert.True(w.mnuToolsAssociatePTD.Checked)
@@ -156,7 +156,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR18_header_order_is_kept_per_template()
+    Public Sub header_order_is_kept_per_template()
         Dim file = NewLibrary("PrismaOrder")
         Try
             Global.My.MySettings.Default.CustomersInfo = Nothing
@@ -193,7 +193,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR24_settings_lists_the_library_and_saves_formats_and_names_into_the_template()
+    Public Sub settings_lists_the_library_and_saves_formats_and_names_into_the_template()
         Dim file = NewLibrary("PrismaSettings")
         Try
             Using s As New Settings
@@ -219,7 +219,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR24_apply_writes_only_into_the_open_inspection_file()
+    Public Sub apply_writes_only_into_the_open_inspection_file()
         Dim file = NewLibrary("PrismaApply")
         Try
             Using s As New Settings
@@ -244,7 +244,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR24_field_values_and_incident_codes_edit_the_selected_template()
+    Public Sub field_values_and_incident_codes_edit_the_selected_template()
         Dim file = NewLibrary("PrismaValues")
         Try
             Using s As New Settings
@@ -279,7 +279,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR25_override_ipf_type_check_is_kept_in_the_settings()
+    Public Sub override_ipf_type_check_is_kept_in_the_settings()
         Global.My.MySettings.Default.OverrideIPFTypeCheck = False
         Using w = MainWindow()
             Invoke(w, "mnuToolsOverrideIPFTypeCheck_Click", w, EventArgs.Empty)
@@ -291,7 +291,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR23_a_save_keeps_the_defaults_of_the_settings_not_read_in_that_run()
+    Public Sub a_save_keeps_the_defaults_of_the_settings_not_read_in_that_run()
         ' Fresh settings: Mono keeps this run's user.config under a folder named after the app domain.
         For Each config In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories).Where(Function(f) f.Contains(AppDomain.CurrentDomain.FriendlyName & "_"))
             IO.File.Delete(config)
@@ -308,7 +308,7 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub PR2_product_switch_asks_to_restart_and_keeps_the_product_when_cancelled()
+    Public Sub product_switch_asks_to_restart_and_keeps_the_product_when_cancelled()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Using lic As New License
             lic.EnableChangeProduct = True
@@ -330,7 +330,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub PR2_licence_upgrade_takes_a_code_in_the_licence_dialog_and_refuses_a_wrong_one()
+    Public Sub licence_upgrade_takes_a_code_in_the_licence_dialog_and_refuses_a_wrong_one()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Using w = MainWindow()
             Dim serial As String = Nothing

@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports PT.LorriLia
 
-''' <summary>Prisma's video, 3-D and scanner jobs (PR-19…23), on an IPF film made here.</summary>
+''' <summary>Prisma's video, 3-D and scanner jobs, on an IPF film made here.</summary>
 <Collection("Prisma")>
 Public Class VideoJobTests
 
@@ -62,7 +62,7 @@ Public Class VideoJobTests
     End Function
 
     <Fact>
-    Public Sub PR19_unfolded_view_unrolls_the_film_and_follows_the_location()
+    Public Sub unfolded_view_unrolls_the_film_and_follows_the_location()
         Using w = PanoramoWindow(MakeFilm("unfolded", 8, False))
             Dim pano = Member(Of PT.Video.PTPanoView)(w, "mobjPanorama")
             Assert.Empty(Messages(w, "mnuLargeUnfolded_Click"))
@@ -81,7 +81,7 @@ Public Class VideoJobTests
     End Sub
 
     <Fact>
-    Public Sub PR20_panoramo_settings_set_the_frame_distance_and_the_toolbox_the_panomorph()
+    Public Sub panoramo_settings_set_the_frame_distance_and_the_toolbox_the_panomorph()
         Using w = PanoramoWindow(MakeFilm("settings", 8, False))
             Dim pano = Member(Of PT.Video.PTPanoView)(w, "mobjPanorama")
             WithDialogs(Sub(f)
@@ -104,7 +104,7 @@ Public Class VideoJobTests
     End Sub
 
     <Fact>
-    Public Sub PR21_point_cloud_opens_and_3d_measure_stays_with_the_licence_bits()
+    Public Sub point_cloud_opens_and_3d_measure_stays_with_the_licence_bits()
         IO.File.Delete(ProgramsLog)
         Environment.SetEnvironmentVariable("PROGRAMS_LOG", ProgramsLog)
         Global.My.MySettings.Default.PointCloudAppPath = Path.Combine(Programs, "PointCloud.exe")
@@ -159,7 +159,7 @@ Public Class VideoJobTests
     End Function
 
     <Fact>
-    Public Sub PR22_PR14_an_opened_Aries_inspection_plays_its_video_loads_its_pipe_and_tags_at_the_video_s_place()
+    Public Sub an_opened_Aries_inspection_plays_its_video_loads_its_pipe_and_tags_at_the_video_s_place()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.Aries
         Dim db = AriesInspection("aries run")
         Using w = MainWindow(show:=True)
@@ -189,7 +189,7 @@ Public Class VideoJobTests
     End Sub
 
     <Fact>
-    Public Sub PR23_scanner_is_located_when_missing_and_launched_on_the_needed_film()
+    Public Sub scanner_is_located_when_missing_and_launched_on_the_needed_film()
         IO.File.Delete(ProgramsLog)
         Environment.SetEnvironmentVariable("PROGRAMS_LOG", ProgramsLog)
         Dim scanner = Path.Combine(Programs, "MIRAVEL Scanner.exe")
