@@ -38,7 +38,7 @@ Public Class RenviDexTests
 
     Private Const Positions As String = "0.5,0,5000000" & vbCrLf & "1.5,0,15000000" & vbCrLf & "1.0,3,10000000" & vbCrLf
 
-    ' RD-1: the control loads a pipe image file, turns the camera, plays along the pipe and saves
+    ' The control loads a pipe image file, turns the camera, plays along the pipe and saves
     ' what it drew.
     <Fact>
     Public Sub Control_LoadsPipe_MovesCamera_Plays_Snapshots()
@@ -79,7 +79,7 @@ Public Class RenviDexTests
         End Using
     End Sub
 
-    ' RD-2: a pipe image written in the current layout reads back with its pixels, size and data.
+    ' A pipe image written in the current layout reads back with its pixels, size and data.
     <Fact>
     Public Sub PanomorphBitmap_WritesAndReadsVersion2()
         Dim file As String = TempPath("v2.pano")
@@ -153,7 +153,7 @@ Public Class RenviDexTests
         End Using
     End Sub
 
-    ' RD-3: strips with their position files are blended (smartblend) into one pipe image. The
+    ' Strips with their position files are blended (smartblend) into one pipe image. The
     ' blender looks for smartblend beside the program, so the example program runs it.
     <Fact>
     Public Sub Blend_JoinsStripsIntoPipeImage()
@@ -187,7 +187,7 @@ Public Class RenviDexTests
         Assert.Empty(Directory.GetFiles(folder, "*output.bmp"))
     End Sub
 
-    ' RD-4: a navigation string gives its items sorted by location, first field the location and
+    ' A navigation string gives its items sorted by location, first field the location and
     ' last field the time; lines with one field are skipped.
     <Fact>
     Public Sub Navigation_ParsesPositions()
