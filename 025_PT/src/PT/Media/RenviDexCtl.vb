@@ -652,7 +652,7 @@ Partial Public Class RenviDexCtl
         If PlaybackPanTiltZoomEnable = True Then
             ' One wheel notch (Delta 120) is a relative zoom of 1.2. Turning the wheel toward the
             ' user gives a negative step.
-            mobjPTPlayback.PanomorphUpdatePTZ(0, 0, CType(e.Delta * CDbl(0.01), Single), True)
+            mobjPTPlayback.PanomorphUpdatePTZ(0, 0, CType(e.Delta * 0.01, Single), True)
         End If
     End Sub
 
