@@ -64,10 +64,10 @@ Partial Public Class RalnoVo
     Private Function CurrentLocation(ByRef Frame As String) As Single
         Frame = ""
         If My.Settings.LicensedProduct = My.MySettings.Products.MIRAVEL AndAlso mobjPanorama IsNot Nothing Then
-            Frame = CStr(mobjPanorama.CurrentNavigationString)
-            Return CSng(mobjPanorama.Location)
+            Frame = mobjPanorama.CurrentNavigationString
+            Return mobjPanorama.Location
         ElseIf My.Settings.LicensedProduct = My.MySettings.Products.Aries AndAlso mobjPanomorph IsNot Nothing Then
-            Frame = CStr(mobjPanomorph.NavigationString)
+            Frame = mobjPanomorph.NavigationString
             Return mobjPanomorph.Location
         ElseIf My.Settings.LicensedProduct = My.MySettings.Products.DigiSewer AndAlso mobjDigiSewer IsNot Nothing Then
             Return CSng(CDbl(mobjDigiSewer.GetParam(COMInterop.BelsaLio.Params.GAUGE)) / 0.3048)

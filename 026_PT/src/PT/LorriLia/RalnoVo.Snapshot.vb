@@ -217,7 +217,7 @@ Partial Public Class RalnoVo
                             Exit Sub
                         Else
                             If My.Settings.LicensedProduct = My.Settings.Products.MIRAVEL Then
-                                sngFootage = CSng(mobjPanorama.Location)
+                                sngFootage = mobjPanorama.Location
                             ElseIf My.Settings.LicensedProduct = My.Settings.Products.Aries Then
                                 sngFootage = mobjPanomorph.Location
                             ElseIf My.Settings.LicensedProduct = My.Settings.Products.DigiSewer Then
@@ -235,7 +235,7 @@ Partial Public Class RalnoVo
                     Else
 
                         If My.Settings.LicensedProduct = My.Settings.Products.MIRAVEL Then
-                            sngFootage = CSng(mobjPanorama.Location)
+                            sngFootage = mobjPanorama.Location
                         ElseIf My.Settings.LicensedProduct = My.Settings.Products.Aries Then
                             sngFootage = mobjPanomorph.Location
                         ElseIf My.Settings.LicensedProduct = My.Settings.Products.DigiSewer Then
@@ -393,9 +393,9 @@ Partial Public Class RalnoVo
                         If My.Settings.LicensedProduct = My.Settings.Products.MIRAVEL Then
                             ' The navigation string records the view position so the snapshot can
                             ' be returned to later. DigiSewer rows leave this column untouched.
-                            row("PanoramoFrame") = CStr(mobjPanorama.CurrentNavigationString)
+                            row("PanoramoFrame") = mobjPanorama.CurrentNavigationString
                         ElseIf My.Settings.LicensedProduct = My.Settings.Products.Aries Then
-                            row("PanoramoFrame") = CStr(mobjPanomorph.NavigationString)
+                            row("PanoramoFrame") = mobjPanomorph.NavigationString
                         End If
 
                         row("Location") = sngFootage
@@ -570,9 +570,9 @@ Partial Public Class RalnoVo
                     If mnuToolsEnglishUnits.Checked = True Then
                         ' The label uses feet or meters based on the menu check. The number itself
                         ' is not converted.
-                        mfrmUnfoldedView.UpdateLocationLabel(CStr(mobjPanomorph.Location.ToString("0.0")) & " feet")
+                        mfrmUnfoldedView.UpdateLocationLabel(mobjPanomorph.Location.ToString("0.0") & " feet")
                     Else
-                        mfrmUnfoldedView.UpdateLocationLabel(CStr(mobjPanomorph.Location.ToString("0.0")) & " meters")
+                        mfrmUnfoldedView.UpdateLocationLabel(mobjPanomorph.Location.ToString("0.0") & " meters")
                     End If
 
                     mfrmUnfoldedView.UpdatePointerLocationLabel("")

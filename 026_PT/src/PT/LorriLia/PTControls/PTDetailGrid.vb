@@ -894,7 +894,7 @@ bye:
                     If mDisplayUnitsSmall = Units.millimeters Then
                         ' Example: 6 in gives "152"; millimetres are rounded half away from zero
                         ' to whole numbers.
-                        result = CDbl(Math.Round(dbValue * 25.4, 0, MidpointRounding.AwayFromZero)).ToString
+                        result = Math.Round(dbValue * 25.4, 0, MidpointRounding.AwayFromZero).ToString
                     Else
                         result = dbValue.ToString
                     End If
@@ -945,10 +945,10 @@ bye:
             If bDisplayBig Then
                 ' The label is chosen from the numeric value of the result, so only an exact 1
                 ' gets a singular label.
-                unitLabel = UnitsLabel(CSng(Val(CStr(result))), mDisplayUnitsBig)
+                unitLabel = UnitsLabel(CSng(Val(result)), mDisplayUnitsBig)
             Else
 
-                unitLabel = UnitsLabel(CSng(Val(CStr(result))), mDisplayUnitsSmall)
+                unitLabel = UnitsLabel(CSng(Val(result)), mDisplayUnitsSmall)
             End If
             If Not String.IsNullOrEmpty(unitLabel) Then
                 result = result & " " & unitLabel
@@ -1113,7 +1113,7 @@ bye:
         End Select
 
 
-        unitName = UnitsLabel(CSng(Val(CStr(result))), displayUnits)
+        unitName = UnitsLabel(CSng(Val(result)), displayUnits)
         If unitName.Length > 0 Then result = result & " " & unitName
 
         ConvertForDisplay_Decimals = result
@@ -2898,14 +2898,14 @@ bye:
                     sDistance = sDistance.Substring(1, sDistance.Length - 1).Trim
 
                     If IsNumeric(sDistance) Then
-                        mCurrentDistance = CStr(sDistance) & "↑"
+                        mCurrentDistance = sDistance & "↑"
                     End If
 
                 Else
                     If mbAllReverse Then
-                        mCurrentDistance = CStr(sDistance) & "↑"
+                        mCurrentDistance = sDistance & "↑"
                     Else
-                        mCurrentDistance = CStr(sDistance)
+                        mCurrentDistance = sDistance
                     End If
 
                     mCurrentDistance = sDistance
