@@ -535,8 +535,7 @@ Public Class PanomorphBitmap
             Case FileVersion.MultiFile
                 ' The real version byte follows the header length. A value of 0 here falls through
                 ' to the "newer than known" error.
-                Dim int32Version As Int32 = stream.ReadByte
-                Version = int32Version
+                Version = stream.ReadByte
                 Select Case Version
                     Case FileVersion.MultiFile, FileVersion.MultiFilev2
                         Dim intWidth As Int32 = 0, _
@@ -574,8 +573,7 @@ Public Class PanomorphBitmap
                         Call CheckLength(stream, DataLength)
                         bytTempData = New Byte(DataLength - 1) {}
                         stream.Read(bytTempData, 0, bytTempData.Length)
-                        Dim strData As String = System.Text.UnicodeEncoding.Unicode.GetString(bytTempData)
-                        mData = strData
+                        mData = System.Text.UnicodeEncoding.Unicode.GetString(bytTempData)
 
                         ' The stored size is used only when both values are positive. Otherwise
                         ' width comes from the first tile and height is the sum of the tile
