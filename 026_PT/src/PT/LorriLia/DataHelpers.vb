@@ -327,9 +327,7 @@ Module DataHelpers
             If conn.State <> ConnectionState.Open Then
                 Return Nothing
             End If
-            Dim dt As New DataTable
-            dt = conn.GetSchema("Indexes")
-            Return dt
+            Return conn.GetSchema("Indexes")
         Catch ex As Exception
             Return Nothing
         End Try

@@ -322,9 +322,7 @@ Public Module DatabaseHelpers
   Public Function GetIndexSchema(ByVal conn As DbConnection) As DataTable
     Try
       If conn Is Nothing OrElse conn.State <> ConnectionState.Open Then Return Nothing
-      Dim dt As New DataTable
-      dt = conn.GetSchema(OleDb.OleDbMetaDataCollectionNames.Indexes)
-      Return dt
+      Return conn.GetSchema(OleDb.OleDbMetaDataCollectionNames.Indexes)
     Catch ex As Exception
       Return Nothing
     End Try

@@ -118,8 +118,7 @@ Partial Public Class RalnoVo
                     ' saved navigation string restores the exact view and is stored back
                     ' unchanged.
                     If IsDBNull(r("PanoramoFrame")) = True OrElse String.IsNullOrEmpty(r("PanoramoFrame").ToString) = True Then
-                        Dim ftage As Single = CSng(r("Footage"))
-                        objPanoramo.Location = ftage
+                        objPanoramo.Location = CSng(r("Footage"))
                         objPanoramo.Angle = 0
                         objPanoramo.PositionDegrees = 0
                         objPanoramo.PositionHours = 0

@@ -133,8 +133,7 @@ Partial Public Class RalnoVo
             If e.Argument Is Nothing Then Exit Sub
             If Not TypeOf e.Argument Is String Then Exit Sub
 
-            Dim strPath As String = e.Argument.ToString()
-            e.Result = New Media.PanomorphBitmap(strPath, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+            e.Result = New Media.PanomorphBitmap(e.Argument.ToString(), System.Drawing.Imaging.PixelFormat.Format24bppRgb)
         Catch ex As Exception
 
         End Try
