@@ -53,7 +53,7 @@ namespace AxPTIncidentOCX.Tests
         [Fact]
         public void DrawsTheInletAndOutletLinesOfAManholeAndClearsThem()
         {
-            // RalnoVo.9.vb SetInletOutletList: clear, add a line a pipe, refresh.
+            // RalnoVo.ListsAndUI.vb SetInletOutletList: clear, add a line a pipe, refresh.
             ctlInletOutletPosition.Clear();
             ctlInletOutletPosition.DataLineClear();
             Add(3, "A", true);
