@@ -1,6 +1,6 @@
 Imports PT.NASSCO
 
-''' <summary>NU-9: exports of a LorriLia file into NASSCO exchange files.</summary>
+''' <summary>Exports of a LorriLia file into NASSCO exchange files.</summary>
 Public Class ExportTests
 
     ''' <summary>Runs an export through NASSCOExchange and waits for InspectionsExchanged.</summary>

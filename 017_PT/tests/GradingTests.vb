@@ -1,6 +1,6 @@
 Imports PT.NASSCO
 
-''' <summary>NU-11: grading of LorriLia and exchange files from the Grading tab.</summary>
+''' <summary>Grading of LorriLia and exchange files from the Grading tab.</summary>
 Public Class GradingTests
 
     <Fact>

@@ -1,4 +1,4 @@
-''' <summary>NU-2 and NU-3: the command-line runs that write an ini and exit.</summary>
+''' <summary>The command-line runs that write an ini and exit.</summary>
 Public Class HeadlessTests
 
     Private Shared Sub Run(ParamArray args As String())

@@ -1,6 +1,6 @@
 Imports PT.NASSCO
 
-''' <summary>NU-10: imports of NASSCO exchange files into a LorriLia file.</summary>
+''' <summary>Imports of NASSCO exchange files into a LorriLia file.</summary>
 Public Class ImportTests
 
     ''' <summary>Exports the full test file into a new exchange file (PACP/LACP or MACP).</summary>
@@ -212,7 +212,7 @@ Public Class ImportTests
         End While
     End Sub
 
-    ' NU-16: in scan mode one inspection of the exchange file is picked for validation and
+    ' In scan mode one inspection of the exchange file is picked for validation and
     ' import; the list holds the mainlines (read through OleDb), the choice gives its ID.
     <Fact>
     Public Sub Scan_mode_picks_one_inspection_of_the_exchange_file()

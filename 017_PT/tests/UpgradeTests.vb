@@ -3,7 +3,7 @@ Imports PT.NASSCO
 ''' <summary>PTPACPUpgrade, as export, Convert and Prisma's New/F3 run it on an older LorriLia file.</summary>
 Public Class UpgradeTests
 
-    ' NU-9/NU-12: the MACP and LACP 6.0 stages move values through Jet's UPDATE … INNER JOIN
+    ' The MACP and LACP 6.0 stages move values through Jet's UPDATE … INNER JOIN
     ' (ChangeRequirenessField, Evidence_Surcharge, Channel_Installed, legacy FBEM/FBES codes,
     ' Tap_Location) and UPDATE t AS A SET A.x, and add the LACP fitting codes to the template's
     ' ConditionCodes.

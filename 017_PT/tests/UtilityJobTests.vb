@@ -19,7 +19,7 @@ Public Class UtilityJobTests
         Return f
     End Function
 
-    ' NU-1: an interactive start lays out the tabs and leaves the modules off until /config or
+    ' An interactive start lays out the tabs and leaves the modules off until /config or
     ' the admin codes switch them on.
     <Fact>
     Public Sub Start_lays_out_the_form_with_the_modules_off()
@@ -32,7 +32,7 @@ Public Class UtilityJobTests
         End Using
     End Sub
 
-    ' NU-6: a LorriLia file name that does not exist yet is made from the NASSCOv6.src template.
+    ' A LorriLia file name that does not exist yet is made from the NASSCOv6.src template.
     <Fact>
     Public Sub New_LorriLia_file_is_made_from_the_template()
         RegisterTemplate()
@@ -44,7 +44,7 @@ Public Class UtilityJobTests
         Assert.Equal(0L, CLng(Scalar(ptd, "SELECT COUNT(*) FROM Runs")))
     End Sub
 
-    ' NU-7: picking an exchange file reads its version, lists its custom fields and keeps it in
+    ' Picking an exchange file reads its version, lists its custom fields and keeps it in
     ' the MRU setting of the current mode.
     <Fact>
     Public Sub Picking_an_exchange_file_reads_version_custom_fields_and_saves_the_MRU()
@@ -65,7 +65,7 @@ Public Class UtilityJobTests
         End Using
     End Sub
 
-    ' NU-14: each option is saved as it is changed and read back by the properties the headless
+    ' Each option is saved as it is changed and read back by the properties the headless
     ' runs and /getsettings use.
     <Fact>
     Public Sub Options_are_saved_when_changed()
@@ -92,7 +92,7 @@ Public Class UtilityJobTests
         End Using
     End Sub
 
-    ' NU-13 and NU-15: admin codes typed in the activation dialog switch features, which the About
+    ' Admin codes typed in the activation dialog switch features, which the About
     ' tab then lists; a leading "-" switches one off again.
     <Fact>
     Public Sub Admin_codes_switch_features_listed_on_the_About_tab()
@@ -112,7 +112,7 @@ Public Class UtilityJobTests
         End Using
     End Sub
 
-    ' NU-12: behind admin code CV6, every .ptd under the chosen folder is validated and exported
+    ' Behind admin code CV6, every .ptd under the chosen folder is validated and exported
     ' to "<folder> PACPv6.mdb" beside it, one file after the other.
     <Fact>
     Public Sub Batch_convert_exports_every_project_under_a_folder()
@@ -141,7 +141,7 @@ Public Class UtilityJobTests
         Next
     End Sub
 
-    ' NU-15: a certificate logo on the About tab opens its PDF with the program associated with
+    ' A certificate logo on the About tab opens its PDF with the program associated with
     ' PDFs (stubs/ShellExecute's associations, through xdg-open).
     <Fact>
     Public Sub Certificate_logo_opens_its_PDF_in_the_associated_viewer()
@@ -154,7 +154,7 @@ Public Class UtilityJobTests
         Assert.EndsWith("LorriLia MACP 6 Cert.pdf", WaitForLog(log))
     End Sub
 
-    ' NU-15: a double-click on the version label shows the saved settings file in Notepad.
+    ' A double-click on the version label shows the saved settings file in Notepad.
     <Fact>
     Public Sub Version_label_shows_the_settings_file_in_Notepad()
         Dim log = StandIn(NewFolder("nu15config"), "notepad.exe")
@@ -166,7 +166,7 @@ Public Class UtilityJobTests
         Assert.Contains("<setting name=""ExportVersionTarget""", File.ReadAllText(WaitForLog(log)))
     End Sub
 
-    ' NU-15: after an export, a double-click on the status shows the export log in Notepad.
+    ' After an export, a double-click on the status shows the export log in Notepad.
     <Fact>
     Public Sub Status_shows_the_last_export_log_in_Notepad()
         Dim dir = NewFolder("nu15log")
@@ -194,7 +194,7 @@ Public Class UtilityJobTests
         Assert.True(File.Exists(shown), shown)
     End Sub
 
-    ' NU-9: an export with the LorriLia data-file box empty shows why the file did not open and
+    ' An export with the LorriLia data-file box empty shows why the file did not open and
     ' ends there; the utility keeps running.
     <Fact>
     Public Sub Export_without_a_data_file_shows_the_error_and_the_utility_keeps_running()
@@ -221,7 +221,7 @@ Public Class UtilityJobTests
         Assert.False(File.Exists(mdb))
     End Sub
 
-    ' NU-14: a first save writes each setting left at its default with that default (Mono wrote
+    ' A first save writes each setting left at its default with that default (Mono wrote
     ' it blank, and the next start read the blank).
     <Fact>
     Public Sub A_first_save_keeps_the_defaults_of_settings_not_set()

@@ -1,7 +1,7 @@
 Imports System.Data
 Imports PT.NASSCO
 
-''' <summary>NU-8: validation of a LorriLia file, its compliance report and log, and its rules.</summary>
+''' <summary>Validation of a LorriLia file, its compliance report and log, and its rules.</summary>
 Public Class ValidationTests
 
     Private Class Result
@@ -59,7 +59,7 @@ Public Class ValidationTests
         Assert.Contains(ProblemsOf(r, 3), Function(p) p.Contains("beyond the ending access point"))
     End Sub
 
-    ' NU-8: a circular pipe (Shape as the header control, exporter and importer write it) needs
+    ' A circular pipe (Shape as the header control, exporter and importer write it) needs
     ' no width, nor a circular manhole connection a Diam_2; a square cover (the template's
     ' Cover_Shape list offers it) is a valid shape. A manhole entered in the MACP header is valid,
     ' whatever the case of its values (Jet compares without case), and so are its exported
