@@ -35,7 +35,7 @@ Public Class ExportTests
 
     <Fact>
     Public Sub Pipes_and_laterals_are_exported_to_a_new_v6_exchange_file()
-        Dim mdb = ExportPipes(NewFolder("nu9"), 6)
+        Dim mdb = ExportPipes(NewFolder("export"), 6)
         Assert.Equal("6.0.2", Scalar(mdb, "SELECT Version FROM PACP_Version"))
         Assert.Equal("MH1-MH2;MH2-MH3", Scalar(mdb, "SELECT group_concat(Upstream_MH || '-' || Downstream_MH, ';') FROM Inspections"))
         Assert.Equal("AMH,MWL,CL,AMH", Scalar(mdb, "SELECT group_concat(PACP_Code) FROM (SELECT PACP_Code FROM Conditions c JOIN Inspections i ON c.InspectionID = i.InspectionID WHERE Surveyed_By = 'Ann' ORDER BY ConditionID)"))
@@ -47,21 +47,21 @@ Public Class ExportTests
     ' A partial export leaves out the inspections that validation found invalid.
     <Fact>
     Public Sub A_partial_export_skips_the_listed_inspections()
-        Dim mdb = ExportPipes(NewFolder("nu9skip"), 6, "2", "|2|", "4", "|7|")
+        Dim mdb = ExportPipes(NewFolder("exportskip"), 6, "2", "|2|", "4", "|7|")
         Assert.Equal("MH1-MH2", Scalar(mdb, "SELECT group_concat(Upstream_MH || '-' || Downstream_MH, ';') FROM Inspections"))
         Assert.Equal(0L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM LACP_Inspections")))
     End Sub
 
     <Fact>
     Public Sub An_export_to_v4_4_uses_that_template()
-        Dim mdb = ExportPipes(NewFolder("nu9v44"), 4.4F)
+        Dim mdb = ExportPipes(NewFolder("exportv44"), 4.4F)
         Assert.Equal("4.4.2", Scalar(mdb, "SELECT Version FROM PACP_Version"))
         Assert.Equal(2L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM Inspections")))
     End Sub
 
     <Fact>
     Public Sub Manholes_are_exported_with_their_pipe_connections()
-        Dim dir = NewFolder("nu9mh")
+        Dim dir = NewFolder("exportmh")
         Dim ptd = FullLorriLiaFile(dir)
         Dim mdb = Path.Combine(dir, "MH.mdb")
         Using nx As New NASSCOExchange

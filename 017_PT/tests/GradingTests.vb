@@ -5,7 +5,7 @@ Public Class GradingTests
 
     <Fact>
     Public Sub Grading_scores_the_LorriLia_file_and_the_exchange_file()
-        Dim dir = NewFolder("nu11")
+        Dim dir = NewFolder("grading")
         Dim ptd = LorriLiaFile(dir)
         Exec(ptd, "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Position_From, Position_To) VALUES (40,1,'FL',20,1,3),(41,1,'BSV',30,12,NULL)")
         Dim mdb = Path.Combine(dir, "Out.mdb")

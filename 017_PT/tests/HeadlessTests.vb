@@ -12,7 +12,7 @@ Public Class HeadlessTests
 
     <Fact>
     Public Sub Empty_writes_the_empty_exchange_file_for_the_version()
-        Dim ini = Path.Combine(NewFolder("nu2"), "Empty.ini")
+        Dim ini = Path.Combine(NewFolder("empty"), "Empty.ini")
         File.WriteAllLines(ini, {"MACP=True", "Version=6"})
         Run("/empty", ini)
         Dim lines = File.ReadAllLines(ini)
@@ -23,7 +23,7 @@ Public Class HeadlessTests
 
     <Fact>
     Public Sub Getsettings_writes_the_saved_options()
-        Dim ini = Path.Combine(NewFolder("nu3"), "Settings.ini")
+        Dim ini = Path.Combine(NewFolder("getsettings"), "Settings.ini")
         File.WriteAllText(ini, "")
         Run("/getsettings", ini)
         Dim lines = File.ReadAllLines(ini)
@@ -34,7 +34,7 @@ Public Class HeadlessTests
 
     <Fact>
     Public Sub Placpexport_exports_pipes_and_laterals_and_exits()
-        Dim dir = NewFolder("nu4")
+        Dim dir = NewFolder("placpexport")
         Dim ptd = FullLorriLiaFile(dir)
         Dim mdb = Path.Combine(dir, "Head.mdb")
         Dim ini = Path.Combine(dir, "config.ini")
@@ -46,7 +46,7 @@ Public Class HeadlessTests
 
     <Fact>
     Public Sub Macpexport_exports_manholes_and_exits()
-        Dim dir = NewFolder("nu5")
+        Dim dir = NewFolder("macpexport")
         Dim ptd = FullLorriLiaFile(dir)
         Dim mdb = Path.Combine(dir, "HeadMH.mdb")
         Dim ini = Path.Combine(dir, "config.ini")

@@ -44,7 +44,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub Pipes_with_laterals_and_conditions_are_imported()
-        Dim dir = NewFolder("nu10")
+        Dim dir = NewFolder("import")
         Dim mdb = ExchangeFile(dir, False)
         Dim ptl = NewLibrary(dir)
         Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
@@ -60,7 +60,7 @@ Public Class ImportTests
     ' pass fills with its conditions rather than finding it as a duplicate.
     <Fact>
     Public Sub An_imported_lateral_keeps_its_place_on_its_pipe()
-        Dim dir = NewFolder("nu10lateral")
+        Dim dir = NewFolder("importlateral")
         Dim mdb = ExchangeFile(dir, False)
         Exec(mdb, "UPDATE LACP_Inspections SET Tap_Location = '55', Clock_Position = 3")
         Dim ptl = NewLibrary(dir)
@@ -71,7 +71,7 @@ Public Class ImportTests
 
     <Fact>
     Public Sub Manholes_with_connections_are_imported()
-        Dim dir = NewFolder("nu10mh")
+        Dim dir = NewFolder("importmh")
         Dim mdb = ExchangeFile(dir, True)
         Dim ptl = NewLibrary(dir)
         Import(ptl, mdb, True, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
@@ -87,7 +87,7 @@ Public Class ImportTests
     <InlineData(NASSCOExchange.DuplicateBehaviorConstants.dupeOverwrite, 2, 6)>
     <InlineData(NASSCOExchange.DuplicateBehaviorConstants.dupeImport, 4, 12)>
     Public Sub A_duplicate_inspection_is_handled_as_chosen(dupe As NASSCOExchange.DuplicateBehaviorConstants, runs As Integer, details As Integer)
-        Dim dir = NewFolder("nu10dupe" & CInt(dupe))
+        Dim dir = NewFolder("importdupe" & CInt(dupe))
         Dim mdb = ExchangeFile(dir, False)
         Dim ptl = NewLibrary(dir)
         Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
@@ -101,7 +101,7 @@ Public Class ImportTests
     ' "Ask each time": each duplicate is asked about; Yes (import) and Yes (overwrite) replace it.
     <Fact>
     Public Sub Asking_about_each_duplicate_follows_the_answers()
-        Dim dir = NewFolder("nu10ask")
+        Dim dir = NewFolder("importask")
         Dim mdb = ExchangeFile(dir, False)
         Dim ptl = NewLibrary(dir)
         Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
@@ -132,7 +132,7 @@ Public Class ImportTests
     <InlineData("optMedia_Copy", True)>
     <InlineData("optMedia_Move", False)>
     Public Sub The_form_imports_and_copies_or_moves_the_media(mediaOption As String, sourceKept As Boolean)
-        Dim dir = NewFolder("nu10ui" & mediaOption)
+        Dim dir = NewFolder("importui" & mediaOption)
         Dim mdb = ExchangeFile(dir, False)
         Dim video = Path.Combine(dir, "run1.mpg")
         File.WriteAllText(video, "video")
@@ -168,7 +168,7 @@ Public Class ImportTests
     ' inspection) gets the import warning, not the export one, and the library is filled.
     <Fact>
     Public Sub After_an_export_the_form_imports()
-        Dim dir = NewFolder("nu10afterexport")
+        Dim dir = NewFolder("importafterexport")
         Dim ptd = LorriLiaFile(dir)
         Dim mdb = Path.Combine(dir, "Out.mdb")
         Dim ptl = NewLibrary(dir)
@@ -216,7 +216,7 @@ Public Class ImportTests
     ' import; the list holds the mainlines (read through OleDb), the choice gives its ID.
     <Fact>
     Public Sub Scan_mode_picks_one_inspection_of_the_exchange_file()
-        Dim dir = NewFolder("nu16")
+        Dim dir = NewFolder("scanmode")
         Dim mdb = ExchangeFile(dir, False)
         Using dlg As New ImportInspectionSelect
             dlg.DBPath = mdb

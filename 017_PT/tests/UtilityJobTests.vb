@@ -36,7 +36,7 @@ Public Class UtilityJobTests
     <Fact>
     Public Sub New_LorriLia_file_is_made_from_the_template()
         RegisterTemplate()
-        Dim ptd = Path.Combine(NewFolder("nu6"), "New.ptd")
+        Dim ptd = Path.Combine(NewFolder("newfile"), "New.ptd")
         Using f = Started()
             Invoke(f, "NewLibrary", ptd)
         End Using
@@ -48,7 +48,7 @@ Public Class UtilityJobTests
     ' the MRU setting of the current mode.
     <Fact>
     Public Sub Picking_an_exchange_file_reads_version_custom_fields_and_saves_the_MRU()
-        Dim dir = NewFolder("nu7")
+        Dim dir = NewFolder("pickexchange")
         Dim mdb = Path.Combine(dir, "Exchange.mdb")
         File.Copy(ExchangeTemplate, mdb, True)
         Exec(mdb, "UPDATE Custom_Labels SET Label = 'Pipe Owner' WHERE Field_Name = 'Custom_Field_One';" &
@@ -116,7 +116,7 @@ Public Class UtilityJobTests
     ' to "<folder> PACPv6.mdb" beside it, one file after the other.
     <Fact>
     Public Sub Batch_convert_exports_every_project_under_a_folder()
-        Dim root = NewFolder("nu12")
+        Dim root = NewFolder("batchconvert")
         Dim projects = {"Job A", "Job B"}.Select(Function(n) Directory.CreateDirectory(Path.Combine(root, n)).FullName).ToArray()
         For Each d In projects
             Dim ptd = LorriLiaFile(d)
@@ -145,7 +145,7 @@ Public Class UtilityJobTests
     ' PDFs (stubs/ShellExecute's associations, through xdg-open).
     <Fact>
     Public Sub Certificate_logo_opens_its_PDF_in_the_associated_viewer()
-        Dim log = StandIn(NewFolder("nu15logo"), "AcroRd32")
+        Dim log = StandIn(NewFolder("logo"), "AcroRd32")
         Dim associations = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/ShellExecute"))
         Environment.SetEnvironmentVariable("XDG_DATA_DIRS", associations & ":/usr/local/share:/usr/share")
         Using f = Started()
@@ -157,7 +157,7 @@ Public Class UtilityJobTests
     ' A double-click on the version label shows the saved settings file in Notepad.
     <Fact>
     Public Sub Version_label_shows_the_settings_file_in_Notepad()
-        Dim log = StandIn(NewFolder("nu15config"), "notepad.exe")
+        Dim log = StandIn(NewFolder("settingsfile"), "notepad.exe")
         Dim settings = GetType(NASSCOUtility).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
         settings.GetType().GetMethod("Save").Invoke(settings, Nothing)
         Using f = Started()
@@ -169,7 +169,7 @@ Public Class UtilityJobTests
     ' After an export, a double-click on the status shows the export log in Notepad.
     <Fact>
     Public Sub Status_shows_the_last_export_log_in_Notepad()
-        Dim dir = NewFolder("nu15log")
+        Dim dir = NewFolder("exportlog")
         Dim log = StandIn(dir, "notepad.exe")
         Dim mdb = Path.Combine(dir, "Out.mdb")
         Dim t As New Timer With {.Interval = 200}
@@ -207,7 +207,7 @@ Public Class UtilityJobTests
                                AllButtons(box).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
                            End Sub
         t.Start()
-        Dim mdb = Path.Combine(NewFolder("nu9empty"), "Out.mdb")
+        Dim mdb = Path.Combine(NewFolder("nodatafile"), "Out.mdb")
         Using f = Started()
             Ctl(Of RadioButton)(f, "optPipeline").Checked = True
             Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = ""

@@ -35,7 +35,7 @@ Public Class ValidationTests
 
     <Fact>
     Public Sub Validation_marks_the_faulty_inspection_and_writes_report_and_log()
-        Dim ptd = LorriLiaFile(NewFolder("nu8"))
+        Dim ptd = LorriLiaFile(NewFolder("validation"))
         Dim r = Validate(ptd)
         Assert.True(r.Validator.InvalidSource)
         Assert.Equal("|2|", r.Validator.InvalidInspections(2))
@@ -66,7 +66,7 @@ Public Class ValidationTests
     ' connections; a value in no list is not.
     <Fact>
     Public Sub Circular_pipes_and_connections_need_one_dimension_and_a_square_cover_is_valid()
-        Dim dir = NewFolder("nu8circular")
+        Dim dir = NewFolder("circular")
         Dim ptd = FullLorriLiaFile(dir)
         ' A square cover, and a value from each MACP list that the exchange template checks.
         Exec(ptd, "UPDATE Manholes SET Cover_Shape = 'Square', Evidence_Surcharge = 'No', Cover_Insert_Type = 'Plastic', Cover_Frame_Fit = 'Good', " &
@@ -97,7 +97,7 @@ Public Class ValidationTests
     ' session ends only when both are done.
     <Fact>
     Public Sub Structural_and_procedural_validation_finish_together()
-        Dim ptd = LorriLiaFile(NewFolder("nu8s"))
+        Dim ptd = LorriLiaFile(NewFolder("validationboth"))
         Exec(ptd, "UPDATE Runs SET Street = '" & New String("S"c, 70) & "' WHERE RunID = 1")
         Dim r = Validate(ptd, False)
         Assert.Equal("|1|2|", r.Validator.InvalidInspections(2))
