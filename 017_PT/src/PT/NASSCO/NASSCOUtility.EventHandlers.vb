@@ -295,43 +295,43 @@ Partial Public Class NASSCOUtility
             If m_ScanMode And Not bLorriLia Then
                 Dim dr As DialogResult
 
-                Dim ioff As New ImportInspectionSelect
+                Dim frmSelect As New ImportInspectionSelect
                 If optMH.Checked Then
-                    ioff.InspectionType = NASSCOExchange.InspectionTypes.itManhole
+                    frmSelect.InspectionType = NASSCOExchange.InspectionTypes.itManhole
                 Else
-                    ioff.InspectionType = NASSCOExchange.InspectionTypes.itMainline
+                    frmSelect.InspectionType = NASSCOExchange.InspectionTypes.itMainline
                 End If
 
-                ioff.DBPath = txtFile_NASSCOExchange.Text
-                ioff.Init()
+                frmSelect.DBPath = txtFile_NASSCOExchange.Text
+                frmSelect.Init()
 
 
                 ' Init may already set DialogResult to OK. The dialog is shown only when it has
                 ' not.
-                dr = ioff.DialogResult
+                dr = frmSelect.DialogResult
                 If dr <> Windows.Forms.DialogResult.OK Then
-                    dr = ioff.ShowDialog(Me)
+                    dr = frmSelect.ShowDialog(Me)
                 End If
 
                 If dr <> Windows.Forms.DialogResult.OK Then
                     bGo = False
-                ElseIf ioff.SelectedInspectionID <= 0 Then
+                ElseIf frmSelect.SelectedInspectionID <= 0 Then
                     bGo = False
                 Else
                     ' The type is read back from the dialog because it can differ from the type
                     ' set above, for example a lateral.
-                    Select Case ioff.InspectionType
+                    Select Case frmSelect.InspectionType
                         Case NASSCOExchange.InspectionTypes.itManhole
-                            mNV.InspectionListMH = "|" & ioff.SelectedInspectionID.ToString & "|"
+                            mNV.InspectionListMH = "|" & frmSelect.SelectedInspectionID.ToString & "|"
                         Case NASSCOExchange.InspectionTypes.itLateral
-                            mNV.InspectionListLat = "|" & ioff.SelectedInspectionID.ToString & "|"
+                            mNV.InspectionListLat = "|" & frmSelect.SelectedInspectionID.ToString & "|"
                         Case Else
-                            mNV.InspectionListMain = "|" & ioff.SelectedInspectionID.ToString & "|"
+                            mNV.InspectionListMain = "|" & frmSelect.SelectedInspectionID.ToString & "|"
                     End Select
                 End If
 
-                ioff.Dispose()
-                ioff = Nothing
+                frmSelect.Dispose()
+                frmSelect = Nothing
             Else
                 bGo = True
             End If
@@ -356,9 +356,9 @@ Partial Public Class NASSCOUtility
 
 
     Private Sub mNV_FileValidated(ByVal dataFile As String, ByVal bAborted As Boolean) Handles mNV.FileValidated
-        Dim vbOK As Boolean
+        Dim bExport As Boolean
         Dim mstrErr2 As String
-        Dim bProceed As Boolean
+        Dim bBlocked As Boolean
         Dim okpartial As Boolean
         Dim partialfraction As String
 
@@ -404,7 +404,7 @@ Partial Public Class NASSCOUtility
                 pgbValidateProc.Visible = False
                 pnlCancelValidation.Visible = False
 
-                ' Export only happens when vbOK ends up True. It starts False and is set only in
+                ' Export only happens when bExport ends up True. It starts False and is set only in
                 ' this block, which a plain validation or an import skips: both clear the flag.
                 If mbExportAfterValidating Then
                     If mNV.InvalidSource Then
@@ -426,39 +426,39 @@ Partial Public Class NASSCOUtility
                                 End If
 
                                 If okpartial Then
-                                    Dim ffr As ExportWarning
-                                    ffr = New ExportWarning
-                                    ffr.ComplianceReportPath = m_ShellFilePath
-                                    ffr.PartialMode = True
-                                    ffr.InvalidFraction = partialfraction
+                                    Dim frmWarning As ExportWarning
+                                    frmWarning = New ExportWarning
+                                    frmWarning.ComplianceReportPath = m_ShellFilePath
+                                    frmWarning.PartialMode = True
+                                    frmWarning.InvalidFraction = partialfraction
 
-                                    ffr.Size = New Size(740, 375)
-                                    ffr.StartPosition = FormStartPosition.CenterParent
-                                    vbOK = ffr.ShowDialog() = Windows.Forms.DialogResult.OK
+                                    frmWarning.Size = New Size(740, 375)
+                                    frmWarning.StartPosition = FormStartPosition.CenterParent
+                                    bExport = frmWarning.ShowDialog() = Windows.Forms.DialogResult.OK
                                 Else
-                                    ' Despite its name, bProceed here only triggers the blocking
-                                    ' message. vbOK stays False, so nothing is exported.
-                                    bProceed = True
+                                    ' bBlocked here only triggers the blocking
+                                    ' message. bExport stays False, so nothing is exported.
+                                    bBlocked = True
                                 End If
                             Else
-                                bProceed = True
+                                bBlocked = True
                             End If
                         Else
                             ' Below the partial-exchange version, an invalid source always gets
                             ' the full warning dialog. Export continues only if the user answers
                             ' OK.
-                            Dim ffr As ExportWarning
-                            ffr = New ExportWarning
-                            ffr.ComplianceReportPath = m_ShellFilePath
-                            ffr.PartialMode = False
-                            ffr.Size = New Size(945, 375)
-                            ffr.StartPosition = FormStartPosition.CenterParent
-                            vbOK = ffr.ShowDialog() = Windows.Forms.DialogResult.OK
-                            bProceed = False
+                            Dim frmWarning As ExportWarning
+                            frmWarning = New ExportWarning
+                            frmWarning.ComplianceReportPath = m_ShellFilePath
+                            frmWarning.PartialMode = False
+                            frmWarning.Size = New Size(945, 375)
+                            frmWarning.StartPosition = FormStartPosition.CenterParent
+                            bExport = frmWarning.ShowDialog() = Windows.Forms.DialogResult.OK
+                            bBlocked = False
                         End If
 
 
-                        If bProceed Then
+                        If bBlocked Then
 
                             mstrErr2 = "Inspection data must be fully compliant with all NASSCO coding procedures before exporting."
                             mstrErr2 &= vbCrLf & vbCrLf & "The [Comliance Report] link contains a detailed description of compliance-related issues."
@@ -470,12 +470,12 @@ Partial Public Class NASSCOUtility
                     Else
                         ' Only InvalidSource is checked on this path, so a source that is merely
                         ' non-compliant exports without any prompt.
-                        vbOK = True
+                        bExport = True
                     End If
 
                 End If
 
-                If vbOK Then
+                If bExport Then
                     ' The export uses the exchanger that the caller put in mNX. Any exception in
                     ' this method is caught and ignored below.
                     mNX.ExportVersionTarget = My.Settings.ExportVersionTarget
@@ -539,7 +539,7 @@ Partial Public Class NASSCOUtility
         End Try
         ' This is set even if an exception was swallowed above, so anything waiting on it is never
         ' left hanging. An export that was started sets it when it ends (InspectionsExchanged).
-        If Not vbOK Then mCycleFinished = True
+        If Not bExport Then mCycleFinished = True
 
     End Sub
 
@@ -587,8 +587,8 @@ Partial Public Class NASSCOUtility
     End Sub
 
     Private Sub cmdGrade_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGrade.Click
-        Dim mb24 As Boolean
-        Dim mBoth As Boolean
+        Dim bGraded As Boolean
+        Dim bTemporaryExchanger As Boolean
 
         pnlStatus.Text = "Grading…"
         ' The bar counts the LorriLia runs, one InspectionGraded each.
@@ -596,14 +596,14 @@ Partial Public Class NASSCOUtility
         pgbGrade.Maximum = Math.Max(1, If(optGrade_PT.Checked Or optGrade_Both.Checked, TableRowCount(txtFile_PTGrade.Text, "Runs"), 0))
         pgbGrade.Visible = True
 
-        mBoth = False
-        mb24 = True
+        bTemporaryExchanger = False
+        bGraded = True
 
         ' A temporary exchanger is created only when none exists, and it is dropped at the end. An
         ' exchanger already in mNX is kept.
         If mNX Is Nothing Then
             mNX = New NASSCOExchange
-            mBoth = True
+            bTemporaryExchanger = True
         End If
 
         mNX.RegradeInspections = chkRegrade.Checked
@@ -611,7 +611,7 @@ Partial Public Class NASSCOUtility
 
         If optGrade_NASSCO.Checked Or optGrade_Both.Checked Then
             mNX.PACPorLACP_DBPath = txtFile_NASSCOGrade.Text
-            mb24 = mNX.ExchangeFileGradeV4()
+            bGraded = mNX.ExchangeFileGradeV4()
 
         End If
 
@@ -619,11 +619,11 @@ Partial Public Class NASSCOUtility
             mNX.LorriLiaDBPath = txtFile_PTGrade.Text
             ' And, not AndAlso, so the LorriLia file is graded even after NASSCO grading failed.
             ' With both selected, both gradings must succeed to report success.
-            mb24 = mb24 And mNX.LorriLiaFileGrade
+            bGraded = bGraded And mNX.LorriLiaFileGrade
 
         End If
 
-        If mb24 Then
+        If bGraded Then
             pnlStatus.Image = Nothing
             pnlStatus.Text = "Grading Complete."
         Else
@@ -632,7 +632,7 @@ Partial Public Class NASSCOUtility
         End If
 
         pgbGrade.Visible = False
-        If mBoth Then
+        If bTemporaryExchanger Then
             mNX = Nothing
         End If
     End Sub
