@@ -538,7 +538,7 @@ Partial Public Class NASSCOUtility
 108:        Select Case returnType
                 Case TypeCode.Boolean
 110:                If Len(strResult) = 0 Then
-112:                    objReturn = CBool(False)
+112:                    objReturn = False
                     Else
 114:                    objReturn = CBool(strResult)
                     End If
@@ -564,7 +564,7 @@ Partial Public Class NASSCOUtility
                 Case TypeCode.DateTime
                     objReturn = CDate(strResult)
                 Case Else
-                    objReturn = CStr(strResult)
+                    objReturn = strResult
             End Select
 
         Catch ex As Exception
