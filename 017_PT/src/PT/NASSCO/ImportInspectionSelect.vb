@@ -29,8 +29,7 @@ Public Class ImportInspectionSelect
                     Me.optLateral.Visible = False
                     Me.optMainline.Visible = False
 
-                    Dim Result As Windows.Forms.DialogResult = FillData()
-                    Select Case Result
+                    Select Case FillData()
                         Case Windows.Forms.DialogResult.OK
                             Me.lvwInspections.SelectedIndex = 0
                             ' ValueMember must be set before SelectedValue is read, so that

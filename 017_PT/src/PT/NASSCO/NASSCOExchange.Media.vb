@@ -437,11 +437,10 @@ Partial Public Class NASSCOExchange
                         Try
                             rs_Attachments.Update()
                         Catch ex As System.Runtime.InteropServices.COMException
-                            Dim i As Integer = ex.ErrorCode
                             ' A duplicate Attachments row is cancelled so the recordset leaves
                             ' edit mode and the next AddNew can run. Any other COM error is shown,
                             ' and the loop still goes on to the next image.
-                            If i = -2147217887 Then    'duplicate record
+                            If ex.ErrorCode = -2147217887 Then    'duplicate record
                                 rs_Attachments.CancelUpdate()
                             Else
                                 MessageBox.Show(ex.Message, "Image Import Error")
@@ -560,8 +559,7 @@ Partial Public Class NASSCOExchange
                     Try
                         rs_Attachments.Update()
                     Catch ex As System.Runtime.InteropServices.COMException
-                        Dim i As Integer = ex.ErrorCode
-                        If i = -2147217887 Then    'duplicate record
+                        If ex.ErrorCode = -2147217887 Then    'duplicate record
                             rs_Attachments.CancelUpdate()
                         Else
                             MessageBox.Show(ex.Message, "Image Import Error", MessageBoxButtons.OK, MessageBoxIcon.Error)

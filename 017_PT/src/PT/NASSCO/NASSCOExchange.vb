@@ -112,7 +112,6 @@ Partial Public Class NASSCOExchange
                 'Dictionary of Integers and the type of inspection to get.
                 Dim intGetInspectionType As InspectionTypes
                 Dim lstInspectionOnly As List(Of Integer) = New List(Of Integer)
-                Dim iFoo As Integer
                 intGetInspectionType = CType(it, InspectionTypes)
                 Dim strTemp As String
                 ' Only one leading and one trailing pipe are trimmed. Every remaining entry must
@@ -126,8 +125,7 @@ Partial Public Class NASSCOExchange
                 End If
                 Dim lstInspectionText As List(Of String) = New List(Of String)(Value.Split("|"c))
                 For Each strTemp In lstInspectionText
-                    iFoo = CInt(strTemp)
-                    lstInspectionOnly.Add(iFoo)
+                    lstInspectionOnly.Add(CInt(strTemp))
                 Next
                 Select Case intGetInspectionType
                     Case InspectionTypes.itManhole
