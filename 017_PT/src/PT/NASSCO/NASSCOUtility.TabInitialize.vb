@@ -232,31 +232,31 @@ ErrHandler:
             ' Both sides are Single, so a stored 2.2 matches 2.2F. A Double 2.2 would not match,
             ' because 2.2F widens to 2.2000000476837158. If the setting equals none of the five
             ' values, no version option is checked.
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 2.2F)
+            .Checked = (My.Settings.ExportVersionTarget = 2.2F)
         End With
 
         With Me.optv42
             .Left = Me.optv22.Left
             .Top = Me.optv22.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 4.2F)
+            .Checked = (My.Settings.ExportVersionTarget = 4.2F)
         End With
 
         With Me.optv43
             .Left = Me.optv42.Left
             .Top = Me.optv42.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 4.3F)
+            .Checked = (My.Settings.ExportVersionTarget = 4.3F)
         End With
 
         With Me.optv44
             .Left = Me.optv42.Left
             .Top = Me.optv43.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 4.4F)
+            .Checked = (My.Settings.ExportVersionTarget = 4.4F)
         End With
 
         With Me.optV6
             .Left = Me.optv42.Left
             .Top = Me.optv44.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 6.0F)
+            .Checked = (My.Settings.ExportVersionTarget = 6.0F)
         End With
 
         With Me.fraExchangeVersions
