@@ -170,7 +170,7 @@ Namespace PT.NASSCO
             lCtrl.Text = "When potential duplicates are found in the inspection collection, this utility should" & ChrW(AscW("…"))
             lCtrl.BackColor = Color.Transparent
             lCtrl.Left = 8
-            lCtrl.Top = 24
+            lCtrl.Top = mcFrameItemTop
             lCtrl.Width = fraDuplicates.Width - 8
             mTabIndex = mTabIndex + 1
             lCtrl.TabIndex = mTabIndex
@@ -248,7 +248,7 @@ Namespace PT.NASSCO
             lCtrl = optExport
             lCtrl.BackColor = Color.Transparent
             lCtrl.Text = "Expo&rt"
-            lCtrl.Top = 24
+            lCtrl.Top = mcFrameItemTop
             lCtrl.Left = 12
             lCtrl.Height = optOverwrite.Height
             mTabIndex = mTabIndex + 1

@@ -209,7 +209,7 @@ ErrHandler:
         With Me.chkExportVideoToConditions
             .AutoSize = True
             .BackColor = Color.Transparent
-            .Top = 24
+            .Top = mcFrameItemTop
             .Left = Me.optOverwrite.Left
             .Height = Me.optOverwrite.Height
             .Checked = My.Settings.ExportVideoToConditions
@@ -228,7 +228,7 @@ ErrHandler:
 
         With Me.optv22
             .Left = 24
-            .Top = 24
+            .Top = mcFrameItemTop
             ' Both sides are Single, so a stored 2.2 matches 2.2F. A Double 2.2 would not match,
             ' because 2.2F widens to 2.2000000476837158. If the setting equals none of the five
             ' values, no version option is checked.
@@ -347,7 +347,7 @@ ErrHandler:
         With Me.chkIgnoreRimToInvertNegative
             .AutoSize = True
             .BackColor = Color.Transparent
-            .Top = 24
+            .Top = mcFrameItemTop
             .Left = Me.optOverwrite.Left
             .Height = Me.optOverwrite.Height
             .Checked = My.Settings.BrilelioRimToInvertNegativeIgnore
