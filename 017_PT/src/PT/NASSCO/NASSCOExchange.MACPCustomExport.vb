@@ -111,13 +111,10 @@ Namespace PT.NASSCO
         End Function
 
         Private Function DateNormalize(ByVal dtDate As Date) As String
-            Dim strOutput As String
 
             ' Gives yyyyMMdd. Month 3 and day 7 become "0307". The year is not padded, so years
             ' below 1000 give fewer than eight characters.
-            strOutput = CStr(dtDate.Year) & Format(dtDate.Month, "00") & Format(dtDate.Day, "00")
-
-            Return strOutput
+            Return CStr(dtDate.Year) & Format(dtDate.Month, "00") & Format(dtDate.Day, "00")
 
         End Function
 
@@ -198,7 +195,6 @@ Namespace PT.NASSCO
             Dim lngHours As Long
             Dim lngMinutes As Long
             Dim lngSeconds As Long
-            Dim strOutput As String
 
             lngHours = Math.Floor((CDec(sngSeconds) / 60L) / 60L)
             sngSeconds = sngSeconds - (lngHours * 60) * 60
@@ -209,9 +205,7 @@ Namespace PT.NASSCO
             ' Math.Round rounds halves to even, so 2.5 seconds becomes 2.
             lngSeconds = System.Math.Round(sngSeconds, 0)
 
-            strOutput = Format(lngHours, "00") & Format(lngMinutes, "00") & Format(lngSeconds, "00")
-
-            Return strOutput
+            Return Format(lngHours, "00") & Format(lngMinutes, "00") & Format(lngSeconds, "00")
 
         End Function
         ''' <summary>

@@ -90,7 +90,6 @@ ErrHandler:
     ''' exception goes to the caller.
     ''' </summary>
     Private Sub TabInitializeAbout()
-        Dim lStr As String
         Dim lVersion As Version
         With Me.imgPTLogo
             .Top = 48
@@ -124,8 +123,7 @@ ErrHandler:
         With Me.lblVersion
             .AutoSize = True
             lVersion = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
-            lStr = "v" & CStr(lVersion.Major) & "." & CStr(lVersion.Minor) & "." & Format(lVersion.Revision, "00")
-            .Text = lStr
+            .Text = "v" & CStr(lVersion.Major) & "." & CStr(lVersion.Minor) & "." & Format(lVersion.Revision, "00")
             ' AutoSize has already sized the label to the new text, so subtracting Width
             ' right-aligns it with the logo.
             .Left = Me.imgPTLogo.Right - .Width
