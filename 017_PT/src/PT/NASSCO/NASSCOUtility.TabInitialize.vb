@@ -90,7 +90,6 @@ ErrHandler:
     ''' exception goes to the caller.
     ''' </summary>
     Private Sub TabInitializeAbout()
-        Dim lStr As String
         Dim lVersion As Version
         With Me.imgPTLogo
             .Top = 48
@@ -124,8 +123,7 @@ ErrHandler:
         With Me.lblVersion
             .AutoSize = True
             lVersion = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
-            lStr = "v" & CStr(lVersion.Major) & "." & CStr(lVersion.Minor) & "." & Format(lVersion.Revision, "00")
-            .Text = lStr
+            .Text = "v" & CStr(lVersion.Major) & "." & CStr(lVersion.Minor) & "." & Format(lVersion.Revision, "00")
             ' AutoSize has already sized the label to the new text, so subtracting Width
             ' right-aligns it with the logo.
             .Left = Me.imgPTLogo.Right - .Width
@@ -209,7 +207,7 @@ ErrHandler:
         With Me.chkExportVideoToConditions
             .AutoSize = True
             .BackColor = Color.Transparent
-            .Top = 24
+            .Top = mcFrameItemTop
             .Left = Me.optOverwrite.Left
             .Height = Me.optOverwrite.Height
             .Checked = My.Settings.ExportVideoToConditions
@@ -228,35 +226,35 @@ ErrHandler:
 
         With Me.optv22
             .Left = 24
-            .Top = 24
+            .Top = mcFrameItemTop
             ' Both sides are Single, so a stored 2.2 matches 2.2F. A Double 2.2 would not match,
             ' because 2.2F widens to 2.2000000476837158. If the setting equals none of the five
             ' values, no version option is checked.
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 2.2F)
+            .Checked = (My.Settings.ExportVersionTarget = 2.2F)
         End With
 
         With Me.optv42
             .Left = Me.optv22.Left
             .Top = Me.optv22.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 4.2F)
+            .Checked = (My.Settings.ExportVersionTarget = 4.2F)
         End With
 
         With Me.optv43
             .Left = Me.optv42.Left
             .Top = Me.optv42.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 4.3F)
+            .Checked = (My.Settings.ExportVersionTarget = 4.3F)
         End With
 
         With Me.optv44
             .Left = Me.optv42.Left
             .Top = Me.optv43.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 4.4F)
+            .Checked = (My.Settings.ExportVersionTarget = 4.4F)
         End With
 
         With Me.optV6
             .Left = Me.optv42.Left
             .Top = Me.optv44.Bottom + 4
-            .Checked = (CSng(My.Settings.ExportVersionTarget) = 6.0F)
+            .Checked = (My.Settings.ExportVersionTarget = 6.0F)
         End With
 
         With Me.fraExchangeVersions
@@ -347,7 +345,7 @@ ErrHandler:
         With Me.chkIgnoreRimToInvertNegative
             .AutoSize = True
             .BackColor = Color.Transparent
-            .Top = 24
+            .Top = mcFrameItemTop
             .Left = Me.optOverwrite.Left
             .Height = Me.optOverwrite.Height
             .Checked = My.Settings.BrilelioRimToInvertNegativeIgnore
