@@ -19,7 +19,7 @@ Module Program
         Dim db As String = SampleData.MakeDataFile(folder, Not metric)
         Console.WriteLine("Data file: " & db)
 
-        ' RP-1: the MACP manhole report, its GPS elevation in the receiver's linear units.
+        ' The MACP manhole report, its GPS elevation in the receiver's linear units.
         Dim gps As New MiviTix.GPSDevice
         gps.LinearUnits = If(metric, MiviTix.GPSDevice.Linear_Units.luMeters, MiviTix.GPSDevice.Linear_Units.luFeet)
         gps.DecimalPlaces = 4
@@ -31,7 +31,7 @@ Module Program
         rp.ShellOutput = False
         rp.ReportStart()
 
-        ' RP-4 and RP-2: the observation grid the program shows, handed to the pipeline report.
+        ' The observation grid the program shows, handed to the pipeline report.
         Dim grid As New PTControls.PTDetailGrid
         Dim form As New Form With {.Text = "Observations", .Width = 900, .Height = 300}
         grid.Dock = DockStyle.Fill
@@ -53,7 +53,7 @@ Module Program
         pipe.DetailGrid = grid.Controls.OfType(Of DataGridView)().First()
         pipe.ReportStart()
 
-        ' RP-3: the header rows of report 10 for the manhole, on a page of the caller's document.
+        ' The header rows of report 10 for the manhole, on a page of the caller's document.
         PT.GlobalReport.gC1PDF = New C1.C1Pdf.C1PdfDocument
         PT.GlobalReport.gCon = Nothing
         Dim header As New ReportPrinter6
