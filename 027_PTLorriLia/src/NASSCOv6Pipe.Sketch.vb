@@ -292,7 +292,7 @@ Partial Module NASSCOv6Pipe
             ' yText is used as the Y of the free end of the televised dimension.
             yText = recService.Top + recService.Height / 2
             C1PDF.FillPolygon(Brushes.MediumSpringGreen, Pts, FillMode.Alternate)
-            penDash = New Pen(System.Drawing.Color.FromArgb(CType(128, System.Byte), CType(160, System.Byte), CType(128, System.Byte)))
+            penDash = New Pen(System.Drawing.Color.FromArgb(128, 160, 128))
             C1PDF.DrawPolygon(penDash, Pts)
 
             'Sewer Main length triangle dimensions
@@ -543,8 +543,8 @@ Partial Module NASSCOv6Pipe
         ElseIf mInspectionRow.Table.Columns.Contains("Camera_Direction") Then
             mReportProperties.Upstream = mInspectionRow("Camera_Direction").ToString.ToUpper.StartsWith("U")
         End If
-        acTrenchFill = Color.FromArgb(CType(CType(239, Byte), Integer), CType(CType(239, Byte), Integer), CType(CType(239, Byte), Integer))
-        acRoadGray = Color.FromArgb(CType(CType(16, Byte), Integer), CType(CType(16, Byte), Integer), CType(CType(16, Byte), Integer))
+        acTrenchFill = Color.FromArgb(239, 239, 239)
+        acRoadGray = Color.FromArgb(16, 16, 16)
 
         brushHole = New SolidBrush(acTrenchFill)
         recMHUp.Height = 48

@@ -217,10 +217,10 @@ Partial Module NASSCOv6Pipe
         ' The footer height is excluded, so content drawn inside this area never overlaps the
         ' footer.
         PrintArea = New RectangleF() With {
-            .Y = CSng(mPrintRect.Top),
-            .X = CSng(mPrintRect.X),
-            .Width = CSng(mPrintRect.Width),
-            .Height = CSng(mPrintRect.Height - mFooterHeight)
+            .Y = mPrintRect.Top,
+            .X = mPrintRect.X,
+            .Width = mPrintRect.Width,
+            .Height = mPrintRect.Height - mFooterHeight
         }
     End Function
 
@@ -562,7 +562,7 @@ Partial Module NASSCOv6Pipe
             ' The label is kept at least 6 units inside the left print edge, even if that moves it
             ' off centre.
             If fBoundingRectangle.X < (mPrintRect.Left + 6) Then
-                fBoundingRectangle.X = CSng(mPrintRect.Left + 6)
+                fBoundingRectangle.X = mPrintRect.Left + 6
             End If
             ' The upstream label sits above the space reserved for the top end point, and the
             ' downstream label sits the same distance below the bottom.
@@ -577,7 +577,7 @@ Partial Module NASSCOv6Pipe
 
             fBoundingRectangle.X = mTopViewPipeProperties.PipeX - fBoundingRectangle.Width / 2
             If fBoundingRectangle.X < (mPrintRect.Left + 6) Then
-                fBoundingRectangle.X = CSng(mPrintRect.Left + 6)
+                fBoundingRectangle.X = mPrintRect.Left + 6
             End If
             fBoundingRectangle.Y = mTopViewPipeProperties.PipeBottom + 2 * mTopViewPipeProperties.EndPointRadius
             C1PDF.DrawString(labelText, myFont, Drawing.Brushes.Black, fBoundingRectangle)

@@ -465,9 +465,9 @@ Partial Public Class ReportPrinter6
         Dim sFormat As StringFormat = New StringFormat
         Dim recFooter As RectangleF = New RectangleF
         recFooter.Width = mPrintRect.Width
-        recFooter.Y = CSng(mPrintRect.Bottom - 12)
+        recFooter.Y = mPrintRect.Bottom - 12
         recFooter.Height = 24
-        recFooter.X = CSng(mPrintRect.X)
+        recFooter.X = mPrintRect.X
 
         Dim safeName As String
         safeName = mUniqueName.Replace("˸˸˸˸˸：", ":")
@@ -488,9 +488,9 @@ Partial Public Class ReportPrinter6
         Dim recFooter As RectangleF = New RectangleF
 
         recFooter.Width = mPrintRect.Width
-        recFooter.Y = CSng(mPrintRect.Bottom - 12)
+        recFooter.Y = mPrintRect.Bottom - 12
         recFooter.Height = 24
-        recFooter.X = CSng(mPrintRect.X)
+        recFooter.X = mPrintRect.X
 
         sFormat.Alignment = StringAlignment.Far
 

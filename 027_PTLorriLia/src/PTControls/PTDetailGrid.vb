@@ -1795,7 +1795,7 @@ ErrorHandler:
     Private Sub mnuPopupDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuPopupDelete.Click
         If dgvDetails.SelectedRows.Count = 1 Then
             Dim DetailGUID As Guid
-            DetailGUID = CType(mCurrentDetailGUID, Guid)
+            DetailGUID = mCurrentDetailGUID
 
             dgvDetails.Rows.RemoveAt(dgvDetails.SelectedRows(0).Index)
             ' Listeners of RowDeleted still see the old access point count and abandonment state.
