@@ -280,14 +280,14 @@ Module NASSCOv6Pipe
 
 #Region "TVPipeSectionFillNoBreak"
     Private Function PointLabel(x As Integer, y As Integer) As String
-        Dim sngYstring As String
-        Dim sngXstring As String
+        Dim yText As String
+        Dim xText As String
 
-        sngXstring = RenderMeasurement(x, mLinearDisplayUnitsBig).ToString
-        sngYstring = RenderMeasurement(y, mLinearDisplayUnitsBig).ToString
+        xText = RenderMeasurement(x, mLinearDisplayUnitsBig).ToString
+        yText = RenderMeasurement(y, mLinearDisplayUnitsBig).ToString
 
         ' No space follows the comma; both values are rendered in mLinearDisplayUnitsBig.
-        Return "(" & sngXstring & "," & sngYstring & ")"
+        Return "(" & xText & "," & yText & ")"
     End Function
 #End Region
 

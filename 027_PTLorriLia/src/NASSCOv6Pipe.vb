@@ -523,15 +523,15 @@ Partial Module NASSCOv6Pipe
     ''' conversion fails.
     ''' </summary>
     Public Function FormatLongDistance(ByVal mm As Long, ByVal bMetric As Boolean) As String
-        Dim TotalInFt As Decimal
+        Dim total As Decimal
         Dim strTmp As String = Nothing
         Try
             If bMetric Then
-                TotalInFt = CDec(mm / 1000)
+                total = CDec(mm / 1000)
             Else
-                TotalInFt = CDec(mm / 304.8)
+                total = CDec(mm / 304.8)
             End If
-            strTmp = CStr(Math.Round(TotalInFt, 1).ToString("0.0"))
+            strTmp = CStr(Math.Round(total, 1).ToString("0.0"))
         Catch ex As Exception
         End Try
         Return strTmp

@@ -13,9 +13,9 @@ Partial Public Class ReportPrinter6
         Dim boolSkip As Boolean
         Dim brush As SolidBrush
         Dim c As Color
-        ' footer() holds each column's left X and width() its width, both indexed 1 to 11; index 0
+        ' columnX() holds each column's left X and width() its width, both indexed 1 to 11; index 0
         ' is not used.
-        Dim footer() As Long
+        Dim columnX() As Long
         Dim width() As Long
         Dim Fld As ADODB.Field
 
@@ -40,7 +40,7 @@ Partial Public Class ReportPrinter6
         sFormatTrunk = New StringFormat
         sFormatComment = New StringFormat
         rs = New ADODB.Recordset
-        ReDim footer(11)
+        ReDim columnX(11)
         ReDim width(11)
         ts = ""
 
@@ -67,7 +67,7 @@ Partial Public Class ReportPrinter6
         rec.Width = CSng(RemarksRange - 10)
 
         '-- depth field
-        footer(1) = CLng(rec.X)
+        columnX(1) = CLng(rec.X)
         width(1) = CLng(rec.Width)
 
         gC1PDF.FillRectangle(brush, rec)
@@ -76,63 +76,63 @@ Partial Public Class ReportPrinter6
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange + 18)
-        footer(2) = CLng(rec.X)
+        columnX(2) = CLng(rec.X)
         width(2) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("Manhole Component", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 10)
-        footer(3) = CLng(rec.X)
+        columnX(3) = CLng(rec.X)
         width(3) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("Code", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 15)
-        footer(4) = CLng(rec.X)
+        columnX(4) = CLng(rec.X)
         width(4) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("CT", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 15)
-        footer(5) = CLng(rec.X)
+        columnX(5) = CLng(rec.X)
         width(5) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("1st", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 15)
-        footer(6) = CLng(rec.X)
+        columnX(6) = CLng(rec.X)
         width(6) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("2nd", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 20)
-        footer(7) = CLng(rec.X)
+        columnX(7) = CLng(rec.X)
         width(7) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("%", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 30)
-        footer(8) = CLng(rec.X)
+        columnX(8) = CLng(rec.X)
         width(8) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("J", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = CSng(RemarksRange - 30)
-        footer(9) = CLng(rec.X)
+        columnX(9) = CLng(rec.X)
         width(9) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("S", fntHeader, Brushes.White, rec, sFormatCenter)
 
         rec.X = rec.Right
         rec.Width = RemarksRange
-        footer(10) = CLng(rec.X)
+        columnX(10) = CLng(rec.X)
         width(10) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("Clock", fntHeader, Brushes.White, rec, sFormatCenter)
@@ -142,7 +142,7 @@ Partial Public Class ReportPrinter6
         ' so Remarks is 552 - 363 - 12 = 177.
         rec.Width = recBorder.Width - width(1) - width(2) - width(3) - width(4) - width(5) _
             - width(6) - width(7) - width(8) - width(9) - width(10) - 12
-        footer(11) = CLng(rec.X)
+        columnX(11) = CLng(rec.X)
         width(11) = CLng(rec.Width)
         gC1PDF.FillRectangle(brush, rec)
         gC1PDF.DrawString("Remarks", fntHeader, Brushes.White, rec, sFormatRight)
@@ -151,7 +151,7 @@ Partial Public Class ReportPrinter6
         ' This band is drawn after the "1st" and "2nd" headers and covers the top three quarters
         ' of them. It stays readable only because sFormatCenter puts their text at the bottom of
         ' the cell.
-        rec.X = CSng(footer(5))
+        rec.X = CSng(columnX(5))
         rec.Width = CSng(width(5) + width(6))
         rec.Height = CSng(fntHeader.Height * 0.75)
         gC1PDF.FillRectangle(brush, rec)
@@ -186,7 +186,7 @@ Partial Public Class ReportPrinter6
                     boolSkip = False
                     Select Case Fld.Name
                         Case "Footage"
-                            rec.X = CSng(footer(1))
+                            rec.X = CSng(columnX(1))
                             rec.Width = CSng(width(1))
 
                             ' One decimal for imperial and two for metric, so 3.456 prints as
@@ -199,20 +199,20 @@ Partial Public Class ReportPrinter6
                             sFormat = sFormatTrunk
 
                         Case "Component"
-                            rec.X = CSng(footer(2))
+                            rec.X = CSng(columnX(2))
                             rec.Width = CSng(width(2))
                             ts = CStr(AlternateValue("Component", Fld.Value.ToString))
 
                         Case "ConditionCode"
-                            rec.X = CSng(footer(3))
+                            rec.X = CSng(columnX(3))
                             rec.Width = CSng(width(3))
 
                         Case "Continuous"
-                            rec.X = CSng(footer(4))
+                            rec.X = CSng(columnX(4))
                             rec.Width = CSng(width(4))
 
                         Case "Dimension1"
-                            rec.X = CSng(footer(5))
+                            rec.X = CSng(columnX(5))
                             rec.Width = CSng(width(5))
                             ' An empty value leaves ts blank, so the generic fallback below draws
                             ' it without a unit suffix.
@@ -221,29 +221,29 @@ Partial Public Class ReportPrinter6
                             End If
 
                         Case "Dimension2"
-                            rec.X = CSng(footer(6))
+                            rec.X = CSng(columnX(6))
                             rec.Width = CSng(width(6))
                             If Fld.Value.ToString.Length > 0 Then
                                 ts = Fld.Value.ToString & MeasurementUnits("Dimension2")
                             End If
 
                         Case "Percentage"
-                            rec.X = CSng(footer(7))
+                            rec.X = CSng(columnX(7))
                             rec.Width = CSng(width(7))
                             If Fld.Value.ToString.Length > 0 Then
                                 ts = Fld.Value.ToString & "%"
                             End If
 
                         Case "Joint_Number"
-                            rec.X = CSng(footer(8))
+                            rec.X = CSng(columnX(8))
                             rec.Width = CSng(width(8))
 
                         Case "Step"
-                            rec.X = CSng(footer(9))
+                            rec.X = CSng(columnX(9))
                             rec.Width = CSng(width(9))
 
                         Case "Position_From"
-                            rec.X = CSng(footer(10))
+                            rec.X = CSng(columnX(10))
                             rec.Width = CSng(width(10))
                             If Not IsDBNull(Fld.Value) Then
                                 ' Clock positions are padded to two digits: 3 and 9 print as "03
@@ -256,7 +256,7 @@ Partial Public Class ReportPrinter6
                             End If
 
                         Case "Comment"
-                            rec.X = CSng(footer(11))
+                            rec.X = CSng(columnX(11))
                             rec.Width = CSng(width(11))
                             sFormat = sFormatComment
                         Case Else
