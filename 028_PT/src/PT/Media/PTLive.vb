@@ -2470,16 +2470,16 @@ Public Class PTLive
             If Not mobjVideoDevice Is Nothing Then
                 If (menuLiveMode = LiveMode.PreviewAndCapture) Then
                     Try
-                        Dim DLLPathh As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                        Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
 
-                        mintVideoEncoding = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPathh), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), migmfVideoEncoding)
+                        mintVideoEncoding = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), migmfVideoEncoding)
                         If migmfVideoEncoding Is Nothing Then
                             migmfVideoEncoding = New GMFBridge
                         End If
 
 
                         If UsePreviewGraph Then
-                            mintVideoPreviewing = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPathh), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), migmfVideoPreviewing)
+                            mintVideoPreviewing = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), migmfVideoPreviewing)
                             If migmfVideoPreviewing Is Nothing Then
                                 migmfVideoPreviewing = New GMFBridge
                             End If
@@ -2917,8 +2917,8 @@ Public Class PTLive
                 If (menuLiveMode = LiveMode.PreviewAndCapture) Then
 
                     Try
-                        Dim DLLPathg As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                        mintAudioEncoding = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPathg), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), migmfAudioEncoding)
+                        Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                        mintAudioEncoding = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), migmfAudioEncoding)
                         If migmfAudioEncoding Is Nothing Then
                             migmfAudioEncoding = New GMFBridge
                         End If

@@ -1454,9 +1454,9 @@ Public Class PTPlayback
 
                 Try
 
-                    Dim dllsu = Process.GetCurrentProcess.Modules(0).FileName
+                    Dim processFileName = Process.GetCurrentProcess.Modules(0).FileName
 
-                    mintMP4Demux = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(dllsu), "mc_demux_mp4_ds.ax"), GetType(MainConceptMP4Demux).GUID, mMP4Demux)
+                    mintMP4Demux = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(processFileName), "mc_demux_mp4_ds.ax"), GetType(MainConceptMP4Demux).GUID, mMP4Demux)
                     If mMP4Demux Is Nothing Then
                         mMP4Demux = DirectCast(New MainConceptMP4Demux, IBaseFilter)
                     End If
@@ -1482,9 +1482,9 @@ Public Class PTPlayback
 
                 Try
 
-                    Dim dllsu = Process.GetCurrentProcess.Modules(0).FileName
+                    Dim processFileName = Process.GetCurrentProcess.Modules(0).FileName
 
-                    mintMP4Decoder = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(dllsu), "mc_dec_avc_ds.ax"), GetType(MainConceptH264Decoder).GUID, mMP4Decoder)
+                    mintMP4Decoder = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(processFileName), "mc_dec_avc_ds.ax"), GetType(MainConceptH264Decoder).GUID, mMP4Decoder)
                     If mMP4Decoder Is Nothing Then
                         mMP4Decoder = DirectCast(New MainConceptH264Decoder, IBaseFilter)
                     End If
@@ -1510,9 +1510,9 @@ Public Class PTPlayback
 
                 Try
 
-                    Dim dllsu = Process.GetCurrentProcess.Modules(0).FileName
+                    Dim processFileName = Process.GetCurrentProcess.Modules(0).FileName
 
-                    mintAACDecoder = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(dllsu), "mc_dec_aac_ds.ax"), GetType(MainConceptAACDecoder).GUID, mAACDecoder)
+                    mintAACDecoder = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(processFileName), "mc_dec_aac_ds.ax"), GetType(MainConceptAACDecoder).GUID, mAACDecoder)
                     If mAACDecoder Is Nothing Then
                         mAACDecoder = DirectCast(New MainConceptAACDecoder, IBaseFilter)
                     End If
@@ -1782,9 +1782,9 @@ Public Class PTPlayback
                         'render through a YUV 2 RGB conversion filter if the connection is broken
                         'don't want to do this to speed up the filter usually
 
-                        Dim dllsu = Process.GetCurrentProcess.Modules(0).FileName
+                        Dim processFileName = Process.GetCurrentProcess.Modules(0).FileName
 
-                        mintYUVRGB = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(dllsu), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, mYUVRGB)
+                        mintYUVRGB = FilterUtils.CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(processFileName), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, mYUVRGB)
                         If mYUVRGB Is Nothing Then
 
                             Try
