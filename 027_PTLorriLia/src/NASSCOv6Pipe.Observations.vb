@@ -286,8 +286,7 @@ Partial Module NASSCOv6Pipe
                 End If
             End If
         End If
-        Dim cc As String = CombinedClock(iFrom, iTo)
-        Return cc
+        Return CombinedClock(iFrom, iTo)
     End Function
 
     ''' <summary>

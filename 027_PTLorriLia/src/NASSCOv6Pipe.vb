@@ -159,9 +159,7 @@ Partial Module NASSCOv6Pipe
 
     Private Function InspectionFolder() As String
 
-        Dim sPath As String
-        sPath = Path.GetDirectoryName(mDBPath)
-        Return sPath
+        Return Path.GetDirectoryName(mDBPath)
 
     End Function
 

@@ -190,15 +190,13 @@ Partial Public Class ReportPrinter6
         sfCenter = New StringFormat
 
         oRS = New ADODB.Recordset
-        Dim CrosPt As Point
 
         sfCenter.Alignment = StringAlignment.Center
         sfCenter.LineAlignment = StringAlignment.Center
         sfCenter.FormatFlags = StringFormatFlags.NoWrap Or StringFormatFlags.FitBlackBox
 
         'convert the rect center to a point without decimals
-        CrosPt = (New Point(CInt(recBarrel.X + recBarrel.Width / 2), CInt(recBarrel.Y + recBarrel.Height / 2)))
-        pPipeCenter = CrosPt
+        pPipeCenter = (New Point(CInt(recBarrel.X + recBarrel.Width / 2), CInt(recBarrel.Y + recBarrel.Height / 2)))
 
         ' Pipe ends lie at 1.2 times the barrel radius. For a 72-unit barrel the radius is 36, so
         ' ends sit 43.2 from the center, and DrawPipe starts them at 70%, which is 30.24.

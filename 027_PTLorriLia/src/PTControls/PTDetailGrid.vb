@@ -1274,8 +1274,7 @@ ErrorHandler:
             End If
         End If
 
-        Dim sClock As String = CombinedClock(iFrom, iTo)
-        Return sClock
+        Return CombinedClock(iFrom, iTo)
     End Function
 
     ''' <summary>
