@@ -1198,7 +1198,7 @@ Public Class PTLive
     <ComVisible(False)> _
     Public ReadOnly Property CurrentVideoFrame() As Long
         Get
-            Dim lngCurrentPosition As Long = 0, temptemp As Long
+            Dim lngCurrentPosition As Long = 0
 
             Try
                 If mfgCapture Is Nothing Then
@@ -1234,8 +1234,7 @@ Public Class PTLive
 
                 ' Convert.ToInt64 rounds a Single to the nearest whole number, with halves going
                 ' to even; it does not truncate.
-                temptemp = Convert.ToInt64(tempCurrentPosition)
-                Return temptemp
+                Return Convert.ToInt64(tempCurrentPosition)
             Catch ex As Exception
                 Return -1
             End Try
