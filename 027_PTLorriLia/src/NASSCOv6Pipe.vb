@@ -529,7 +529,7 @@ Partial Module NASSCOv6Pipe
             Else
                 total = CDec(mm / 304.8)
             End If
-            strTmp = CStr(Math.Round(total, 1).ToString("0.0"))
+            strTmp = Math.Round(total, 1).ToString("0.0")
         Catch ex As Exception
         End Try
         Return strTmp
