@@ -463,7 +463,7 @@ Partial Module NASSCOv6Pipe
             .LineJoin = LineJoin.Round
         }
 
-        Dim dblEllipse As New SolidBrush(mTopViewPipeProperties.Color)
+        Dim ellipseBrush As New SolidBrush(mTopViewPipeProperties.Color)
         Dim PkPoint As PointF
         Dim PDataCell As PointF
         Dim ptMainEnd As PointF
@@ -773,7 +773,7 @@ Partial Module NASSCOv6Pipe
                         ' A 3 point dot centred on the row's anchor beside its distance.
                         Rec.X = PDataCell.X - (Rec.Width / 2)
                         Rec.Y = PDataCell.Y - (Rec.Height / 2)
-                        C1PDF.FillEllipse(dblEllipse, Rec)
+                        C1PDF.FillEllipse(ellipseBrush, Rec)
 
                         C1PDF.DrawEllipse(pnInvisble, Rec)
 
