@@ -592,7 +592,7 @@ Public Class PTPlayback
     <ComVisible(False)> _
     Public ReadOnly Property LastFrameNumber() As Long Implements IPTPlayback.LastFrameNumber
         Get
-            Dim dblDurationSeconds As Long = 0
+            Dim duration As Long = 0
 
             Try
 
@@ -601,7 +601,7 @@ Public Class PTPlayback
                     Return -1
                 End If
 
-                If (DirectCast(migb, IMediaSeeking).GetDuration(dblDurationSeconds) < 0) Then
+                If (DirectCast(migb, IMediaSeeking).GetDuration(duration) < 0) Then
 
                     Return -1
                 End If
@@ -609,7 +609,7 @@ Public Class PTPlayback
                 ' Duration is in 100 ns units, so frames = units / 10,000,000 × AverageFrameRate.
                 ' For example, 50,000,000 at 25 fps gives 125. The result is -1 when there is no
                 ' graph or the query fails.
-                Return Int64.Parse(Math.Round(Double.Parse(dblDurationSeconds) / 10000000.0 * mobjRendering.AverageFrameRate, 0))
+                Return Int64.Parse(Math.Round(Double.Parse(duration) / 10000000.0 * mobjRendering.AverageFrameRate, 0))
 
             Catch ex As Exception
             End Try
@@ -641,7 +641,7 @@ Public Class PTPlayback
     Public Property CurrentFrame() As Long Implements IPTPlayback.CurrentFrame
         Get
 
-            Dim lngCurrentSeconds As Long = 0
+            Dim position As Long = 0
 
             Try
 
@@ -650,13 +650,13 @@ Public Class PTPlayback
                     Return -1
                 End If
 
-                If (DirectCast(migb, IMediaSeeking).GetCurrentPosition(lngCurrentSeconds) < 0) Then
+                If (DirectCast(migb, IMediaSeeking).GetCurrentPosition(position) < 0) Then
 
                     Return -1
                 End If
 
                 ' Same conversion as LastFrameNumber: 20,000,000 units at 30 fps gives frame 60.
-                Return Int64.Parse(Math.Round(Double.Parse(lngCurrentSeconds) / 10000000.0 * mobjRendering.AverageFrameRate, 0))
+                Return Int64.Parse(Math.Round(Double.Parse(position) / 10000000.0 * mobjRendering.AverageFrameRate, 0))
 
             Catch ex As Exception
             End Try
@@ -665,7 +665,7 @@ Public Class PTPlayback
         End Get
         Set(ByVal value As Long)
 
-            Dim lngCurrentSeconds As New DsLong(value)
+            Dim position As New DsLong(value)
 
             InitializeFilterGraph()
 
@@ -676,9 +676,9 @@ Public Class PTPlayback
 
             ' This is the inverse conversion: frame 125 at 25 fps becomes 125 / 25 × 10,000,000 =
             ' 50,000,000 units.
-            lngCurrentSeconds = New DsLong(Int64.Parse(Math.Round(Double.Parse(lngCurrentSeconds.ToInt64()) / mobjRendering.AverageFrameRate * 10000000.0, 0)))
+            position = New DsLong(Int64.Parse(Math.Round(Double.Parse(position.ToInt64()) / mobjRendering.AverageFrameRate * 10000000.0, 0)))
 
-            DirectCast(migb, IMediaSeeking).SetPositions(lngCurrentSeconds, _
+            DirectCast(migb, IMediaSeeking).SetPositions(position, _
                                                          AMSeekingSeekingFlags.AbsolutePositioning, _
                                                          Nothing, _
                                                          AMSeekingSeekingFlags.NoPositioning)
