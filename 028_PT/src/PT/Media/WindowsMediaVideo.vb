@@ -334,7 +334,7 @@ Public Class WindowsMediaVideo
             mt = Nothing
 
             'Set the new Bitrate
-            CType(imgsc, WindowsMediaLib.IWMStreamConfig2).SetBitrate(mintVideoBitrate * 1000)
+            imgsc.SetBitrate(mintVideoBitrate * 1000)
 
             'Set the StreamNumber (Video=1, Audio=2)
             CType(imgsc, WindowsMediaLib.IWMStreamConfig).SetStreamNumber(CShort(1))
