@@ -218,11 +218,11 @@ Public Class WindowsMediaVideo
                 CType(BaseFilter, WindowsMediaLib.IConfigAsfWriter).GetCurrentProfileGuid(imgpr)
                 'of PTProfile? If not, wipe it. (Removes any streams)
                 Dim strProfileName As System.Text.StringBuilder
-                Dim dblLength As Integer
-                strProfileName = Nothing : dblLength = 0
-                imgpr.GetName(strProfileName, dblLength)
-                strProfileName = New System.Text.StringBuilder(dblLength)
-                imgpr.GetName(strProfileName, dblLength)
+                Dim nameLength As Integer
+                strProfileName = Nothing : nameLength = 0
+                imgpr.GetName(strProfileName, nameLength)
+                strProfileName = New System.Text.StringBuilder(nameLength)
+                imgpr.GetName(strProfileName, nameLength)
 
                 ' Compared case-insensitively, so a profile named in any letter case is kept.
                 If strProfileName.ToString.ToUpper <> "PTPROFILE" Then
