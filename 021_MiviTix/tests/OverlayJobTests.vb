@@ -1,4 +1,4 @@
-' Jobs OV-1 to OV-5 of MiviTix.Overlay through GOB and the device classes, each against a unit
+' The jobs of MiviTix.Overlay through GOB and the device classes, each against a unit
 ' stand-in (stubs/OverlayUnits) on a serial line. A test that opens a line runs in a child process
 ' prepared for it (SerialLine.RerunPrepared).
 Imports MiviTix

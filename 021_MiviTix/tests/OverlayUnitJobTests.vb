@@ -1,4 +1,4 @@
-' Jobs OV-1 to OV-5 for the XBob4, iPek, MIRAVEL, Rausch, K2, ProData and ISTOSD device classes,
+' The jobs for the XBob4, iPek, MIRAVEL, Rausch, K2, ProData and ISTOSD device classes,
 ' each through GOB against its stand-in (stubs/OverlayUnits) on a serial line, in a prepared child
 ' process (SerialLine.RerunPrepared).
 Imports MiviTix

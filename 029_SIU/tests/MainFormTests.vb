@@ -56,7 +56,6 @@ Public Class MainFormTests
         If mstrDir IsNot Nothing Then Directory.Delete(mstrDir, True)
     End Sub
 
-    ' SIU-1
     <Fact>
     Public Sub StartFindsTheSentinelAndReadsItsSettings()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -77,7 +76,6 @@ Public Class MainFormTests
         Assert.False(mobjSentinel.Banner)
     End Sub
 
-    ' SIU-2
     <Fact>
     Public Sub UpdateDateAndTimeSetsTheSentinelClockAndFormats()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -95,7 +93,7 @@ Public Class MainFormTests
         Assert.Contains("{td" & Now.ToString("ddMMyy") & "}", mobjSentinel.Log)
     End Sub
 
-    ' SIU-3: check, edit and set (main and lateral counters)
+    ' Check, edit and set (main and lateral counters)
     <Fact>
     Public Sub CompensationIsReadEditedAndWrittenForEachCounter()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -125,7 +123,7 @@ Public Class MainFormTests
         Assert.Equal("Compensation value has not changed", frm.stsProgress.Text)
     End Sub
 
-    ' SIU-3: compensation wizard
+    ' Compensation wizard
     <Fact>
     Public Sub WizardScalesTheCompensationByMeasuredOverShown()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -152,7 +150,6 @@ Public Class MainFormTests
         Assert.Equal("1.37500000000", frm.txtComp.Text)
     End Sub
 
-    ' SIU-4
     <Fact>
     Public Sub ZeroPressureZeroesTheDeluxeTransducer()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -165,7 +162,6 @@ Public Class MainFormTests
         Assert.Equal(0.42, mobjSentinel.PressureZero)
     End Sub
 
-    ' SIU-5
     <Fact>
     Public Sub UpdateFirmwareProgramsTheChosenImageWithBatchisp()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
@@ -204,7 +200,6 @@ Public Class MainFormTests
         End Try
     End Sub
 
-    ' SIU-6
     <Fact>
     Public Sub StatusRefreshClockAndCloseSendsStop()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
