@@ -116,7 +116,7 @@ Imports System.IO.Ports
                         IDataRow.DataColor.Transparent, IDataRow.DataColor.Shadow
                     intColor = CInt(enuForeColor) * 16
                 Case Else
-                    intColor = CInt(7) * 16
+                    intColor = CInt(IDataRow.DataColor.White) * 16
             End Select
             Select Case enuBackColor
                 Case IDataRow.DataColor.Black, IDataRow.DataColor.Red, IDataRow.DataColor.Green, _
@@ -124,7 +124,7 @@ Imports System.IO.Ports
                         IDataRow.DataColor.White, IDataRow.DataColor.Shadow
                     intColor = intColor Or CInt(enuBackColor)
                 Case Else
-                    intColor = intColor Or CInt(8)
+                    intColor = intColor Or CInt(IDataRow.DataColor.Transparent)
             End Select
             strColor = Chr(intColor)
             Return strColor
