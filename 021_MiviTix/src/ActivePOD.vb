@@ -403,8 +403,8 @@ Public Class ActivePOD
 
                                 For i = strFontArray.GetLowerBound(0) To strFontArray.GetUpperBound(0)
                                     If IsNumeric(strFontArray(i)) Then
-                                        CType(mobjFonts(Val(strFontArray(i))), Font).SetIsFont = True
-                                        CType(mobjFonts(Val(strFontArray(i))), Font).SetIsGraphic = False
+                                        mobjFonts(Val(strFontArray(i))).SetIsFont = True
+                                        mobjFonts(Val(strFontArray(i))).SetIsGraphic = False
                                     End If
                                 Next
                             Else
@@ -415,7 +415,7 @@ Public Class ActivePOD
                                 Return
                             End If
                         Else
-                            CType(mobjFonts(0), Font).SetIsFont = True
+                            mobjFonts(0).SetIsFont = True
                         End If
 
                         mobjPort.BaseStream.Flush()
@@ -431,8 +431,8 @@ Public Class ActivePOD
                                 ' up as a graphic. Non-numeric entries are skipped.
                                 For i = strGraphicsArray.GetLowerBound(0) To strGraphicsArray.GetUpperBound(0)
                                     If IsNumeric(strGraphicsArray(i)) Then
-                                        CType(mobjFonts(Val(strGraphicsArray(i))), Font).SetIsFont = False
-                                        CType(mobjFonts(Val(strGraphicsArray(i))), Font).SetIsGraphic = True
+                                        mobjFonts(Val(strGraphicsArray(i))).SetIsFont = False
+                                        mobjFonts(Val(strGraphicsArray(i))).SetIsGraphic = True
                                     End If
                                 Next
                             Else
@@ -454,7 +454,7 @@ Public Class ActivePOD
                                 strData = RemoveBracketedData(strData)
                                 ' A non-numeric current-font reply is ignored, so no font is
                                 ' marked active.
-                                If IsNumeric(strData) = True Then CType(mobjFonts(Val(strData)), Font).SetActive = True
+                                If IsNumeric(strData) = True Then mobjFonts(Val(strData)).SetActive = True
                             Else
                                 ErrorType = ILocationChanged.ErrorType.CurrentFont
                                 ErrorText = "Unable to retrieve current font installed in the overlay device."
@@ -463,7 +463,7 @@ Public Class ActivePOD
                                 Return
                             End If
                         Else
-                            CType(mobjFonts(0), Font).SetActive = True
+                            mobjFonts(0).SetActive = True
                         End If
 
                         mobjPort.BaseStream.Flush()
@@ -858,14 +858,14 @@ Public Class ActivePOD
             ' Page text starts at the current Row and Column. j starts at 1 here, so the first
             ' line break moves to the next row.
             If bolPrintLocation = False And bolPrintRTC = False Then
-                startRow = CType(Row, Integer)
-                strCommand = mobjData.PageData(startRow, CType(mobjPages.Page, Integer), mobjPages.SetCount)
+                startRow = Row
+                strCommand = mobjData.PageData(startRow, mobjPages.Page, mobjPages.SetCount)
 
-                strCommand = "{C" & CType(Column, Integer).ToString("00") & startRow.ToString("00") & strCommand
+                strCommand = "{C" & Column.ToString("00") & startRow.ToString("00") & strCommand
 
                 ' Column 2 and row 5 turn "AB" CR LF "CD" into "{C0205AB{C0206CD".
                 Do Until strCommand.IndexOf(Chr(13) & Chr(10)) < 0
-                    strRowCommand = strCommand.Substring(0, strCommand.IndexOf(Chr(13) & Chr(10))) & "{C" & CType(Column, Integer).ToString("00") & (startRow + j).ToString("00") & _
+                    strRowCommand = strCommand.Substring(0, strCommand.IndexOf(Chr(13) & Chr(10))) & "{C" & Column.ToString("00") & (startRow + j).ToString("00") & _
                     strCommand.Substring(strCommand.IndexOf(Chr(13) & Chr(10)) + (Chr(13) & Chr(10)).Length)
                     strCommand = strRowCommand
                     j += 1
@@ -874,11 +874,11 @@ Public Class ActivePOD
                 ' A location or clock refresh resends only the first row of that type, and only
                 ' when it is on the current page.
                 If mobjData.Row(typePrint) IsNot Nothing Then
-                    If CType(mobjData.Row(typePrint), DataRow).Page = CType(mobjPages.Page, Integer) Then
+                    If CType(mobjData.Row(typePrint), DataRow).Page = mobjPages.Page Then
                         startIndex = startRow
                         For Each rowData In mobjData
                             If rowData.DataType = typePrint Then
-                                strRowCommand = rowData.ColorString & "{C" & CType(Column, Integer).ToString("00") & startIndex.ToString("00") & rowData.DisplayableData
+                                strRowCommand = rowData.ColorString & "{C" & Column.ToString("00") & startIndex.ToString("00") & rowData.DisplayableData
                                 strCommand = strRowCommand
 
                                 Exit For
@@ -946,8 +946,8 @@ Public Class ActivePOD
 
                     objCollection = New Collection
                     objCollection.Add(TypeOnly, "TYPE")
-                    intStartRow = CType(Row, Integer)
-                    strCommand = mobjData.PageData(intStartRow, CType(mobjPages.Page, Integer), mobjPages.SetCount)
+                    intStartRow = Row
+                    strCommand = mobjData.PageData(intStartRow, mobjPages.Page, mobjPages.SetCount)
                     objCollection.Add(intStartRow, "STARTROW")
 
                     objPrintThread.Start(objCollection)

@@ -1141,7 +1141,7 @@ Public Class K2
                 ' intRow starts as the title's line count minus one. With 9 rows and a 3-line
                 ' Bottom title it becomes 9 - 1 - 2 = 6, so the lines go to rows 6, 7 and 8. A
                 ' title taller than the screen is pinned to row 0.
-                intRow = CType(objPrint.Split(vbCrLf), String()).GetUpperBound(0)
+                intRow = objPrint.Split(vbCrLf).GetUpperBound(0)
                 ' Determine the offset of the line based on the position of the text
                 Select Case True
                     Case (mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle

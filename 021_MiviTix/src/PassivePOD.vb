@@ -445,7 +445,7 @@ Public Class PassivePOD
 
                 Case State.CurrentFont ' # {N
                     If IsNumeric(strDataIn) Then
-                        DirectCast(DirectCast(mobjFonts, Fonts).Item(CInt(Val(strDataIn))), Font).SetActive = True
+                        mobjFonts.Item(CInt(Val(strDataIn))).SetActive = True
                     End If
                     strDataIn = ""
                     strData = ""
@@ -456,7 +456,7 @@ Public Class PassivePOD
                         ' A total of n creates font entries 0 to n-1; a total of 0 creates none.
                         For anyIndex As Integer = 0 To CInt(Val(strDataIn) - 1)
                             Dim anyFont As Font = New Font
-                            DirectCast(mobjFonts, Fonts).Add(anyFont, anyIndex)
+                            mobjFonts.Add(anyFont, anyIndex)
                             anyFont = Nothing
                         Next
                     End If
@@ -469,8 +469,8 @@ Public Class PassivePOD
                     ' numbers are skipped.
                     For Each anyFont As String In Split(strDataIn, ";")
                         If IsNumeric(anyFont) Then
-                            DirectCast(DirectCast(mobjFonts, Fonts).Item(CInt(Val(anyFont))), Font).SetIsFont = True
-                            DirectCast(DirectCast(mobjFonts, Fonts).Item(CInt(Val(anyFont))), Font).SetIsGraphic = False
+                            mobjFonts.Item(CInt(Val(anyFont))).SetIsFont = True
+                            mobjFonts.Item(CInt(Val(anyFont))).SetIsGraphic = False
                         End If
                     Next
                     strDataIn = ""
@@ -480,8 +480,8 @@ Public Class PassivePOD
                 Case State.Graphics ' # {K
                     For Each anyFont As String In Split(strDataIn, ";")
                         If IsNumeric(anyFont) Then
-                            DirectCast(DirectCast(mobjFonts, Fonts).Item(CInt(Val(anyFont))), Font).SetIsFont = False
-                            DirectCast(DirectCast(mobjFonts, Fonts).Item(CInt(Val(anyFont))), Font).SetIsGraphic = True
+                            mobjFonts.Item(CInt(Val(anyFont))).SetIsFont = False
+                            mobjFonts.Item(CInt(Val(anyFont))).SetIsGraphic = True
                         End If
                     Next
                     strDataIn = ""

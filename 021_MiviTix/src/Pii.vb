@@ -901,8 +901,8 @@ Public Class Pii
                                         strList = strTemp2.Split(";"c)
                                         For i = strList.GetLowerBound(0) To strList.GetUpperBound(0)
                                             If IsNumeric(strList(i)) = True Then
-                                                CType(mobjFonts(CInt(Val(CStr(strList(i))))), Font).SetIsFont = True
-                                                CType(mobjFonts(CInt(Val(CStr(strList(i))))), Font).SetIsGraphic = False
+                                                mobjFonts(CInt(Val(strList(i)))).SetIsFont = True
+                                                mobjFonts(CInt(Val(strList(i)))).SetIsGraphic = False
                                             End If
                                         Next
 
@@ -913,8 +913,8 @@ Public Class Pii
                                             strList = strTemp2.Split(";"c)
                                             For i = strList.GetLowerBound(0) To strList.GetUpperBound(0)
                                                 If IsNumeric(strList(i)) = True Then
-                                                    CType(mobjFonts(CInt(Val(CStr(strList(i))))), Font).SetIsFont = False
-                                                    CType(mobjFonts(CInt(Val(CStr(strList(i))))), Font).SetIsGraphic = True
+                                                    mobjFonts(CInt(Val(strList(i)))).SetIsFont = False
+                                                    mobjFonts(CInt(Val(strList(i)))).SetIsGraphic = True
                                                 End If
                                             Next
 

@@ -252,7 +252,7 @@ Public Class VL5000
             Try
                 Return CInt(GetRegValue("VL5000PrintChunkSize", "40"))
             Catch ex As Exception
-                Return CInt(40)
+                Return 40
             End Try
         End Get
         Set(ByVal Value As Integer)
