@@ -1115,7 +1115,7 @@ Public Class K2
                 ' colours, then removed. HoldRefresh stays True for that span, so any Refresh
                 ' call made meanwhile does nothing.
                 HoldRefresh = True
-                datRow = mobjData.Add(CStr(mobjTitle.Text))
+                datRow = mobjData.Add(mobjTitle.Text)
                 objPrint = datRow.DisplayableData(False)
                 ' Colour to outline: black on white gives INVERT, black on anything else
                 ' BLACK, white on black TRANS, white on anything else NONE. The trailing ";"

@@ -832,7 +832,7 @@ Imports MiviTix.IGOB.OverlayFonts
                                     Case (mobjTitle.Position And ITitle.TextPosition.Right) = ITitle.TextPosition.Right
 
                                         SendCommand(Chr(98) & Chr(2) & Chr(2) & Chr(0) & _
-                                                    Chr(intColumn - CInt(strRowString.Length)) & Chr(intRowTitle + intScrollCount + 2), _
+                                                    Chr(intColumn - strRowString.Length) & Chr(intRowTitle + intScrollCount + 2), _
                                                     1, False, "")
                                     Case Else
 
