@@ -795,16 +795,16 @@ Public Class MainForm
         Dim strCommand As String
         Dim strData As String
         Dim bytLength As Byte
-        Dim uintDataLength As UInt32
-        Dim uintDataRelayLength As UInt32
+        Dim uintFrameChecksum As UInt32
+        Dim uintDataSum As UInt32
         Dim uintDataChecksum As UInt32
 
         If (strDataFrame.Substring(0, 1) = STX) And (strDataFrame.Substring(strDataFrame.Length - 1, 1) = ETX) Then
             strCommand = "'"
             strData = ""
             bytLength = 0
-            uintDataLength = 0
-            uintDataRelayLength = 0
+            uintFrameChecksum = 0
+            uintDataSum = 0
             uintDataChecksum = 0
 
             strCommand = strDataFrame.Substring(1, 2)
@@ -819,19 +819,19 @@ Public Class MainForm
             strData = strDataFrame.Substring(5, bytLength)
 
             ' The checksum is read high byte first from the two characters just before ETX.
-            uintDataLength = Asc(strDataFrame.Substring(strDataFrame.Length - 3, 1)) * 256
-            uintDataLength += Asc(strDataFrame.Substring(strDataFrame.Length - 2, 1))
+            uintFrameChecksum = Asc(strDataFrame.Substring(strDataFrame.Length - 3, 1)) * 256
+            uintFrameChecksum += Asc(strDataFrame.Substring(strDataFrame.Length - 2, 1))
 
             For Each item As Char In strData
                 Try
-                    uintDataRelayLength += Asc(item)
+                    uintDataSum += Asc(item)
                 Catch ex As Exception
 
                 End Try
             Next
 
             Try
-                uintDataChecksum = uintDataLength + uintDataRelayLength
+                uintDataChecksum = uintFrameChecksum + uintDataSum
             Catch ex As Exception
                 Debug.WriteLine(ex.ToString)
             End Try
