@@ -143,7 +143,7 @@ Public Class VT150
                     ' Value is clamped to ±9999.99 and, for a unit without unit reporting,
                     ' converted from feet to metres. Example: 100 ft is sent as "+0030.5". The
                     ' sign is chosen from the value as passed in.
-                    Me.SendCommand(STX & "SDS" & strTempValue & ETX, 5, True)
+                    Me.SendCommand(STX & SetCounterSeq & strTempValue & ETX, 5, True)
                     RaiseEvent LocationChanged()
                 End If
             Catch ex As Exception
@@ -637,7 +637,7 @@ Public Class VT150
         Try
             strData = ""
             ' get the current status setting if possible
-            If Me.SendCommand(STX & "GSW" & ETX, 9, True, strData) AndAlso (strData.Length >= 9) AndAlso (strData.Substring(0, 1) = STX) AndAlso (strData.Substring(1, 3) = "FSW") Then
+            If Me.SendCommand(STX & GetStatusSeq & ETX, 9, True, strData) AndAlso (strData.Length >= 9) AndAlso (strData.Substring(0, 1) = STX) AndAlso (strData.Substring(1, 3) = "FSW") Then
                 ' Four hex digits become two bytes. Example: "0A1B" gives &H0A, &H1B.
                 bytStatusReply = Me.StringToByteArray(strData.Substring(4, 4))
                 If (Me.Units = IGOB.UnitTypes.English) Then
@@ -647,7 +647,7 @@ Public Class VT150
                 Else
                     bytStatusReply(0) = bytStatusReply(0) Or Convert.ToInt32("01000000", 2)
                 End If
-                Me.SendCommand(STX & "SSW" & Me.ByteArrayToString(bytStatusReply) & ETX, 5, True)
+                Me.SendCommand(STX & SetStatusSeq & Me.ByteArrayToString(bytStatusReply) & ETX, 5, True)
             End If
         Catch ex As Exception
         End Try
