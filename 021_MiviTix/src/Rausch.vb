@@ -567,11 +567,8 @@ Public Class Rausch
         '#################################################################################################################################
         ' Purpose: To extract the imbedded data from the strFrame
         '#################################################################################################################################
-        Dim strData As String = ""
-
         Try
-            strData = strFrame.Substring(strFrame.IndexOf(RC_STX) + 1, strFrame.IndexOf(RC_ETX) - strFrame.IndexOf(RC_STX) - 1)
-            Return strData
+            Return strFrame.Substring(strFrame.IndexOf(RC_STX) + 1, strFrame.IndexOf(RC_ETX) - strFrame.IndexOf(RC_STX) - 1)
         Catch Ex As Exception
             Return ""
         End Try

@@ -104,7 +104,7 @@ Imports System.IO.Ports
     ''' Returns "" if anything throws.
     ''' </summary>
     Private Function ColorString() As String
-        Dim intColor As Integer = 0, strColor As String = ""
+        Dim intColor As Integer = 0
         Dim enuForeColor As IDataRow.DataColor = IDataRow.DataColor.White
         Dim enuBackColor As IDataRow.DataColor = IDataRow.DataColor.Transparent
 
@@ -126,8 +126,7 @@ Imports System.IO.Ports
                 Case Else
                     intColor = intColor Or CInt(IDataRow.DataColor.Transparent)
             End Select
-            strColor = Chr(intColor)
-            Return strColor
+            Return Chr(intColor)
         Catch ex As Exception
             Return ""
         End Try
