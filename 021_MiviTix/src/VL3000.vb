@@ -104,7 +104,7 @@ Imports System.IO.Ports
     ''' Returns "" if anything throws.
     ''' </summary>
     Private Function ColorString() As String
-        Dim intColor As Integer = 0, strColor As String = ""
+        Dim intColor As Integer = 0
         Dim enuForeColor As IDataRow.DataColor = IDataRow.DataColor.White
         Dim enuBackColor As IDataRow.DataColor = IDataRow.DataColor.Transparent
 
@@ -116,7 +116,7 @@ Imports System.IO.Ports
                         IDataRow.DataColor.Transparent, IDataRow.DataColor.Shadow
                     intColor = CInt(enuForeColor) * 16
                 Case Else
-                    intColor = CInt(7) * 16
+                    intColor = CInt(IDataRow.DataColor.White) * 16
             End Select
             Select Case enuBackColor
                 Case IDataRow.DataColor.Black, IDataRow.DataColor.Red, IDataRow.DataColor.Green, _
@@ -124,10 +124,9 @@ Imports System.IO.Ports
                         IDataRow.DataColor.White, IDataRow.DataColor.Shadow
                     intColor = intColor Or CInt(enuBackColor)
                 Case Else
-                    intColor = intColor Or CInt(8)
+                    intColor = intColor Or CInt(IDataRow.DataColor.Transparent)
             End Select
-            strColor = Chr(intColor)
-            Return strColor
+            Return Chr(intColor)
         Catch ex As Exception
             Return ""
         End Try
