@@ -4,7 +4,7 @@ Imports ElraVik
 Public Class ElraVikTests
     Private Const RegCode As String = "07D4-7719"
 
-    ' EV-1: a text encrypted under a seed decrypts under that seed only.
+    ' A text encrypted under a seed decrypts under that seed only.
     <Fact>
     Public Sub EncryptedTextDecryptsWithItsSeedOnly()
         Dim objEncrypt As New StringEncrypt
@@ -14,7 +14,7 @@ Public Class ElraVikTests
         Assert.NotEqual("Frame 1234", objEncrypt.DecryptTextCom(strCipher, "another seed"))
     End Sub
 
-    ' EV-2: the machine's hardware ID is nine characters (xxxx-xxxx); the key function stays shut
+    ' The machine's hardware ID is nine characters (xxxx-xxxx); the key function stays shut
     ' without its passphrase, and no other public member makes a key.
     <Fact>
     Public Sub FingerPrintGivesNineCharacterIdAndKeyComNeedsPassphrase()
@@ -24,7 +24,7 @@ Public Class ElraVikTests
         Assert.Null(GetType(CodeValidate).GetMethod("ProduceLicenseKey"))
     End Sub
 
-    ' EV-3: a client's commands reach the server's DataReceived and come back with its reply, also
+    ' A client's commands reach the server's DataReceived and come back with its reply, also
     ' one right after another.
     <Fact>
     Public Sub SendCommandGetsServersReply()
@@ -42,7 +42,7 @@ Public Class ElraVikTests
         End Using
     End Sub
 
-    ' EV-4: with no activation stored, neither scheme is licensed; each gives this machine's serial
+    ' With no activation stored, neither scheme is licensed; each gives this machine's serial
     ' number for the License dialog and leaves the modules alone.
     <Fact>
     Public Sub NoActivationIsNotLicensed()

@@ -1,7 +1,7 @@
 Imports System.IO
 
 Public Class LiveTests
-    ' MD-2: a recording whose output folder does not exist fails at its start, as the file writer
+    ' A recording whose output folder does not exist fails at its start, as the file writer
     ' can't open the file, instead of reporting a recording that writes nothing.
     <Fact>
     Public Sub Record_into_a_missing_folder_fails_at_the_start()

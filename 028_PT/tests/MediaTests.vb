@@ -74,7 +74,7 @@ Public Class MediaTests
         Assert.Equal(IAudioCodec.AudioMode.Mono, m.Mode)
     End Sub
 
-    ' MD-4: choosing a codec in the Properties dialog (each handler shows the HourGlass, which sends
+    ' Choosing a codec in the Properties dialog (each handler shows the HourGlass, which sends
     ' user32's SendMessage to the active form, where a window manager makes one) fills its
     ' formats, and OK hands the choice to the PTLive. Error boxes are noted and closed.
     <Fact>
