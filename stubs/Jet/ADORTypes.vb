@@ -12,6 +12,11 @@ Namespace ADOR
         adLockBatchOptimistic = 4
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Enum SearchDirectionEnum
         adSearchForward = 1
         adSearchBackward = -1
