@@ -140,10 +140,11 @@ Public Class Common
 
 
         Try
-            Dim psInstance As Process = System.Diagnostics.Process.Start(psi)
-            ' A WaitTime of zero or less returns at once. Otherwise it waits at most WaitTime
-            ' milliseconds and returns True whether or not the process has exited.
-            If WaitTime > 0 Then psInstance.WaitForExit(WaitTime)
+            Using psInstance As Process = System.Diagnostics.Process.Start(psi)
+                ' A WaitTime of zero or less returns at once. Otherwise it waits at most WaitTime
+                ' milliseconds and returns True whether or not the process has exited.
+                If WaitTime > 0 Then psInstance.WaitForExit(WaitTime)
+            End Using
             ' True means the process was started, not that it finished or succeeded.
             Return True
         Catch ex As System.ComponentModel.Win32Exception
@@ -219,6 +220,7 @@ Public Class Common
 
                 'Call the API
                 WNetStatus = WNetGetUniversalName(FullPath, 1, BufPtr, BufSize)
+                If WNetStatus <> 0 Then Throw New Win32Exception(WNetStatus)
 
                 'Assign the API result to the return string
                 Dim uname As New IntPtr(BufPtr.ToInt64 + IntPtr.Size)
@@ -242,9 +244,9 @@ Public Class Common
             'See if it is a share on the local machine
             Dim share As LocalShares
             For Each share In GetLocalShares()
-                ' The share path is matched as a case-insensitive prefix, and the first matching
-                ' share in WMI order wins.
-                If FullPath.ToUpper.IndexOf(share.Path.ToUpper) = 0 Then
+                ' The share path is matched as a case-insensitive prefix ending at a folder
+                ' boundary, and the first matching share in WMI order wins.
+                If FullPath.ToUpper.IndexOf(share.Path.ToUpper) = 0 AndAlso (FullPath.Length = share.Path.Length OrElse share.Path.EndsWith("\") OrElse FullPath.Substring(share.Path.Length).StartsWith("\")) Then
                     'This is a share
                     Status = ShareTypes.LocalShare
 
@@ -254,7 +256,7 @@ Public Class Common
                     ' This drops the separator after the share path before combining, so the
                     ' remainder is not treated as rooted. For example, share C:\Data named Data
                     ' and path C:\Data\Sub\f.txt give \\<machine>\Data\Sub\f.txt.
-                    If FullPath.Substring(share.Path.Length).Substring(0, 1) = "\" Then
+                    If FullPath.Substring(share.Path.Length).StartsWith("\") Then
                         SharePath = System.IO.Path.Combine(SharePath, FullPath.Substring(share.Path.Length + 1))
                     Else
                         SharePath = System.IO.Path.Combine(SharePath, FullPath.Substring(share.Path.Length))
@@ -338,20 +340,19 @@ Public Class Common
             Return toPath
         End If
 
-        ' Build up the relative path.
-        For index = lastCommonRoot + 1 To (fromDirectories.Length) - 1
+        ' Build up the relative path. The last 'from' segment is the file (empty after a trailing
+        ' separator), so it adds no step.
+        For index = lastCommonRoot + 1 To (fromDirectories.Length) - 2
             ' Add a step back if there are more 'from' folders left to process.
             If fromDirectories(index).Length > 0 Then
                 relativePaths.Add("..")
             End If
         Next index
-        ' The last 'from' segment never adds a step, so a single step becomes "." and otherwise
-        ' one ".." is dropped. For example, from C:\a\b\c to C:\a\x.txt gives ..\x.txt, and from
-        ' C:\a\b\f to C:\a\b\c\d gives .\c\d.
-        If relativePaths.Count = 1 Then
-            relativePaths(0) = "."
-        Else
-            relativePaths.RemoveAt(0)
+        ' When no step back is needed the path starts with ".". For example, from C:\a\b\c to
+        ' C:\a\x.txt gives ..\x.txt, from C:\a\b\c\ gives ..\..\x.txt, and from C:\a\b\f to
+        ' C:\a\b\c\d gives .\c\d.
+        If relativePaths.Count = 0 Then
+            relativePaths.Add(".")
         End If
         ' Add folders.
         For index = lastCommonRoot + 1 To toDirectories.Length - 1
@@ -371,13 +372,14 @@ Public Class Common
     Public Shared Function GetRegValue(ByVal strValueName As String, Optional ByVal DefaultValue As Object = "", Optional ByVal ReturnType As ReturnTypes = ReturnTypes.String) As Object
 
         Dim result As String = ""
+        Dim objSubkey As Microsoft.Win32.RegistryKey = Nothing
         Try
             ' The key is built from the company and title in the assembly info under HKLM and is
             ' opened read-only.
             Dim RegKey As String = "SOFTWARE\" & My.Application.Info.CompanyName
             RegKey &= "\" & My.Application.Info.Title
             'Open the key and return the value
-            Dim objSubkey As Microsoft.Win32.RegistryKey = _
+            objSubkey = _
                 Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RegKey)
 
             ' A missing key, a missing value or a value that will not convert all return
@@ -414,14 +416,16 @@ Public Class Common
             Trace.WriteLine(ex.ToString())
             Return DefaultValue
         Finally
+            If objSubkey IsNot Nothing Then objSubkey.Close()
             Trace.Flush()
         End Try
     End Function
     Public Shared Sub SetRegValue(ByVal strValueName As String, ByVal strValueData As String)
 
+        Dim objSubkey As Microsoft.Win32.RegistryKey = Nothing
         Try
             'Open the key and write the requested value
-            Dim objSubkey As Microsoft.Win32.RegistryKey = _
+            objSubkey = _
                     Microsoft.Win32.Registry.LocalMachine.OpenSubKey( _
                     "SOFTWARE\VelviRix\LorriLia Library Agent", True)
             ' The key is created when it does not exist. Values are always written as strings.
@@ -435,6 +439,7 @@ Public Class Common
             ' caller gets no indication.
             Trace.WriteLine(ex.ToString())
         Finally
+            If objSubkey IsNot Nothing Then objSubkey.Close()
             Trace.Flush()
         End Try
     End Sub
@@ -488,6 +493,7 @@ Public Class Common
             fileRule = Nothing
             usr = Nothing
             RegSec = Nothing
+            If RegKey IsNot Nothing Then RegKey.Close()
             RegKey = Nothing
         End Try
     End Function
@@ -645,10 +651,10 @@ Public Class Common
         Dim searcher As ManagementObjectSearcher = Nothing
         Dim oneShare As LocalShares = Nothing
         Dim shares As List(Of LocalShares) = Nothing
+        Dim oReturn As ManagementObjectCollection = Nothing
 
         Try
             shares = New List(Of LocalShares)
-            Dim oReturn As ManagementObjectCollection
             searcher = New ManagementObjectSearcher("root\CIMV2", Wmic)
             oReturn = searcher.Get()
             Dim obj As ManagementObject
@@ -686,6 +692,8 @@ Public Class Common
         Finally
             oneShare = Nothing
             shares = Nothing
+            If oReturn IsNot Nothing Then oReturn.Dispose()
+            If searcher IsNot Nothing Then searcher.Dispose()
             searcher = Nothing
         End Try
 
