@@ -164,8 +164,8 @@ Public Class FrameID
             ' have all of them or the SELECT fails and the method returns False.
             Dim Query As String = "[FrameID], VideoFrameNumber, RunID, MHID, ConnectionID, DetailID"
             Dim KeyFound As Boolean = False
-            ' KeyFields replaces the default column list entirely, so later code checks dt.Columns
-            ' before reading the inspection id columns.
+            ' KeyFields replaces the default column list, except that VideoFrameNumber is always
+            ' read, so later code checks dt.Columns before reading the inspection id columns.
             If Not String.IsNullOrEmpty(KeyFields) Then
                 Query = ""
                 For Each KeyField As String In KeyFields.Split(","c)
@@ -175,6 +175,9 @@ Public Class FrameID
                         Query &= ", " & QuoteName(KeyField)
                     End If
                 Next
+                If Query.IndexOf("[VideoFrameNumber]", StringComparison.OrdinalIgnoreCase) < 0 Then
+                    Query &= ", [VideoFrameNumber]"
+                End If
             End If
             ' Primary key columns are appended because OleDbCommandBuilder needs them in the
             ' SELECT to build the UPDATE command.
