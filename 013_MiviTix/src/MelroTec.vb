@@ -136,7 +136,9 @@ Public Class MelroTec
             Try
                 SMTPClient.Send(SMTPMessage)
             Catch ex As Exception 'Try to use default SMTP server if the configured SMTP server doesn't work
+                SMTPClient.Dispose()
                 SMTPClient = New Net.Mail.SmtpClient(DefaultSMTPHost, DefaultSMTPPort)
+                SMTPClient.EnableSsl = EnableSSL
                 If SMTPServerRequiresAuthentication Then
                     SMTPClient.Credentials = New Net.NetworkCredential(DefaultUsername, DefaultPassword)
                 End If
@@ -148,6 +150,7 @@ Public Class MelroTec
             SMTPMessage.Dispose()
             SMTPMessage = Nothing
 
+            SMTPClient.Dispose()
             SMTPClient = Nothing
 
             Return True
@@ -160,6 +163,9 @@ Public Class MelroTec
             End If
 
             SMTPMessage = Nothing
+            If Not SMTPClient Is Nothing Then
+                SMTPClient.Dispose()
+            End If
             SMTPClient = Nothing
         End Try
     End Function
