@@ -31,8 +31,8 @@ Public Class PTSock
                 If mSock.Connected Then
                     mSock.Client.Disconnect(False)
                     mSock.Client.Close()
-                    mSock.Close()
                 End If
+                mSock.Close()
             End If
             mSock = Nothing
             Return True
@@ -79,8 +79,8 @@ Public Class PTSock
                 objSend = New Byte(1024) {}
 
                 stream.Read(objSend, 0, objSend.Length)
-                ' Padding NULs from the unused part of the buffer are removed after trimming.
-                Response = System.Text.Encoding.ASCII.GetString(objSend).Trim().Replace(Chr(0), "")
+                ' Padding NULs from the unused part of the buffer are removed before trimming.
+                Response = System.Text.Encoding.ASCII.GetString(objSend).Replace(Chr(0), "").Trim()
             End If
             stream = Nothing
             Return True
