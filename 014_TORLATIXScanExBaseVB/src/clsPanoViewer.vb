@@ -79,7 +79,7 @@ Public Class clsPanoViewer : Implements IDisposable
         End If
 
         ' A repeated show request with unchanged distance, phi and BI is skipped. Hide requests
-        ' always go through.
+        ' always go through, and so does the next show request after one.
         If bDoShow And iShownDistMM = iDistMM And iShownPhiDeg = m_iViewPhiDeg And iShownBIDeg = m_iViewBIDeg Then
             Log("Show", "<")
             Exit Sub
@@ -96,7 +96,9 @@ Public Class clsPanoViewer : Implements IDisposable
         Try
             ' The viewer returns its window handle. Storing it keeps IsCreated true.
             m_pHWnd = New IntPtr(m_oPanoViewer.Show(m_pHWndFrmFront.ToInt32(), bDoShow, sParams))
-            iShownDistMM = iDistMM
+            iShownDistMM = If(bDoShow, iDistMM, Int32.MinValue)
+            iShownPhiDeg = m_iViewPhiDeg
+            iShownBIDeg = m_iViewBIDeg
             Log("Show", "<Params: " & sParams)
         Catch ex As Exception
             clsLogging.WriteMsg(clsLogging.enmMsgTypes.ERR, clsCore.enmClassTypes.CD, _
