@@ -78,10 +78,12 @@ Public Class clsPrintCell
                 lblValValueH = (valueLines * lblFontValueH)
                 lblValTotalH = valueLines * lineH
                 yValOffset = Math.Floor((lblValTotalH - lblValValueH) / 2)
-                ' The value starts directly below the whole label share.
-                recValue = New RectangleF(rect.X, rect.Y + labelLines * lineH, rect.Width, lblValValueH + 2)
+                ' The value starts below the whole label share, centred in its own share.
+                recValue = New RectangleF(rect.X, rect.Y + labelLines * lineH + yValOffset, rect.Width, lblValValueH + 2)
                 g.DrawString(value, fontValue, Brushes.Black, recValue, sf)
             End If
+            sf.Dispose()
+            pPen.Dispose()
         End If
         ' The separator is drawn even when the cell has no text.
         If (hasSeparator) Then
