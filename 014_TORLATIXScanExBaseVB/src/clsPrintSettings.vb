@@ -17,8 +17,8 @@ Public Class clsPrintSettings
     Public Sub New(ByVal input As String)
         Dim tmp() As String
         tmp = input.Split(CChar(";"))
-        ' Any count but 10 keeps every default, so a ';' inside a filter or label drops the whole
-        ' line. Non-numeric or non-boolean fields make CInt or CBool throw out of the constructor.
+        ' Any count but 10 keeps every default (ToString writes a ';' inside a filter or label as
+        ' '_'). Non-numeric or non-boolean fields make CInt or CBool throw out of the constructor.
         If tmp.Length <> 10 Then
             Exit Sub
         End If
@@ -81,11 +81,11 @@ Public Class clsPrintSettings
     ''' </summary>
     Public Overrides Function ToString() As String
         Dim out(18) As String
-        out(0) = filterFrom
+        out(0) = filterFrom.Replace(";", "_")
         out(1) = ";"
-        out(2) = filterTo
+        out(2) = filterTo.Replace(";", "_")
         out(3) = ";"
-        out(4) = filterLabel
+        out(4) = filterLabel.Replace(";", "_")
         out(5) = ";"
         out(6) = format
         out(7) = ";"
