@@ -37,6 +37,7 @@ Public Class NamedPipes
         If Server Then
             If Environment.OSVersion.Platform <> PlatformID.Win32NT Then mobjListener = New NamedPipeServerStream(Name, PipeDirection.InOut, 2)
             mthdWaitForServerConnections = New Thread(AddressOf WaitForServerConnection)
+            mthdWaitForServerConnections.IsBackground = True
             mthdWaitForServerConnections.Start()
         End If
     End Sub
@@ -125,6 +126,7 @@ Public Class NamedPipes
                             Return
                         Catch ex As Exception
                             RaiseEvent OnError(ex, "Error on Wait")
+                            NamedPipeServer.Close()
                         End Try
 
                         If NamedPipeServer.IsConnected = True Then
@@ -173,6 +175,8 @@ Public Class NamedPipes
                 Catch eThreadAbort As ThreadAbortException
                     Return
                 Catch ex As Exception
+                    RaiseEvent OnError(ex, "")
+                    Thread.Sleep(250)
                 End Try
             End While
         Catch ex As Exception
