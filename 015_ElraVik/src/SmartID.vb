@@ -375,7 +375,8 @@ Friend Class SmartID
             ' the Dependent path as DEVICEID="C:".
             SysDrive = System.IO.Path.GetPathRoot(Environment.GetFolderPath(Environment.SpecialFolder.System)).Substring(0, 1)
             Searcher1 = New ManagementObjectSearcher("root\CIMV2", Query)
-            For Each LogicaltoPartitionIfDriveLetter As ManagementObject In Searcher1.Get()
+            Using Results1 As ManagementObjectCollection = Searcher1.Get()
+            For Each LogicaltoPartitionIfDriveLetter As ManagementObject In Results1
                 If LogicaltoPartitionIfDriveLetter("Dependent").ToString().ToUpper.IndexOf("DEVICEID=""" & SysDrive & ":""") >= 0 Then
                     ' Cuts the partition DeviceID out of the Antecedent path. The offset 10 is the
                     ' length of DEVICEID=" and the trailing quote is removed. For example,
@@ -383,7 +384,8 @@ Friend Class SmartID
                     Dim tmp As String = LogicaltoPartitionIfDriveLetter("Antecedent").ToString.Substring(LogicaltoPartitionIfDriveLetter("Antecedent").ToString.ToUpper.IndexOf("DEVICEID=""") + 10).Replace("""", "")
                     Query = "SELECT * FROM Win32_DiskPartition WHERE DeviceID ='" & tmp & "'"
                     Searcher2 = New ManagementObjectSearcher("root\CIMV2", Query)
-                    For Each PartitiontoHDisk As ManagementObject In Searcher2.Get
+                    Using Results2 As ManagementObjectCollection = Searcher2.Get()
+                    For Each PartitiontoHDisk As ManagementObject In Results2
                         For Each HDisktoPhysicalMedia As ManagementObject In PartitiontoHDisk.GetRelated("Win32_DiskDrive")
                             For Each PhysicalMedia As ManagementObject In HDisktoPhysicalMedia.GetRelated("Win32_PhysicalMedia")
                                 ' A null SerialNumber makes ToString throw. The catch below then
@@ -392,11 +394,13 @@ Friend Class SmartID
                             Next
                         Next
                     Next
+                    End Using
                     ' Only the first mapping for the system drive is followed. If it leads to no
                     ' physical media, the result is "" and other rows are not tried.
                     Exit For
                 End If
             Next
+            End Using
             Return ""
 
         Catch ex As ManagementException
@@ -404,6 +408,9 @@ Friend Class SmartID
             Return ""
         Catch ex2 As Exception
             Return ""
+        Finally
+            If Searcher2 IsNot Nothing Then Searcher2.Dispose()
+            If Searcher1 IsNot Nothing Then Searcher1.Dispose()
         End Try
     End Function
 
