@@ -97,7 +97,7 @@ Partial Public Class NASSCOValidate
             LocationFieldName = "Distance"
         End If
 
-        ' Any exception in this block ends validation of the inspection without logging anything.
+        ' Any exception in this block ends validation of the inspection and is logged against it.
         ' The remaining rows, the force-code, reversal and continuous checks, and the
         ' missing-logic note below are then all skipped.
         Try
@@ -611,6 +611,14 @@ Partial Public Class NASSCOValidate
             End If
 
         Catch ex As Exception
+            LogDataProblem(mCurrentInspectionNameProc, ex.Message, DataProblem.dpProcedural, False, mCurrentInspectionTypeProc, InspectionID)
+        Finally
+            If ValLogic IsNot Nothing AndAlso ValLogic.State = ADOR.ObjectStateEnum.adStateOpen Then
+                ValLogic.Close()
+            End If
+            If ValCodes IsNot Nothing AndAlso ValCodes.State = ADOR.ObjectStateEnum.adStateOpen Then
+                ValCodes.Close()
+            End If
         End Try
 
     End Sub
