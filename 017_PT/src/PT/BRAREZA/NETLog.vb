@@ -138,7 +138,7 @@ Module NETLog
             End If
 
             If File.Exists(mlogFlow_FilePath) Then
-                WorkingStreamReader = New StreamReader(mlogFlow_FilePath)
+                WorkingStreamReader = New StreamReader(New FileStream(mlogFlow_FilePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
 
                 Do While WorkingStreamReader.EndOfStream = False
                     strMost_Recent = WorkingStreamReader.ReadLine
@@ -172,7 +172,7 @@ Module NETLog
                 ' Process events which have been added to the message queue in order to insure proper timing.
 108:            System.Windows.Forms.Application.DoEvents()
 
-110:            lngDuration = GetTickCount - StartTime
+110:            lngDuration = (GetTickCount And &HFFFFFFFFL) - StartTime
 
 112:            If Right$(strEvent, 2) = vbNewLine Then
 
@@ -262,7 +262,7 @@ errHandler:
                 ' Process events which have been added to the message queue in order to insure proper timing.
 108:            System.Windows.Forms.Application.DoEvents()
 
-110:            lngDuration = GetTickCount - StartTime
+110:            lngDuration = (GetTickCount And &HFFFFFFFFL) - StartTime
 
 112:            If Right$(strEvent, 2) = vbNewLine Then
 
@@ -460,17 +460,17 @@ errHandler:
 
 
             If IO.File.Exists(mlogUI_FilePath) AndAlso (LT = enuLogType.ltAll Or LT = enuLogType.ltUI) Then
-                mlogUI.Flush()
+                If mlogUI IsNot Nothing Then mlogUI.Flush()
                 Process.Start("notepad.exe", mlogUI_FilePath)
             End If
 
             If IO.File.Exists(mlogFlow_FilePath) AndAlso (LT = enuLogType.ltAll Or LT = enuLogType.ltFlow) Then
-                mlogFlow.Flush()
+                If mlogFlow IsNot Nothing Then mlogFlow.Flush()
                 Process.Start("notepad.exe", mlogFlow_FilePath)
             End If
 
             If IO.File.Exists(mlogCommonEvent_FilePath) AndAlso (LT = enuLogType.ltCommonEvent Or LT = enuLogType.ltAll) Then
-                mlogCommonEvent.Flush()
+                If mlogCommonEvent IsNot Nothing Then mlogCommonEvent.Flush()
                 Process.Start("notepad.exe", mlogCommonEvent_FilePath)
             End If
 
@@ -525,7 +525,7 @@ errHandler:
     ''' later LogFlow call, or every following flow line stays one level deeper.
     ''' </summary>
     Public Function TimeStamp() As Long
-        TimeStamp = GetTickCount
+        TimeStamp = GetTickCount And &HFFFFFFFFL
         mlngIndentLevel = mlngIndentLevel + 1
     End Function
 
