@@ -32,13 +32,13 @@ Public Class PTTextBox
         ' Do number formatting if necessary
         strTemp = ""
         If mbolNumeric And mintDecimals > 0 Then
-            ' Builds one zero per decimal place as the format string, so 2 decimals gives "00".
+            ' Builds one zero per decimal place after "0.", so 2 decimals gives the format "0.00".
             For intCount = 1 To mintDecimals
                 strTemp = strTemp & "0"
 
             Next
             sngTemp = CSng(Me.Text)
-            Me.Text = sngTemp.ToString(strTemp)
+            Me.Text = sngTemp.ToString("0." & strTemp)
         End If
 
     End Sub
@@ -223,7 +223,9 @@ Public Class PTTextBox
             Case System.Windows.Forms.Keys.Return
                 If mbolTabOnEnter Or Not mbolBeepOnEnter Then
                     intKeyChar = 0
+                    e.Handled = True
                 End If
+                If mbolTabOnEnter AndAlso Parent IsNot Nothing Then Parent.SelectNextControl(Me, True, True, True, True)
             Case Else
                 If mbolNumeric = True Then
                     strValid = "0123456789"
@@ -282,12 +284,12 @@ Public Class PTTextBox
                 End If
 
                 If intActual > mintDecimals Then
-                    strText = strText.Substring(strText.Length - (intActual - mintDecimals))
+                    strText = strText.Substring(0, strText.Length - (intActual - mintDecimals))
                 End If
 
             End If
 
-            If mbolAllCaps Then strText = Me.Text.ToUpper()
+            If mbolAllCaps Then strText = strText.ToUpper()
 
             ' The guard must be set before Text is assigned and cleared afterwards, or the nested
             ' TextChanged would filter again.
@@ -370,7 +372,7 @@ Public Class PTTextBox
         End If
 
         ' Formatting runs only after every check has passed.
-        If bolOK Then NumberFormat()
+        If bolOK AndAlso Len(Text) > 0 Then NumberFormat()
         InternalValidate = bolOK
 
     End Function
