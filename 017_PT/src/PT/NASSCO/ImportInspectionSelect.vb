@@ -257,7 +257,11 @@ Public Class ImportInspectionSelect
                                     Me.lvwInspections.SelectedIndex = 0
                                     ' InCheck is still True, so the event this raises changes only
                                     ' the radio state and does not reload.
-                                    Me.optMainline.Checked = True
+                                    If Me.InspectionType = NASSCOExchange.InspectionTypes.itLateral Then
+                                        Me.optLateral.Checked = True
+                                    Else
+                                        Me.optMainline.Checked = True
+                                    End If
 
 
                                 Case Windows.Forms.DialogResult.Cancel
