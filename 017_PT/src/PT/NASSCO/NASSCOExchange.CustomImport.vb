@@ -126,8 +126,8 @@ Partial Public Class NASSCOExchange
                     .MoveNext()
                 Loop
                 rsMedia.Close()
-                .Close()
             End If
+            .Close()
         End With
         rsPTMediaRef = Nothing
         rsMedia = Nothing
@@ -168,6 +168,8 @@ ErrHandler:
                                             MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
 
                     Case DialogResult.Abort
+                        If rsMedia IsNot Nothing AndAlso rsMedia.State <> ADOR.ObjectStateEnum.adStateClosed Then rsMedia.Close()
+                        If rsPTMediaRef IsNot Nothing AndAlso rsPTMediaRef.State <> ADOR.ObjectStateEnum.adStateClosed Then rsPTMediaRef.Close()
                         Exit Sub
                     Case DialogResult.Retry
                         Resume
@@ -279,6 +281,8 @@ ErrHandler:
             Next
 
         End If
+
+        If rsPLACPCustom.State <> ADOR.ObjectStateEnum.adStateClosed Then rsPLACPCustom.Close()
 
         Exit Sub
 
@@ -394,6 +398,8 @@ ErrHandler:
                 End If
             Next
         End If
+
+        If rsMACPCustom.State <> ADOR.ObjectStateEnum.adStateClosed Then rsMACPCustom.Close()
 
         Exit Sub
 
