@@ -445,6 +445,8 @@ ErrorHandler:
         ' the failing statement. Ignore skips it, and the result then depends only on UserAbort.
         Select Case MessageBox.Show(strError, "Intercepted Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Error)
             Case System.Windows.Forms.DialogResult.Abort
+                If Not rsPTDetails Is Nothing AndAlso rsPTDetails.State <> 0 Then rsPTDetails.Close()
+                If Not rs Is Nothing AndAlso rs.State <> 0 Then rs.Close()
                 Exit Function
             Case System.Windows.Forms.DialogResult.Retry
                 Resume
@@ -774,6 +776,7 @@ ErrorHandler:
 
             Catch ex As System.Runtime.InteropServices.COMException
 
+                If rsInspections.EditMode <> 0 Then rsInspections.CancelUpdate()
                 MessageBox.Show(ex.Message, "Error Clearing Inspection Data", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
 
