@@ -176,26 +176,31 @@ Namespace PT.NASSCO
                             rsCondition.Fields("Video_Location").Value = Path.GetDirectoryName(strRelative)
                             rsCondition.Fields("InspectionID").Value = lngID
                             rsCondition.Update()
-                            rsCondition.Close()
                         End If
+                        rsCondition.Close()
 
                     End If
                 End If
                 rsCondition = Nothing
             Catch ex As Exception
+                If rsCondition IsNot Nothing AndAlso rsCondition.State <> ADOR.ObjectStateEnum.adStateClosed Then
+                    If rsCondition.EditMode <> ADOR.EditModeEnum.adEditNone Then rsCondition.CancelUpdate()
+                    rsCondition.Close()
+                End If
                 MessageBox.Show(ex.ToString)
             End Try
         End Sub
 
         ''' <summary>
-        ''' Turns seconds into HHMMSS. For example, 3725.4 gives 1 hour, 125.4 left, 2 minutes, 5.4
-        ''' left, then 5 seconds, so "010205". Hours above 99 print with three digits.
+        ''' Turns seconds into HHMMSS. For example, 3725.4 rounds to 3725, giving 1 hour, 125 left,
+        ''' 2 minutes, 5 left, then 5 seconds, so "010205". Hours above 99 print with three digits.
         ''' </summary>
         Private Function VCRTimeFormat(ByVal sngSeconds As Single) As String
             Dim lngHours As Long
             Dim lngMinutes As Long
             Dim lngSeconds As Long
 
+            sngSeconds = System.Math.Round(sngSeconds, 0)
             lngHours = Math.Floor((CDec(sngSeconds) / 60L) / 60L)
             sngSeconds = sngSeconds - (lngHours * 60) * 60
 
@@ -239,7 +244,7 @@ Namespace PT.NASSCO
                 rsCustom.Open(strSQL, mrsMACPInspections.ActiveConnection, ADOR.CursorTypeEnum.adOpenKeyset, _
                                 ADOR.LockTypeEnum.adLockPessimistic)
                 rsCustom.AddNew()
-                rsCustom.Fields("InspectionID").Value = mrsMACPInspections.Fields("InspectionID")
+                rsCustom.Fields("InspectionID").Value = mrsMACPInspections.Fields("InspectionID").Value
 
                 Do While Not rsFields.EOF
 
@@ -268,12 +273,12 @@ Namespace PT.NASSCO
                     ' not exported.
                     If rsLabels.RecordCount = 1 Then
                         If IsDBNull(rsLabels.Fields("Label").Value) Then
-                            rsLabels.Fields("Label").Value = rsFields.Fields("VariableValue")
+                            rsLabels.Fields("Label").Value = rsFields.Fields("VariableValue").Value
                             rsLabels.Update()
                             bolFieldName = True
                         Else
                             If InStr(rsLabels.Fields("Label").Value.ToString, "Custom Field") > 0 Or _
-                                Len(rsLabels.Fields("Label")) = 0 Then
+                                Len(rsLabels.Fields("Label").Value.ToString) = 0 Then
                                 rsLabels.Fields("Label").Value = rsFields.Fields("VariableValue").Value
                                 rsLabels.Update()
                                 bolFieldName = True
@@ -286,6 +291,7 @@ Namespace PT.NASSCO
                             End If
                         End If
                     Else
+                        bolFieldName = False
                         'The custom field is not listed in NASSCO
                         Select Case UCase(rsFields.Fields("VariableName").Value.ToString)
                             ' The ten standard names are accepted silently even with no matching
@@ -438,12 +444,13 @@ MACPCustomExportErr:
 
                                 If Not File.Exists(strVideoLocation) Then
 
-                                    ' With no stored location there is no other place to try. The
-                                    ' not-found path beside the database is kept for the message
-                                    ' below.
+                                    ' With no stored location there is no other place to try, so the
+                                    ' next row is tried. The last not-found path is kept for the
+                                    ' message below.
                                     If IsDBNull(rsClass.Fields("Video_Location").Value) OrElse _
                                             rsClass.Fields("Video_Location").Value.ToString.Length = 0 Then
-                                        Exit Do
+                                        rsClass.MoveNext()
+                                        Continue Do
                                     End If
 
 
@@ -473,7 +480,7 @@ MACPCustomExportErr:
                                     End If
                                     strVideoLocation = Path.GetFullPath(strVideoLocation)
 
-                                    Exit Do
+                                    If File.Exists(strVideoLocation) Then Exit Do
                                 Else
                                     ' the code exits here if the video has been located
                                     strVideoLocation = Path.GetFullPath(strVideoLocation)
@@ -522,12 +529,14 @@ MACPCustomExportErr:
                                     strReturn = strReturn & "and copied to [" & strOutput & "]."
                                 End If
                             Catch ex As Exception
+                                strOutput = strVideoLocation
                                 mImportLog.WriteLine(ex.Message)
                             End Try
                         End If
                     Else
                         ' the video archive location does not appear to be valid
                         strReturn = strReturn & "but the archive location [" & mstrVideoArchiveFolder & "] is invalid."
+                        strOutput = strVideoLocation
                     End If
                     mImportLog.WriteLine(strReturn)
                 Else
