@@ -100,6 +100,8 @@ Partial Public Class NASSCOExchange
                 rsAttachments.MoveNext()
             Loop
         End If
+        CloseRecordset(rsAttachments)
+        CloseRecordset(rsMH_Connections_Media)
 
     End Sub
 
@@ -148,12 +150,14 @@ Partial Public Class NASSCOExchange
         rs_MH_Connections_Media.Open(strSQL, mconMACP, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
         rs_Attachments.Open("Attachments", mconPT, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
         rs_MHRuns.Open("SELECT * FROM MHRuns WHERE MHRunID = " & MHRunID, mconPT, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
+        Try
         Do While Not rs_MH_Connections_Media.EOF
             ' An empty Video_File marks the row as an image row. A DBNull value gives "" from
             ' ToString, so a null video name is treated as an image as well.
             If rs_MH_Connections_Media.Fields("Video_File").Value.ToString.Length = 0 Then
                 strImageFileName = rs_MH_Connections_Media.Fields("Image_Reference").Value.ToString
                 strImportFile = IO.Path.Combine(rs_MH_Connections_Media.Fields("Image_Path").Value.ToString, strImageFileName)
+                strMediaArchivePath = IO.Path.Combine(mstrVideoArchiveFolder, IO.Path.GetFileName(strImageFileName))
                 Try
                     ' The Attachments row is written before the file is looked up, so an image
                     ' whose file is missing still keeps its name and stored location in the
@@ -235,6 +239,7 @@ Partial Public Class NASSCOExchange
                             strVideoFilePath = strVideoImportFile
                             strLogEntry = strLogEntry & "and remains archived at [" & strVideoFilePath & "]."
                         Else
+                            strVideoFilePath = IO.Path.Combine(mstrVideoArchiveFolder, strVideoFileName)
                             If My.Computer.FileSystem.DirectoryExists(mstrVideoArchiveFolder) Then
                                 If m_mediaHandling = MediaHandlingConstants.mediaMove Then
                                     IO.File.Move(strVideoImportFile, strVideoFilePath)
@@ -258,11 +263,13 @@ Partial Public Class NASSCOExchange
             End If
             rs_MH_Connections_Media.MoveNext()
         Loop
-        ' The recordsets are closed only when the loop finishes normally. An exception above
-        ' leaves them to be released later.
-        rs_MHRuns.Close()
-        rs_Attachments.Close()
-        rs_MH_Connections_Media.Close()
+        ' The recordsets are closed when the loop finishes and also when an exception above
+        ' leaves it.
+        Finally
+            CloseRecordset(rs_MHRuns)
+            CloseRecordset(rs_Attachments)
+            CloseRecordset(rs_MH_Connections_Media)
+        End Try
         rs_MHRuns = Nothing
         rs_Attachments = Nothing
         rs_MH_Connections_Media = Nothing
@@ -286,11 +293,14 @@ Partial Public Class NASSCOExchange
 
         Catch ex
             Dim i As Integer = ex.ErrorCode
-            ' An error code of 0 is not reported. If opening fails, the loop below still reads
-            ' from whichever recordset state resulted.
+            ' An error code of 0 is not reported. If opening fails, any opened recordset is
+            ' closed and nothing is exported.
             If i <> 0 Then
                 MessageBox.Show(ex.Message, "Error Opening Table")
             End If
+            CloseRecordset(rsAttachments)
+            CloseRecordset(rsMH_Inspections_Media)
+            Exit Sub
         End Try
         Do While Not rsAttachments.EOF
             rsMH_Inspections_Media.AddNew()
@@ -430,7 +440,7 @@ Partial Public Class NASSCOExchange
                         ' actually found. Otherwise the location is kept exactly as the exchange
                         ' file gave it.
                         If IO.File.Exists(strImageFilePath) Then
-                            rs_Attachments.Fields("FileLocation").Value = IO.Directory.GetParent(strImageFilePath)
+                            rs_Attachments.Fields("FileLocation").Value = IO.Path.GetDirectoryName(strImageFilePath)
                         Else
                             rs_Attachments.Fields("FileLocation").Value = strMediaLoc
                         End If
@@ -457,6 +467,9 @@ Partial Public Class NASSCOExchange
             rs_Attachments = Nothing
         Catch ex As Exception
 
+        Finally
+            CloseRecordset(rs_PLACP_Media)
+            CloseRecordset(rs_Attachments)
         End Try
     End Sub
     ''' <summary>
@@ -552,7 +565,7 @@ Partial Public Class NASSCOExchange
                     rs_Attachments.Fields("MHID").Value = mrsPTMHInspections.Fields("MHID")
                     rs_Attachments.Fields("Filename").Value = strImageFileName
                     If IO.File.Exists(strImageFilePath) Then
-                        rs_Attachments.Fields("FileLocation").Value = IO.Directory.GetParent(strImageFilePath)
+                        rs_Attachments.Fields("FileLocation").Value = IO.Path.GetDirectoryName(strImageFilePath)
                     Else
                         rs_Attachments.Fields("FileLocation").Value = strMediaLoc
                     End If
@@ -602,6 +615,12 @@ Partial Public Class NASSCOExchange
         Next
         RoughMatch = strString1 = strString2
     End Function
+
+    Private Sub CloseRecordset(ByVal rs As ADOR.Recordset)
+        If rs Is Nothing OrElse rs.State = 0 Then Exit Sub
+        If rs.EditMode <> 0 Then rs.CancelUpdate()
+        rs.Close()
+    End Sub
     ''' <summary>
     ''' Fields keep their declared defaults. The log writers, connections and paths are expected to
     ''' be set before any transfer runs.
