@@ -138,8 +138,12 @@ errProcExit:
             Case Is = &H80004005
                 'Not a valid LorriLia file
                 MsgBox(mstrPTFilePath & " is not a valid LorriLia data file.", MsgBoxStyle.Critical, "Exchange Failed")
+                mbolAbort = True
+                mbSuccess = False
             Case Is = &H80040E37
-
+                MsgBox(Err.Description & vbCrLf & "in procedure MACPExport at line " & Erl, MsgBoxStyle.Critical, "Exchange Failed")
+                mbolAbort = True
+                mbSuccess = False
             Case Is = 3704
                 'Runtime error 3704 is Operation on Closed Database
                 Resume Next
@@ -184,9 +188,11 @@ errProcExit:
             mconMACP = Nothing
         End If
 
-        'Close the log file
-        mExportLog.Close()
-        mExportLog = Nothing
+        'close the log file if the current process is the one that opened it to begin with
+        If bCreatingLogFile Then
+            mExportLog.Close()
+            mExportLog = Nothing
+        End If
 
     End Sub
 
