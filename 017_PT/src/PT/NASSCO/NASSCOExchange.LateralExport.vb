@@ -118,6 +118,36 @@ Partial Public Class NASSCOExchange
                 strLateralTime = rsLateralLorriLiaData.Fields("Time").Value.ToString
             End If
 
+            'Exclude any segments in list
+            Dim bExportSegment As Boolean
+            ' This filter applies only to stand-alone laterals. Laterals tied to a run are always
+            ' exported.
+            If RelatedRunID <= 0 Then
+                If mbLateralsOnly Then
+                    'Considering all Lateral Segments:  Only add segments which are in the export list
+                    If mstrInspectionList = "" Then
+                        bExportSegment = True
+                    Else
+                        ' The list is pipe-delimited, so with "|12|40|" ConnectionID 12 matches
+                        ' but 4 does not match 40. An empty list exports every segment.
+                        bExportSegment = mstrInspectionList.Contains("|" & rsLateralLorriLiaData.Fields("ConnectionID").Value.ToString & "|")
+                    End If
+                Else
+                    'Considering only stand alone Lateral Segments:  Only add segments which are not related to a run
+                    Dim rsRunInfo As New ADOR.Recordset
+
+                    strSQL = "SELECT * FROM RunsConns WHERE ConnectionID =" & rsLateralLorriLiaData.Fields("ConnectionID").Value.ToString
+                    rsRunInfo.Open(strSQL, mconPT, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
+
+                    bExportSegment = rsRunInfo.RecordCount = 0
+                    rsRunInfo.Close()
+                End If
+            Else
+                bExportSegment = True
+            End If
+
+            If bExportSegment Then
+
 
             'Create unique lateral ID from NASSCOLateralID, strLateralDate, and sngStation 
             lngInspectionID = NASSCODuplicateLateralFind(strNASSCOLateralID, strLateralDate, strLateralTime, sngStation)
@@ -154,32 +184,6 @@ Partial Public Class NASSCOExchange
                     bSkipInsp = False
 
             End Select
-
-            'Exclude any segments in list
-            Dim bExportSegment As Boolean
-            ' This filter applies only to stand-alone laterals. Laterals tied to a run are always
-            ' exported.
-            If RelatedRunID <= 0 Then
-                If mbLateralsOnly Then
-                    'Considering all Lateral Segments:  Only add segments which are in the export list
-                    If mstrInspectionList = "" Then
-                        bExportSegment = True
-                    Else
-                        ' The list is pipe-delimited, so with "|12|40|" ConnectionID 12 matches
-                        ' but 4 does not match 40. An empty list exports every segment.
-                        bExportSegment = mstrInspectionList.Contains("|" & rsLateralLorriLiaData.Fields("ConnectionID").Value.ToString & "|")
-                    End If
-                Else
-                    'Considering only stand alone Lateral Segments:  Only add segments which are not related to a run
-                    Dim rsRunInfo As New ADOR.Recordset
-
-                    strSQL = "SELECT * FROM RunsConns WHERE ConnectionID =" & rsLateralLorriLiaData.Fields("ConnectionID").Value.ToString
-                    rsRunInfo.Open(strSQL, mconPT, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
-
-                    bExportSegment = rsRunInfo.RecordCount = 0
-                End If
-            Else
-                bExportSegment = True
             End If
 
             If Not bSkipInsp And bExportSegment Then
@@ -248,6 +252,7 @@ Partial Public Class NASSCOExchange
                                 ' abort the row.
                                 Case -2146825023 'End of file
                                 Case Else
+                                    Throw
                             End Select
                         End Try
                     Next
@@ -322,6 +327,9 @@ Partial Public Class NASSCOExchange
                         End Try
                     End If
                 Catch ex As Exception
+                    If mrsLACPInspections.EditMode <> ADOR.EditModeEnum.adEditNone Then
+                        mrsLACPInspections.CancelUpdate()
+                    End If
                     mExportLog.WriteLine(ex.Message)
                 End Try
             End If
