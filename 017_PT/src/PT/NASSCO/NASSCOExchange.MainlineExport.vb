@@ -233,6 +233,7 @@ Partial Public Class NASSCOExchange
                     End If
 
 190:                For Each rsField As Field In mrsPACPInspections.Fields
+                        If bolInspectionError Then Exit For
                         'Store the name of the field for easier access
 192:                    strFieldName = PTFieldNormalize(rsField.Name, ExportVersionTarget)
                         'Select case is used when a value cannot
@@ -344,7 +345,7 @@ Partial Public Class NASSCOExchange
 298:                Next   ' mrsPACPInspections Record
 
                     'Permanently commit the change
-300:                mrsPACPInspections.Update()
+300:                If Not bolInspectionError Then mrsPACPInspections.Update()
 
 302:                rsInspection = New Recordset
 304:                rsTempDetails = New Recordset
@@ -409,6 +410,7 @@ Partial Public Class NASSCOExchange
 354:                                msngFrameRate = 29.97F
                                 End If
 
+                                If rsInspection.Fields("VideoFrameNumber").Value.ToString <> "" Then
                                 'Round the value to the nearest tenth of a second
                                 sngVCRTime = Math.Round(CLng(rsInspection.Fields("VideoFrameNumber").Value) / msngFrameRate, 1)
 
@@ -422,6 +424,7 @@ Partial Public Class NASSCOExchange
 358:                            End If   'If msngFrameRate = 1
 
 360:                            rsTempDetails.Fields("VCR_Time").Value = VCRTimeFormat(sngVCRTime)
+                                End If
                             End If
 
 362:                        strFieldName = "Details.ConditionCode"
@@ -593,7 +596,7 @@ Partial Public Class NASSCOExchange
 474:        mrsPACPInspections.MoveFirst()
 476:        mrsPACPInspections.Find("InspectionID = " & pair.Value.ToString)
 478:        If mrsPACPInspections.EOF = False Then
-480:            If IsDBNull(mrsPACPInspections.Fields("Reverse_Setup").Value) = False Then
+480:            If IsDBNull(mrsPACPInspections.Fields("Reverse_Setup").Value) = False AndAlso mcolIDLink.ContainsKey("PTID" & mrsPACPInspections.Fields("Reverse_Setup").Value.ToString) Then
 482:                lngFindID = mcolIDLink("PTID" & mrsPACPInspections.Fields("Reverse_Setup").Value.ToString)
 484:                mrsPACPInspections.Fields("Reverse_Setup").Value = lngFindID
 486:                mrsPACPInspections.Update()
@@ -664,7 +667,7 @@ ErrorHandler:
                 s = "The Segment [" & mstrSegmentName & "] contains an incident with invalid PACP data: "
                 ' The field is read only once the details recordset is open, since the error can
                 ' also occur before it is opened.
-                If rsInspection.State = 1 Then
+                If rsInspection IsNot Nothing AndAlso rsInspection.State = 1 Then
                     If IsDBNull(rsInspection.Fields(strFieldName).Value) Then
                         s = s & strFieldName & " is [Null]"
                     Else
