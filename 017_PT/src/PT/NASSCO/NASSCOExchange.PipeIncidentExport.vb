@@ -107,7 +107,7 @@ Partial Public Class NASSCOExchange
                 ' get the code unchanged.
                 ' The lateral code column is LACP_Code where the file has one, as the import reads it.
                 Dim strCodeField As String = If(isLateral AndAlso FieldExists(rsICONDITIONS, "LACP_Code"), "LACP_Code", "PACP_Code")
-                If ExportVersionTarget <= 4.4 Then
+                If ExportVersionTarget <= 4.4F Then
                     rsICONDITIONS.Fields(strCodeField).Value = DowngradeValuev44("PACP_Code", lstrReference, ExportVersionTarget)
                 Else
                     rsICONDITIONS.Fields(strCodeField).Value = lstrReference
@@ -157,14 +157,16 @@ Partial Public Class NASSCOExchange
                     mstrExtraComment = "" 'clear it there's only one comment per inspection
                 Catch ex As Exception
                     ' CancelUpdate drops the failed row so the next AddNew starts clean. The
-                    ' failure is logged with the source row, and the loop goes on to that row's
-                    ' attachments.
+                    ' failure is logged with the source row, and the loop goes on to the next
+                    ' row without writing this row's media.
                     rsICONDITIONS.CancelUpdate()
                     If isLateral Then
                         mExportLog.WriteLine(ErrorText(ex.Message, mstrUniqueLateralInspectionName, rsSDETAILS, True))
                     Else
                         mExportLog.WriteLine(ErrorText(ex.Message, mstrUniqueInspectionName, rsSDETAILS, True))
                     End If
+                    rsSDETAILS.MoveNext()
+                    Continue Do
                 End Try
 
 
@@ -174,6 +176,7 @@ Partial Public Class NASSCOExchange
 
                 rsSATTACH = New ADOR.Recordset
                 rsSATTACH.Open(lstrCondition, mconPT, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
+                Try
                 Do While Not rsSATTACH.EOF
                     lstrValue = "Filename"
                     If Not IsDBNull(rsSATTACH.Fields("Filename").Value) Then
@@ -191,7 +194,9 @@ Partial Public Class NASSCOExchange
 
                     rsSATTACH.MoveNext()
                 Loop
-                rsSATTACH.Close()
+                Finally
+                    rsSATTACH.Close()
+                End Try
 
 442:            If mbExportVideoToConditions Then
 444:                PLACPv4MediaExport(videoLocation, True, True, lngConditionID, isLateral)
@@ -204,8 +209,8 @@ Partial Public Class NASSCOExchange
             ' logged, and the recordsets are closed after the Try either way.
             mExportLog.WriteLine(ex.Message)
         End Try
-450:    rsSDETAILS.Close()
-452:    rsICONDITIONS.Close()
+450:    If rsSDETAILS.State <> ADOR.ObjectStateEnum.adStateClosed Then rsSDETAILS.Close()
+452:    If rsICONDITIONS.State <> ADOR.ObjectStateEnum.adStateClosed Then rsICONDITIONS.Close()
     End Sub
 
     ''' <summary>
@@ -272,6 +277,11 @@ Partial Public Class NASSCOExchange
             ' All inputs are logged, and the error is not raised again. The calling export carries
             ' on with the next item.
             mExportLog.WriteLine("Error exporting PACP\LACP v4 Media: " & vbCrLf & "filePath:" & filePath & vbCrLf & "isVideo:" & isVideo & vbCrLf & "isIncident:" & isIncident & vbCrLf & "isLateral:" & isLateral & vbCrLf & "mediaID:" & mediaID & vbCrLf & "mstrPLACPFilePath:" & mstrPLACPFilePath & vbCrLf & ex.ToString)
+        Finally
+            If rsMedia IsNot Nothing AndAlso rsMedia.State <> ADOR.ObjectStateEnum.adStateClosed Then
+                If rsMedia.EditMode <> ADOR.EditModeEnum.adEditNone Then rsMedia.CancelUpdate()
+                rsMedia.Close()
+            End If
         End Try
         rsMedia = Nothing
 
