@@ -7,12 +7,13 @@ Partial Public Class NASSCOExchange
 
 #Region "PLACP Custom Field Export"
     ''' <summary>
-    ''' Copies template-defined custom field values of the current run into the Custom_Fields row of
-    ''' the current inspection. It claims the matching Custom_Labels entry when that entry is null,
-    ''' empty or generic. Both recordsets must already be positioned on the same inspection.
-    ''' "PACPCustom_Field_Two" is written to the "Custom_Field_Two" column.
+    ''' Copies template-defined custom field values of the current run (for a lateral, of rsSource)
+    ''' into the Custom_Fields (LACP_Custom_Fields) row of the current inspection. It claims the
+    ''' matching label entry when that entry is null, empty or generic. Both recordsets must already
+    ''' be positioned on the same inspection. "PACPCustom_Field_Two" is written to the
+    ''' "Custom_Field_Two" column.
     ''' </summary>
-    Private Sub PLACPv4CustomExport(isLateral As Boolean)
+    Private Sub PLACPv4CustomExport(isLateral As Boolean, Optional rsSource As ADOR.Recordset = Nothing)
         On Error GoTo ErrHandler
 
         Dim rsLabels As ADOR.Recordset
@@ -23,46 +24,53 @@ Partial Public Class NASSCOExchange
         Dim strFieldName As String
         Dim strDataStored As String
         Dim strCustomFieldSQL As String
+        Dim rsTarget As ADOR.Recordset
+        Dim strTablePrefix As String = ""
 
         If isLateral Then
             ' In the OLE DB LIKE syntax "_" also matches any single character, so the pattern is
             ' looser than it reads.
             strCustomFieldSQL = "SELECT * FROM Variables WHERE VariableName LIKE 'LACPCustom_Field%'"
+            strTablePrefix = "LACP_"
+            rsTarget = mrsLACPInspections
         Else
             strCustomFieldSQL = "SELECT * FROM Variables WHERE VariableName LIKE 'PACPCustom_Field%'"
+            rsTarget = mrsPACPInspections
+            rsSource = mrsPTRuns
         End If
 
-        ' Assigned only when a label row is found, and not reset between variables.
+        ' Cleared for each variable, then assigned when a label row is found.
         Dim blnLabelExists As Boolean 'Does the custom field already have a label from a previous PTExchange database import?
 104:    rsVariables = New ADOR.Recordset
 106:    rsVariables.Open(strCustomFieldSQL, mconPT, ADOR.CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
 108:    If rsVariables.RecordCount > 0 Then
-110:        strSQL = "SELECT * FROM Custom_Fields WHERE InspectionID = " & _
-            mrsPACPInspections.Fields("InspectionID").Value.ToString
+110:        strSQL = "SELECT * FROM " & strTablePrefix & "Custom_Fields WHERE InspectionID = " & _
+            rsTarget.Fields("InspectionID").Value.ToString
 112:        rsCFields = New ADOR.Recordset
 114:        rsCFields.Open(strSQL, mconPLACP, ADOR.CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
             ' Creates the inspection's row when missing. A single Update after the loop saves all
             ' fields together.
             If rsCFields.RecordCount = 0 Then
 116:            rsCFields.AddNew()
-118:            rsCFields.Fields("InspectionID").Value = mrsPACPInspections.Fields("InspectionID").Value
+118:            rsCFields.Fields("InspectionID").Value = rsTarget.Fields("InspectionID").Value
             End If
 120:        While Not rsVariables.EOF
 122:            strCustomFieldVariable = Replace(rsVariables.Fields("VariableValue").Value.ToString, " ", "_")
 124:            strDataStored = ""
+                blnLabelExists = False
                 ' strDataStored is reset to empty just before this read. A missing column (logged
                 ' by the 3265 handler and skipped) or a null value leaves it empty, so nothing is
                 ' written for that field.
-                If Not IsDBNull(mrsPTRuns.Fields(strCustomFieldVariable).Value) Then
+                If Not IsDBNull(rsSource.Fields(strCustomFieldVariable).Value) Then
                     ' Empty text is treated like null. The existing custom field value is left
                     ' untouched rather than cleared.
-                    If Not String.IsNullOrEmpty(mrsPTRuns.Fields(strCustomFieldVariable).Value.ToString) Then
-126:                    strDataStored = mrsPTRuns.Fields(strCustomFieldVariable).Value.ToString
+                    If Not String.IsNullOrEmpty(rsSource.Fields(strCustomFieldVariable).Value.ToString) Then
+126:                    strDataStored = rsSource.Fields(strCustomFieldVariable).Value.ToString
                     End If
                 End If
 
-128:            strFieldName = Replace(rsVariables.Fields("VariableName").Value.ToString, "PACP", "")
-130:            strSQL = "SELECT * FROM Custom_Labels WHERE Field_Name = '" & Replace(strFieldName, "'", "''") & "'"
+128:            strFieldName = Replace(rsVariables.Fields("VariableName").Value.ToString, If(isLateral, "LACP", "PACP"), "")
+130:            strSQL = "SELECT * FROM " & strTablePrefix & "Custom_Labels WHERE Field_Name = '" & Replace(strFieldName, "'", "''") & "'"
 132:            rsLabels = New ADOR.Recordset
 134:            rsLabels.Open(strSQL, mconPLACP, ADOR.CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockPessimistic)
 136:            If rsLabels.RecordCount = 1 Then
@@ -143,6 +151,9 @@ ErrHandler:
                 & "The error occurred at line: " & Erl()
         Select Case MessageBox.Show(str, "Intercepted Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Error)
             Case System.Windows.Forms.DialogResult.Abort
+                CloseRecordset(rsLabels)
+                CloseRecordset(rsCFields)
+                CloseRecordset(rsVariables)
                 Exit Sub
             Case System.Windows.Forms.DialogResult.Ignore
                 Resume Next
@@ -477,6 +488,8 @@ ErrHandler:
 
         rsInspections.Close()
         rsInspections = Nothing
+        rsLabels.Close()
+        rsLabels = Nothing
         rsCFields = Nothing
         ExchangeFileGradeV4 = True
         Exit Function

@@ -304,7 +304,7 @@ Partial Public Class NASSCOExchange
                     If bContinue = False Then
                         'Export any custom fields
                         Try
-                            PLACPv4CustomExport(True)
+                            PLACPv4CustomExport(True, rsLateralLorriLiaData)
                         Catch ex As Exception
                             mExportLog.WriteLine("Error exporting custom Lateral data: " & ex.Message)
                         End Try
