@@ -65,6 +65,7 @@ Partial Public Class NASSCOExchange
 
         ' Connect to the LorriLia data file
         tempCon = TempADODB_OLEDB_Connection(mstrPTFilePath, False, True)
+        If tempCon Is Nothing Then Return False
 
         ' Confirm that the grading fields exist in both the Runs and Details tables.
         GradingFieldConfirm(tempCon, True)
@@ -442,7 +443,7 @@ ErrorHandler:
             IO.File.Copy(EmptyExchangeFile(False, version), PLACPTEMP, True)
             IO.File.Copy(EmptyExchangeFile(True, version), MACPTEMP, True)
         Catch ex As Exception
-
+            Exit Sub
         End Try
 
 
@@ -508,7 +509,7 @@ ErrorHandler:
 
                 mImportLog = New IO.StreamWriter(mstrImportLogFilePath)
             Catch ex As Exception
-
+                mImportLog = New IO.StreamWriter(IO.Stream.Null)
             End Try
         End If
 
@@ -516,8 +517,7 @@ ErrorHandler:
         strSQL = strSQL & "     Source: NASSCO Exchange File [" & mstrPLACPFilePath & "]" & vbCrLf
         strSQL = strSQL & "Destination: LorriLia Data File [" & mstrPTFilePath & "]"
 
-        ' Writing to the log assumes the writer above was created. If it could not be created,
-        ' mImportLog is still Nothing here.
+        ' If the log file could not be created, the writer above discards what is written.
         mImportLog.WriteLine(strSQL)
 
         If PLACPFileConnect(True) Then
