@@ -125,12 +125,12 @@ Partial Public Class NASSCOExchange
 180:            rsPACLat.Fields("Footage").Value = rsLACP.Fields("Distance").Value
 
                 ' - Import Frame Numbers
-                If GetRegValueM("ImportFrames", TypeCode.Boolean) Then
+                If GetRegValueM("ImportFrames", TypeCode.Boolean) AndAlso Not IsDBNull(rsLACP.Fields("Counter").Value) Then
                     sngtemp = rsLACP.Fields("Counter").Value
                     ' Frame is Counter times rate, e.g. 10 x 29.97 = 299.7.
                     rsPACLat.Fields("VideoFrameNumber").Value = sngtemp * sngFrameRate
                 Else
-                    ' With ImportFrames off the frame is stored as null.
+                    ' With ImportFrames off or a null Counter the frame is stored as null.
                     rsPACLat.Fields("VideoFrameNumber").Value = DBNull.Value
                 End If
 
@@ -141,7 +141,7 @@ Partial Public Class NASSCOExchange
                 rsPACLat.Fields("Dimension2").Value = rsLACP.Fields(PACPFieldNormalize("Value 2nd Dimension")).Value
                 rsPACLat.Fields("Percentage").Value = rsLACP.Fields(PACPFieldNormalize("Value Percent")).Value
                 ' Only a true Joint writes "J"; otherwise the field keeps the new row's default.
-                If rsLACP.Fields("Joint").Value Then
+                If Not IsDBNull(rsLACP.Fields("Joint").Value) AndAlso rsLACP.Fields("Joint").Value Then
                     rsPACLat.Fields("Joint_Number").Value = "J"
                 End If
 
@@ -237,7 +237,7 @@ VBErrorHandler:
         ' - disregard imports for those LACP not selected
         Dim bSkipLACPimport As Boolean
 
-        ' Any exception ends the whole lateral loop without logging.
+        ' Any exception ends the whole lateral loop and is written to the log.
         Try
             mrsLACPInspections = New Recordset
 
@@ -321,7 +321,7 @@ VBErrorHandler:
                 mrsLACPInspections.MoveNext()
             End While
         Catch ex As Exception
-
+            If mImportLog IsNot Nothing Then mImportLog.WriteLine(ex.Message)
         End Try
     End Sub
 #End Region 'LACP Importing"
@@ -436,8 +436,13 @@ VBErrorHandler:
 
         ' - Incorporate Custom Import code from PT
         If MACPFileConnect(True) = True Then
-            ' The destination is opened writable, and the return value is not checked here.
-            PTFileConnect(False)
+            ' The destination is opened writable; if it cannot be opened the import stops here.
+            If Not PTFileConnect(False) Then
+                CloseConnections()
+                mImportLog.Close()
+                mImportLog = Nothing
+                Exit Sub
+            End If
 
             ' Labels must be loaded before any inspection is copied.
             CustomDictionaryBuild(InspectionTypes.itManhole)
@@ -580,6 +585,9 @@ VBErrorHandler:
                 strMsg = "Error " & Err.Number & ": " & Err.Description & vbNewLine & "in MACPImport." & vbNewLine & "The error occurred at line: " & Erl()
                 Select Case MessageBox.Show(strMsg, "Intercepted Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Hand)
                     Case Windows.Forms.DialogResult.Abort
+                        CloseConnections()
+                        If mImportLog IsNot Nothing Then mImportLog.Close()
+                        mImportLog = Nothing
                         Exit Sub
                     Case Windows.Forms.DialogResult.Retry
                         Resume
