@@ -20,8 +20,9 @@ Partial Public Class NASSCOExchange
     Private Function NASSCODuplicateLateralFind(ByVal lateralSegmentReference As String, ByVal inspectionDate As String, ByVal inspectionTime As String, ByVal tap_Location As Single) As Long
         'Routine checks for duplicate inspections in the database
         'Returns the ID of any duplicate record found, otherwise returns 0
+        Dim rs As ADOR.Recordset = Nothing
         Try
-            Dim rs As New ADOR.Recordset
+            rs = New ADOR.Recordset
             Dim strSQL As String
             Dim strMessage As String
             Dim strImportDate As String
@@ -98,6 +99,11 @@ Partial Public Class NASSCOExchange
 
         Catch ex As Exception
             NASSCODuplicateLateralFind = 0
+        Finally
+            If Not rs Is Nothing Then
+                If rs.State = 1 Then rs.Close()
+                rs = Nothing
+            End If
         End Try
     End Function
 
@@ -108,8 +114,9 @@ Partial Public Class NASSCOExchange
     Private Function NASSCODuplicatePipeInspectionFind(ByVal usmh As String, ByVal dsmh As String, ByVal inspectionDate As String, ByVal inspectionTime As String) As Long
         'Routine checks for duplicate inspections in the database
         'Returns the ID of any duplicate record found, otherwise returns 0
+        Dim rs As ADOR.Recordset = Nothing
         Try
-            Dim rs As New ADOR.Recordset
+            rs = New ADOR.Recordset
             Dim strSQL As String
             Dim strMessage As String
             Dim strImportDate As String
@@ -185,6 +192,11 @@ Partial Public Class NASSCOExchange
 
         Catch ex As Exception
             NASSCODuplicatePipeInspectionFind = 0
+        Finally
+            If Not rs Is Nothing Then
+                If rs.State = 1 Then rs.Close()
+                rs = Nothing
+            End If
         End Try
 
     End Function
@@ -305,9 +317,13 @@ Partial Public Class NASSCOExchange
                 If System.IO.File.Exists(EmptyExchangeFile) = False Then
                     ' The MACP registry value holds a file path, so only its folder is used; the
                     ' PACP value below is already a folder.
-                    Dim strMACPPath As String = GetRegValueM("MACPExchangeFile", System.TypeCode.String)
-                    Dim strFolder As String = System.IO.Path.GetDirectoryName(strMACPPath)
-                    EmptyExchangeFile = System.IO.Path.Combine(strFolder, strEmptyFile)
+                    Try
+                        Dim strMACPPath As String = GetRegValueM("MACPExchangeFile", System.TypeCode.String)
+                        Dim strFolder As String = System.IO.Path.GetDirectoryName(strMACPPath)
+                        EmptyExchangeFile = System.IO.Path.Combine(strFolder, strEmptyFile)
+                    Catch ex As Exception
+
+                    End Try
                 End If
             End If
 
@@ -492,7 +508,11 @@ Partial Public Class NASSCOExchange
                     .Filter = "PACP/LACP Exchange File (*.mdb)|*.mdb"
                     .FileName = ""
                     .CheckFileExists = True
-                    .InitialDirectory = System.IO.Path.GetDirectoryName(mstrMACPFilePath)
+                    Try
+                        .InitialDirectory = System.IO.Path.GetDirectoryName(mstrPLACPFilePath)
+                    Catch ex As Exception
+
+                    End Try
                     If .ShowDialog = Windows.Forms.DialogResult.OK Then
                         mstrPLACPFilePath = .FileName
                     End If
@@ -664,12 +684,21 @@ ErrorRoutine:
                 Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
                 Select Case MessageBox.Show(strErrorMessage, "Intercepted Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Error)
                     Case Windows.Forms.DialogResult.Abort
+                        If Not rs Is Nothing Then
+                            If rs.State = 1 Then
+                                If rs.EditMode <> 0 Then rs.CancelUpdate()
+                                rs.Close()
+                            End If
+                        End If
+                        If Not rsConditions Is Nothing Then
+                            If rsConditions.State = 1 Then rsConditions.Close()
+                        End If
                         Exit Sub
                     Case Windows.Forms.DialogResult.Ignore
                         Resume Next
                     Case Windows.Forms.DialogResult.Retry
-                        ' Retry runs the failing statement again; Abort leaves the sub with
-                        ' recordsets open.
+                        ' Retry runs the failing statement again; Abort closes the recordsets
+                        ' before leaving the sub.
                         Resume
                 End Select
         End Select
