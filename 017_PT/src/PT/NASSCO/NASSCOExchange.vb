@@ -495,6 +495,7 @@ Partial Public Class NASSCOExchange
     ''' </summary>
     Public Sub MACPExport()
         mbMACPFile = True
+        mbolAbort = False
         If mstrMACPFilePath Is Nothing OrElse Not mstrMACPFilePath.ToLower.EndsWith(".mdb") Then
             ChooseNASSCOFile(True, True)
             If mstrMACPFilePath Is Nothing OrElse Not mstrMACPFilePath.ToLower.EndsWith(".mdb") Then mbolAbort = True
@@ -586,6 +587,7 @@ Partial Public Class NASSCOExchange
                 If .InvalidSource = True Then
                     ValidateNASSCOFile = False
                     aMsg = "The data is not compliant with published PACP\LACP coding practices and cannot be imported."
+                    MessageBox.Show(aMsg, "PACP\LACP Content-Level Validation Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Else
                     If .NonCompliantSource = True Then   'data passed validation testing
                         If AllowNonCompliantData = True Then 'values coming from tabular data not properly coded
@@ -815,6 +817,7 @@ Partial Public Class NASSCOExchange
                             mconPLACP.CommitTrans()
                         Catch ex As Exception
                             mconPLACP.RollbackTrans()
+                            mbolAbort = True
                         End Try
 
                     End If
