@@ -147,6 +147,7 @@ Partial Public Class NASSCOUtility
             Catch ex As Exception
             End Try
 
+            Try
             If rsLabels.State = 1 Then
                 While Not rsLabels.EOF
                     sFieldName = rsLabels.Fields.Item("Field_Name").Value.ToString
@@ -203,6 +204,9 @@ Partial Public Class NASSCOUtility
 
                 conn = Nothing
             End If
+            Finally
+                If conn IsNot Nothing Then conn.Close()
+            End Try
         End If
 
         Return sFields
@@ -269,15 +273,16 @@ Partial Public Class NASSCOUtility
                     rsCustoms.Close()
                     rsCustoms = Nothing
                 Catch ex As Exception
-
+                    conn.Close()
+                    conn = Nothing
+                    Exit Sub
                 End Try
 
                 'if no match is found then add as new field
 
                 Try
 
-                    ' This runs even when the Runs query failed, and then every row becomes "[New
-                    ' Field]".
+                    ' This runs only when the Runs query succeeded.
                     For Each lvItem In lvwPACPCustomFields.Items
                         'check for match field
                         If lvItem.SubItems.Item("Match").Text = "" Then
