@@ -225,7 +225,7 @@ Partial Public Class NASSCOUtility
 
     Private Sub NASSCOImportPipes()
         pnlStatus.Text = "Importing pipeline data…"
-        ' The wait icon and text stay until the result branch below replaces them.
+        ' The wait icon and text stay until the error handler or result branch below replaces them.
         pnlStatus.Image = imlNU.Images.Item("wait16.png")
         pnlCancelExchange.Visible = True
 
@@ -245,7 +245,9 @@ Partial Public Class NASSCOUtility
             mNX.PLACPImport()
 
         Catch ex As Exception
-
+            pnlStatus.Text = ex.Message
+            pnlStatus.Image = imlNU.Images.Item("error16.png")
+            Exit Sub
         End Try
         ' This outcome decides which log the status bar shows. A failed validation shows the
         ' validation log path with an error icon.
