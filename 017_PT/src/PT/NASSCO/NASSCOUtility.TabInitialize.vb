@@ -280,7 +280,7 @@ ErrHandler:
             .Left = Me.fraExportOptions.Left
             .Top = Me.fraExportOptions.Bottom + 6
             .Width = Me.tpOptions.ClientRectangle.Width - mcSmallButtonWidth
-            .Height = Me.lblStrictValidation.Bottom + 6
+            .Height = Me.chkImportStrict.Bottom + 4 + Me.lblStrictValidation.Height + 6
             .Visible = False
         End With
 
