@@ -658,12 +658,9 @@ ErrorHandler:
             End If
 
             If File.Exists(lSourcePath) Then
-                Try
-                    ' An existing file at DBPath is overwritten. A failed copy is ignored, so the
-                    ' caller may be left with no file at DBPath.
-                    File.Copy(lSourcePath, DBPath, True)
-                Catch ex As System.Exception
-                End Try
+                ' An existing file at DBPath is overwritten. A failed copy is passed on to the
+                ' caller.
+                File.Copy(lSourcePath, DBPath, True)
             End If
 
         End Sub

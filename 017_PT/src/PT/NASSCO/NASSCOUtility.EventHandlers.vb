@@ -747,7 +747,12 @@ Partial Public Class NASSCOUtility
             If Not File.Exists(txtFile_PTExchange.Text) Then
                 ' PTL library mgmt
                 If txtFile_PTExchange.Text.ToLower.Contains(".ptl") Then
-                    NewLibrary(txtFile_PTExchange.Text)
+                    Try
+                        NewLibrary(txtFile_PTExchange.Text)
+                    Catch ex As Exception
+                        MessageBox.Show(ex.Message, "New Library Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Exit Sub
+                    End Try
                 Else
                     PTFileChoose()
                 End If
