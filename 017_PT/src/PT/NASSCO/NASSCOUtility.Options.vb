@@ -461,11 +461,11 @@ Partial Public Class NASSCOUtility
     ''' table counts as version 2.2. Manhole files have no such fallback and return 0.
     ''' </summary>
     Private Function GetNASSCOExchangeVersion(ByVal bMH As Boolean) As Single
+        Dim conn As Connection = New Connection
         Try
             Dim rs As ADOR.Recordset = New ADOR.Recordset
             Dim sSQL As String
             Dim dVersion As Single
-            Dim conn As Connection = New Connection
             conn = New Connection
             With conn
                 .Provider = mProvider
@@ -547,6 +547,9 @@ Partial Public Class NASSCOUtility
             Return dVersion
 
         Catch ex As Exception
+            If conn IsNot Nothing AndAlso conn.State = 1 Then
+                conn.Close()
+            End If
             Return 0
         End Try
     End Function
