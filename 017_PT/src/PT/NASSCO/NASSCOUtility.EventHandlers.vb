@@ -368,6 +368,7 @@ Partial Public Class NASSCOUtility
         Try
 
             If bAborted Then
+                mbImportAfterValidating = False
                 pnlStatus.Text = "Canceled."
                 pnlStatus.Image = Nothing
                 lnkValidationReport.Visible = False
