@@ -136,7 +136,8 @@ Partial Public Class NASSCOValidate
                                                 fld.Value = rs.Fields(structFieldName).Value
                                             End If
                                         Catch ex As Exception
-
+                                            strError = "The value of field [" & fld.Name & "] could not be stored.  " & ex.Message
+                                            LogDataProblem(mCurrentInspectionNameStruct, strError, DataProblem.dpStructural, False, mCurrentInspectionTypeStruct, InspectionIDSource)
                                         End Try
                                     End If
                             End Select
@@ -169,7 +170,8 @@ Partial Public Class NASSCOValidate
                         rs.MoveNext()
                     End While
                 Catch ex As Exception
-
+                    LogDataProblem(mCurrentInspectionNameStruct, ex.Message, DataProblem.dpStructural, False, mCurrentInspectionTypeStruct, InspectionIDSource)
+                    If rsd.EditMode <> ADODB.EditModeEnum.adEditNone Then rsd.CancelUpdate()
                 End Try
 
                 If rsd.State = ADODB.ObjectStateEnum.adStateOpen Then rsd.Close()
@@ -179,6 +181,9 @@ Partial Public Class NASSCOValidate
             rs = Nothing
             rsd = Nothing
         Catch ex As Exception
+            LogDataProblem(mCurrentInspectionNameStruct, ex.Message, DataProblem.dpStructural, False, mCurrentInspectionTypeStruct, InspectionIDSource)
+            If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
+            If rsd IsNot Nothing AndAlso rsd.State = ADODB.ObjectStateEnum.adStateOpen Then rsd.Close()
         End Try
     End Sub
 
