@@ -43,7 +43,7 @@ Partial Public Class NASSCOValidate
             Case "Steel Pipe" : Return "SP"
             Case "Transite Pipe" : Return "TTE"
             Case "Vitrified Clay Pipe" : Return "VCP"
-            Case "Vitrified CLay" : Return "VC"
+            Case "Vitrified Clay" : Return "VC"
             Case "Wood" : Return "WD"
             Case Else
                 ' An unknown description comes back as it was, so callers cannot tell a mapped
@@ -228,9 +228,9 @@ Partial Public Class NASSCOValidate
         NASSCOFieldName = Replace(lorriLiaFieldName, " ", "_")
 
         NASSCOFieldName = Replace(NASSCOFieldName, "/", "_")
-        ' The cases test the original argument, so they match only names that already use
-        ' underscores. For example "Rim_to_Invert_(U)" returns "Up_Rim_to_Invert".
-        Select Case lorriLiaFieldName
+        ' The cases test the converted name, so names with spaces or underscores both match.
+        ' For example "Rim to Invert (U)" returns "Up_Rim_to_Invert".
+        Select Case NASSCOFieldName
             Case "Surveyor_Name" : Return "Surveyed_By"
             Case "Direction_of_Survey" : Return "Direction"
             Case "Height_(Diameter)" : Return "Height"
@@ -431,7 +431,9 @@ Partial Public Class NASSCOValidate
                                 Case DataProblem.dpUnclear
                                     mComplianceReport.DrawString("*", mfntBody, Brushes.Blue, New PointF(mptCurrent.X, mptCurrent.Y + 2))
                                 Case DataProblem.dpProceduralFoolish
-                                    mComplianceReport.DrawEllipse(New Pen(Brushes.Blue, 0.5), rectBullet)
+                                    Using penBullet As New Pen(Brushes.Blue, 0.5)
+                                        mComplianceReport.DrawEllipse(penBullet, rectBullet)
+                                    End Using
 
                                 Case DataProblem.dpProceduralWithReplacement
                                     mComplianceReport.DrawString("~", mfntBody, Brushes.Orange, New PointF(mptCurrent.X + 0, mptCurrent.Y + 2))
@@ -486,6 +488,7 @@ Partial Public Class NASSCOValidate
 
             mComplianceReport.DrawString(mValidationSourcePath, fntFooter, Brushes.SlateGray, ptFooterCurrent)
         Next
+        fntFooter.Dispose()
 
     End Sub
 
