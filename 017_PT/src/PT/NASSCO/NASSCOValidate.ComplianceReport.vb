@@ -140,6 +140,9 @@ Partial Public Class NASSCOValidate
         mComplianceReport.DrawLine(penErase, New PointF(captionRect.Left, FrameRectF.Top), New PointF(captionRect.Right, FrameRectF.Top))
         brushCaption = New SolidBrush(Color.Black)
         mComplianceReport.DrawString(Caption, fntCaption, brushCaption, captionRect, sfrmCaption)
+        brushCaption.Dispose()
+        penErase.Dispose()
+        fntCaption.Dispose()
     End Sub
 
     Private Sub ComplianceReport(ByVal bLorriLia As Boolean)
@@ -203,12 +206,20 @@ Partial Public Class NASSCOValidate
                                 MessageBoxButtons.RetryCancel, MessageBoxIcon.Warning) = DialogResult.Retry Then
                             bSaved = False
                         Else
+                            mPDFPath = ""
+                            mComplianceReport.Dispose()
+                            mComplianceReport = Nothing
                             bSaved = True
                         End If
                     Catch ex As UnauthorizedAccessException
                         mPDFPath = System.IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Temp, System.IO.Path.GetFileName(mPDFPath))
                         intRetry += 1
-                        If intRetry > 3 Then bSaved = True
+                        If intRetry > 3 Then
+                            mPDFPath = ""
+                            mComplianceReport.Dispose()
+                            mComplianceReport = Nothing
+                            bSaved = True
+                        End If
                     End Try
                 Loop Until bSaved
             Else
@@ -235,6 +246,7 @@ Partial Public Class NASSCOValidate
         connLorriLia.Mode = ConnectModeEnum.adModeRead
         connLorriLia.Open()
 
+        Try
         rsLorriLia = New ADOR.Recordset
         rsSearchTechDB = New ADOR.Recordset
         strSQL = "SELECT DISTINCT RunID, ConnectionID, MHID FROM Details"
@@ -259,7 +271,7 @@ Partial Public Class NASSCOValidate
                 ' Each entry is a prefix (R, M or C) followed by the ID, so one list carries all
                 ' three kinds for the drawing loop below. The static cursor keeps RecordCount
                 ' accurate, so zero reliably means the parent row is missing.
-                If rsSearchTechDB.RecordCount = 0 Then ptRuns.Add("R" & orphanRunID)
+                If rsSearchTechDB.RecordCount = 0 AndAlso Not ptRuns.Contains("R" & orphanRunID) Then ptRuns.Add("R" & orphanRunID)
                 rsSearchTechDB.Close()
             End If
             If orphanMHID > 0 Then
@@ -283,6 +295,11 @@ Partial Public Class NASSCOValidate
             End If
             rsLorriLia.MoveNext()
         End While
+        Finally
+            If rsSearchTechDB IsNot Nothing AndAlso rsSearchTechDB.State <> ADODB.ObjectStateEnum.adStateClosed Then rsSearchTechDB.Close()
+            If rsLorriLia IsNot Nothing AndAlso rsLorriLia.State <> ADODB.ObjectStateEnum.adStateClosed Then rsLorriLia.Close()
+            connLorriLia.Close()
+        End Try
         If ptRuns.Count > 0 Then
 
             ' When an earlier section has already set the warning flag, this section starts on a
