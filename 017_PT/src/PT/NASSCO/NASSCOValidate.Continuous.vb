@@ -33,7 +33,7 @@ Partial Public Class NASSCOValidate
         Dim msg As String
         Dim foundStart As Boolean
         Dim foundFinish As Boolean
-        Dim recSource As ADOR.Recordset
+        Dim recSource As ADOR.Recordset = Nothing
         Dim IDLngth As Integer
         Dim startContCode As String = ""
         Dim finishContCode As String = ""
@@ -162,7 +162,7 @@ Partial Public Class NASSCOValidate
                         ' The detail ID is appended so a duplicate does not collide with the first
                         ' entry's key. The first entry stays in dicAllCodes and is paired
                         ' normally.
-                        keyTxt = keyTxt & "." & dtlID
+                        keyTxt = keyTxt & "." & dtlID & "." & dicOrphans.Count
                         dicOrphans.Add(keyTxt, aDefect)
                     Else
                         ' This is provisional. The entry keeps this problem only if no partner is
@@ -177,6 +177,7 @@ Partial Public Class NASSCOValidate
                     End If
                 ElseIf startContCode.Length > 0 Then
                     aDefect.ProblemID = ProblemTypes.ptBadName
+                    keyTxt = keyTxt & "." & dicOrphans.Count
                     dicOrphans.Add(keyTxt, aDefect)
                 End If
                 recSource.MoveNext()
@@ -219,7 +220,7 @@ Partial Public Class NASSCOValidate
                                 LogDataProblem(mCurrentInspectionNameProc, msg, DataProblem.dpProcedural, False, mCurrentInspectionTypeProc, InspectionID)
                             End If
                         Else
-                            If dblDistance < 3.3 Then
+                            If dblDistance < 3.3F Then
                                 msg = "The continuous defect " & aStartDefect.ConditionCode & " [" & aStartDefect.ContinuousCode & "] must extend at least 3.3 feet (1 meter).  Current distance: " _
                                     & Format(dblDistance, "0.0") & " ft."
                                 ' Imperial spans from 3.0 to 3.2 ft are logged as dpUnclear, and
@@ -289,7 +290,7 @@ Partial Public Class NASSCOValidate
             End If
 
         Catch ex As Exception
-
+            If recSource IsNot Nothing AndAlso recSource.State = ADODB.ObjectStateEnum.adStateOpen Then recSource.Close()
         End Try
 
     End Sub
@@ -313,6 +314,7 @@ Partial Public Class NASSCOValidate
 
             recProb.MoveNext()
         End While
+        If recProb.State = ADODB.ObjectStateEnum.adStateOpen Then recProb.Close()
 
 
         strSQL = "SELECT * FROM LinearMeasurements"
@@ -586,7 +588,7 @@ Partial Public Class NASSCOValidate
             mfntTitle = New Font(BackupFontFamily, 18, FontStyle.Bold)
         End If
         If mfntSection.FontFamily.Name <> PrefFontFamily Then
-            mfntSection = New Font(BackupFontFamily, 18, FontStyle.Bold)
+            mfntSection = New Font(BackupFontFamily, 12, FontStyle.Bold)
         End If
 
     End Sub
