@@ -204,6 +204,7 @@ Partial Public Class NASSCOValidate
                 ' The field name is taken from the quoted part of the message. If the qualified
                 ' name is not a recordset field, the text after the first dot is tried instead.
                 Dim FieldName As String = FieldNameParse(strError)
+                Dim strRequiredMsg As String = strError
                 If Not FieldExists(rsDest, FieldName) Then
                     strRetValue = FieldName.Split(".")(1)
                     If FieldExists(rsDest, strRetValue) Then FieldName = strRetValue
@@ -214,10 +215,10 @@ Partial Public Class NASSCOValidate
                 End If
 
                 'this is where we can assign a default value to incorrectly formated required fields
-                If strError.Contains("MH_Conditions.Distance") Then
+                If strRequiredMsg.Contains("MH_Conditions.Distance") Then
                     rsDest.Fields("Distance").Value = 0
                     bolResume = True
-                ElseIf strError.Contains("MH_Connections.Special_Condition") Then
+                ElseIf strRequiredMsg.Contains("MH_Connections.Special_Condition") Then
                     ' Manhole connection problems are prefixed with the current connection name so
                     ' they can be told apart within one inspection.
                     strError = Me.mCurrentMHConNameStruct & ": " & strError
