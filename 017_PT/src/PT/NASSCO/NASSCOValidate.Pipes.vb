@@ -151,9 +151,12 @@ Partial Public Class NASSCOValidate
                     Do Until rsLACP_Inspections.EOF
                         mCurrentInspectionNameProc = _
                             NASSCOInspectionName(rsLACP_Inspections, InspectionTypes.itLateral)
-                        ' Unlike the mainline read, a missing or unreadable IsImperial here is not
-                        ' caught.
-                        mbIsMetric = Not CBool(rsLACP_Inspections.Fields("IsImperial").Value)
+                        ' A missing or unreadable IsImperial here is treated as imperial.
+                        Try
+                            mbIsMetric = Not CBool(rsLACP_Inspections.Fields("IsImperial").Value)
+                        Catch ex
+                            mbIsMetric = False
+                        End Try
                         If mbValidateLorriLia Then
                             Call ValidateNASSCOPipeHeaderProcedural(mconSource, _
                                  rsLACP_Inspections.Fields("Connections.ConnectionID").Value)
@@ -176,6 +179,7 @@ Partial Public Class NASSCOValidate
                     Loop
                     rsLACP_Inspections.Close()
                 End If
+                mCurrentInspectionNameProc = NASSCOInspectionName(rsInspections, InspectionTypes.itMainline)
                 RaiseEvent InspectionAnalyzed(mCurrentInspectionNameProc)
 
                 ' Cancellation is only checked between mainlines, after that mainline's laterals
@@ -224,6 +228,7 @@ Partial Public Class NASSCOValidate
 
                         rsRunsConns.MoveNext()
                     Loop
+                    rsRunsConns.Close()
                 Else
                     ' rsLACP_Inspections was closed after counting and after each per-mainline
                     ' use, so it can be reopened here on the whole table.
@@ -284,9 +289,9 @@ Partial Public Class NASSCOValidate
                 If rsLACP_Inspections.State = 1 Then rsLACP_Inspections.Close()
 
                 rsLACP_Inspections = Nothing
-                If rsInspections.State = 1 Then rsInspections.Close()
-                rsInspections = Nothing
             End If
+            If rsInspections.State = 1 Then rsInspections.Close()
+            rsInspections = Nothing
 
             ' The invalid and non-compliant events depend on the flags read after
             ' WarningLevelCheck, and both events can be raised in one run.
@@ -338,10 +343,11 @@ Partial Public Class NASSCOValidate
                     .Mode = ADODB.ConnectModeEnum.adModeReadWrite
                     Try
                         .Open()
+                        lbSuccess = True
                     Catch ex As Exception
                         System.Windows.Forms.MessageBox.Show(ex.Message, "Error opening DB connection")
+                        mconDest = Nothing
                     End Try
-                    lbSuccess = True
                 Else
                     mconDest = Nothing
                     lbSuccess = False
@@ -477,6 +483,10 @@ Partial Public Class NASSCOValidate
                                         End If
                                     End If
                                 Catch ex As Exception
+                                    Call LogDataProblem(mCurrentInspectionNameStruct, _
+                                        "The value of field [" & fld.Name & "] could not be transferred: " & ex.Message, _
+                                        DataProblem.dpStructural, False, _
+                                        mCurrentInspectionTypeStruct, lngInpectionIDSource)
                                 End Try
 
                             End If
@@ -513,6 +523,7 @@ Partial Public Class NASSCOValidate
                         Call System.Windows.Forms.Application.DoEvents()
 
                         mCurrentInspectionTypeStruct = InspectionTypes.itMainline
+                        mCurrentInspectionNameStruct = NASSCOInspectionName(rsSource, InspectionTypes.itMainline)
                         RaiseEvent InspectionAnalyzed(mCurrentInspectionNameStruct)
 
                         ' Checked after this mainline's incidents and laterals are done. A
@@ -538,6 +549,12 @@ Partial Public Class NASSCOValidate
                 Call WarningLevelCheck()
             Catch ex1 As Exception
                 System.Windows.Forms.MessageBox.Show(ex1.Message, "Error during structural validation")
+                If rsSource IsNot Nothing AndAlso rsSource.State = 1 Then rsSource.Close()
+                If rsDest IsNot Nothing AndAlso rsDest.State = 1 Then
+                    ' EditMode 0 is adEditNone.
+                    If rsDest.EditMode <> 0 Then rsDest.CancelUpdate()
+                    rsDest.Close()
+                End If
             End Try
             ' State 1 is adStateOpen. mconDest is cleared so the next run opens a fresh
             ' connection.
@@ -594,6 +611,7 @@ Partial Public Class NASSCOValidate
                         If rsCheck.RecordCount = 0 Then
                             lbSkipLateralImport = True
                         End If
+                        rsCheck.Close()
                     Else
 
                         ' I'm rewriting this fix from 4.2 to 4.3 because
