@@ -228,12 +228,12 @@ Partial Public Class NASSCOValidate
     Private Sub LateralFieldLoop(ByRef rsSourceLaterals As ADOR.Recordset, _
                                  ByRef rsDestLaterals As ADOR.Recordset, _
                                  ByVal MainlineIDdest As Long)
-        ' Any exception that reaches the outer Catch skips the Update, InspectionAnalyzed and the
-        ' progress increment for this lateral. Nothing is logged.
+        ' Any exception that reaches the outer Catch skips the Update for this lateral and is
+        ' logged as a structural problem.
+        Dim LateralID As Long
         Try
             Dim success As Boolean
             Dim first As Boolean
-            Dim LateralID As Long
             Dim fieldnamestring As String
             ' LorriLia sources may name the key ConnectionID, Connections.ConnectionID or
             ' RunsConns.ConnectionID depending on the query. If none of these exists, LateralID
@@ -319,15 +319,14 @@ Partial Public Class NASSCOValidate
                     End If
                 End Try
             Loop
-            ' Raised and counted whether or not Update succeeded, so progress always moves by one
-            ' lateral.
-            RaiseEvent InspectionAnalyzed(mCurrentInspectionNameStruct)
-
-            IncrementProgressStruct()
-
         Catch ex As Exception
-            'do nothing
+            LogDataProblem(mCurrentInspectionNameStruct, ex.Message, DataProblem.dpStructural, True, InspectionTypes.itLateral, LateralID)
         End Try
+        ' Raised and counted whether or not Update succeeded, so progress always moves by one
+        ' lateral.
+        RaiseEvent InspectionAnalyzed(mCurrentInspectionNameStruct)
+
+        IncrementProgressStruct()
 
     End Sub
 
