@@ -165,6 +165,8 @@ Namespace PT.NASSCO
                     End If
 
                     rsConditions.Open(strSQL, conPACPData, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
+                    If rsConditions.RecordCount > 0 Then blnHasMWL = True
+                    rsConditions.Close()
                 End If
 
                 If mbValidateLorriLia Then
@@ -458,7 +460,7 @@ Namespace PT.NASSCO
                     'Strict mode checks
 110:
                     lngTotalLength = 0
-                    lngTotalLength = rsMaterial.Fields(NASSCOFieldName("Total_Length")).Value
+                    If Not IsDBNull(rsMaterial.Fields(NASSCOFieldName("Total_Length")).Value) Then lngTotalLength = rsMaterial.Fields(NASSCOFieldName("Total_Length")).Value
 
 112:
                     ' Rounded to one decimal so the comparison ignores float noise. For example,
@@ -482,12 +484,19 @@ Namespace PT.NASSCO
 
                         Else
 116:
-                            ' This branch reads Conditions for both lateral and mainline
-                            ' inspections.
-                            strSQL = "SELECT * " & _
-                             "FROM Conditions " & _
-                                "WHERE InspectionID = " & InspectionID & " " & _
-                                "ORDER BY Distance DESC"
+                            ' Laterals read LACP_Conditions and mainline inspections read
+                            ' Conditions.
+                            If mCurrentInspectionTypeProc = InspectionTypes.itLateral Then
+                                strSQL = "SELECT * " & _
+                                 "FROM LACP_Conditions " & _
+                                    "WHERE InspectionID = " & InspectionID & " " & _
+                                    "ORDER BY Distance DESC"
+                            Else
+                                strSQL = "SELECT * " & _
+                                 "FROM Conditions " & _
+                                    "WHERE InspectionID = " & InspectionID & " " & _
+                                    "ORDER BY Distance DESC"
+                            End If
                         End If
 118:
                         Dim rsSegmentData As New ADOR.Recordset
@@ -521,6 +530,7 @@ Namespace PT.NASSCO
 
                             End If
                         End If
+                        rsSegmentData.Close()
                     End If
 132:
 
@@ -548,7 +558,7 @@ Namespace PT.NASSCO
                             blnHasAdditionalInfo = True
                         Else
 142:
-                            If Len(rsMaterial.Fields("Additional_Info")) = 0 Then
+                            If Len(rsMaterial.Fields("Additional_Info").Value.ToString) = 0 Then
 144:
                                 blnHasAdditionalInfo = True
                             End If
@@ -598,9 +608,9 @@ Namespace PT.NASSCO
                         ' The height column is named differently in each database format
                         If mbValidateLorriLia Then
                             ' The height column is named differently in the two database formats.
-                            sngPipeHeight = rsMaterial.Fields("Height_(Diameter)").Value
+                            If Not IsDBNull(rsMaterial.Fields("Height_(Diameter)").Value) Then sngPipeHeight = rsMaterial.Fields("Height_(Diameter)").Value
                         Else
-                            sngPipeHeight = rsMaterial.Fields("Height").Value
+                            If Not IsDBNull(rsMaterial.Fields("Height").Value) Then sngPipeHeight = rsMaterial.Fields("Height").Value
                         End If
 
                         ' This is an exact Single comparison. Height 12 with width 12.5 is
