@@ -61,7 +61,7 @@ Partial Public Class NASSCOValidate
         ' LorriLia-native files skip all reversal checks.
         If Not mbValidateLorriLia Then
 100:        If msngValidationMajorVersion > 2 And My.Settings.ImportStrict = True Then
-102:            strQuery = "SELECT * FROM Inspections WHERE Reverse_Setup = " & InspectionID
+102:            strQuery = "SELECT * FROM Inspections WHERE InspectionID IN (SELECT Reverse_Setup FROM Inspections WHERE InspectionID = " & InspectionID & ")"
 104:            guidClass = New System.Guid("00000535-0000-0010-8000-00AA006D2EA4")
                 ' A static cursor is used so RecordCount holds the real row count; the exactly-one
                 ' and zero/many tests depend on it.
@@ -72,7 +72,7 @@ Partial Public Class NASSCOValidate
                         ' Find & fetch the reversed survey
 112:                    strQuery = "SELECT * FROM Inspections WHERE InspectionID = " & InspectionID
 114:                    guidClass = New System.Guid("00000535-0000-0010-8000-00AA006D2EA4")
-                        ' Opened only when exactly one survey names this one in Reverse_Setup and
+                        ' Opened only when the survey named in this one's Reverse_Setup is found and
                         ' that survey has the lower InspectionID. It is closed once the field
                         ' comparisons are done.
                         rsInspection = New ADOR.Recordset
@@ -281,12 +281,12 @@ ErrorHandler:
     ''' requested name, it returns 2.
     ''' </summary>
     Private Function GetExchangeVersionLorriLia(ByVal bMH As Boolean, ByVal filePath As String) As Single
+        Dim connection As ADODB.Connection = Nothing
 
         Try
             Dim sVersion As Single
             Dim rsInfo As ADOR.Recordset
             Dim strQuery As String
-            Dim connection As ADODB.Connection
 
             Dim guidClass As System.Guid = New System.Guid("00000535-0000-0010-8000-00AA006D2EA4")
             rsInfo = New ADOR.Recordset
@@ -354,6 +354,9 @@ ErrorHandler:
             Return sVersion
         Catch ex As Exception
             MessageBox.Show("Error getting NASSCO Exchange Version: " & ex.Message)
+            If connection IsNot Nothing AndAlso connection.State = 1 Then
+                connection.Close()
+            End If
             Return 0
         End Try
     End Function
@@ -362,12 +365,12 @@ ErrorHandler:
     ''' Unlike the LorriLia reader, this one has no provider fallback and no password.
     ''' </summary>
     Private Function GetExchangeVersionNASSCO(ByVal bMH As Boolean, ByVal filePath As String) As Single
+        Dim connection As ADODB.Connection = Nothing
 
         Try
             Dim sVersion As Single
             Dim rsInfo As ADOR.Recordset
             Dim strQuery As String
-            Dim connection As ADODB.Connection
 
             Dim guidClass As System.Guid = New System.Guid("00000535-0000-0010-8000-00AA006D2EA4")
             rsInfo = New ADOR.Recordset
@@ -425,6 +428,9 @@ ErrorHandler:
 
         Catch ex As Exception
             MessageBox.Show("Error getting NASSCO Exchange Version: " & ex.Message)
+            If connection IsNot Nothing AndAlso connection.State = 1 Then
+                connection.Close()
+            End If
             Return 0
         End Try
 
