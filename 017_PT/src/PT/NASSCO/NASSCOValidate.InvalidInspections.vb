@@ -158,6 +158,11 @@ Partial Public Class NASSCOValidate
 
             rsConnections.Close()
         Catch ex As Exception
+            sLogString = "Pipe connection numbering could not be checked: " & ex.Message
+            LogDataProblem(mCurrentInspectionNameProc, sLogString, DataProblem.dpProcedural, True, _
+                InspectionTypes.itMHConnection, MHID)
+        Finally
+            If rsConnections.State = ADODB.ObjectStateEnum.adStateOpen Then rsConnections.Close()
         End Try
     End Sub
 
