@@ -63,7 +63,8 @@ Public Class ValidationTests
     ' no width, nor a circular manhole connection a Diam_2; a square cover (the template's
     ' Cover_Shape list offers it) is a valid shape. A manhole entered in the MACP header is valid,
     ' whatever the case of its values (Jet compares without case), and so are its exported
-    ' connections; a value in no list is not.
+    ' connections; a value in no list is not, in the header or in the manhole's own conditions
+    ' and connections.
     <Fact>
     Public Sub Circular_pipes_and_connections_need_one_dimension_and_a_square_cover_is_valid()
         Dim dir = NewFolder("circular")
@@ -79,7 +80,7 @@ Public Class ValidationTests
         Dim r = Validate(ptd, False, True)
         Dim manhole = ProblemsOf(r, 5)
         Assert.DoesNotContain(manhole, Function(p) p.Contains("Diam_2"))
-        Assert.DoesNotContain(manhole, Function(p) p.Contains("Invalid"))
+        Assert.Equal({"Invalid MACP Code: 'MWL' (DetailID = 30)", "Connection Pipe #1 (Incoming): Invalid Pipe Connection Material 'PVC'", "Connection Pipe #2 (Outgoing): Invalid Pipe Connection Material 'VCP'"}, manhole.Where(Function(p) p.Contains("Invalid")).ToArray())
         Assert.Contains("Invalid Weather value: 'Foggy'", ProblemsOf(r, 6))
         Dim mdb = Path.Combine(dir, "MH.mdb")
         Using nx As New NASSCOExchange

@@ -175,8 +175,8 @@ Partial Public Class NASSCOValidate
                     End If
 
                     If mbValidateLorriLia Then
-                        ' LorriLia sources key manholes by MHID. The source ID is used only to tag
-                        ' log entries; target rows are linked by NewInspectionID.
+                        ' LorriLia sources key manholes by MHID. The source ID tags log entries and
+                        ' selects the source child rows; target rows are linked by NewInspectionID.
                         InspectionID = rsManhole.Fields("MHID").Value
                     Else
                         InspectionID = rsManhole.Fields("InspectionID").Value
@@ -566,9 +566,13 @@ Partial Public Class NASSCOValidate
                                 ' valid value is not copied by this branch.
                                 If msngValidationMajorVersion >= 6 Then
                                     If NASSCOValueValidate("Valid_CI_EOS", fldCurrent.Value, rsManhole2.Fields(fldCurrent.Name)) = False Then
-                                        strText = "Invalid Evidence of Surcharge Value: '" & fldCurrent.Value.ToString & "'"
+                                        If fldCurrent.Name = "Evidence_Surcharge" Then
+                                            strText = "Invalid Evidence of Surcharge Value: '" & fldCurrent.Value.ToString & "'"
+                                        Else
+                                            strText = "Invalid Channel Installed Value: '" & fldCurrent.Value.ToString & "'"
+                                        End If
                                         LogDataProblem(mCurrentInspectionNameStruct, strText, DataProblem.dpStructural, True, InspectionTypes.itManhole, InspectionID)
-                                        rsManhole2.Fields("Evidence_Surcharge").Value = "No"
+                                        rsManhole2.Fields(fldCurrent.Name).Value = "No"
                                     End If
                                 Else
                                     ' Before version 6 these are Boolean. Only the text "Not
@@ -580,6 +584,7 @@ Partial Public Class NASSCOValidate
                                         Else
                                             strText = "Invalid Channel Installed Value: 'Not Known'.  Substitution: [False]"
                                         End If
+                                        LogDataProblem(mCurrentInspectionNameStruct, strText, DataProblem.dpStructuralWithReplacement, True, InspectionTypes.itManhole, InspectionID)
                                         rsManhole2.Fields(fldCurrent.Name).Value = False
                                     End If
                                 End If
@@ -682,7 +687,7 @@ Partial Public Class NASSCOValidate
 
                         'Copy MH_Conditions Data to 'IF' statement based on IsLorrilia.  Inspection ID vs. MHID
                         If mbValidateLorriLia Then
-                            sSQL = "SELECT * FROM Details WHERE MHID = " & NewInspectionID
+                            sSQL = "SELECT * FROM Details WHERE MHID = " & InspectionID
                             ' rsDetails and rsConditions are reopened for every manhole. They must
                             ' be closed after the loop, because Open on an already open Recordset
                             ' raises an error.
@@ -693,7 +698,7 @@ Partial Public Class NASSCOValidate
                             rsConditions.Open(sSQL, mconDest, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
                         Else
                             'Open Source MH_Conditions (Inspection Conditions)
-                            sSQL = "SELECT * FROM MH_Conditions WHERE InspectionID = " & NewInspectionID
+                            sSQL = "SELECT * FROM MH_Conditions WHERE InspectionID = " & InspectionID
                             rsDetails.Open(sSQL, mconSource, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
                             sSQL = "MH_Conditions"
                             rsConditions.Open(sSQL, mconDest, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
@@ -745,11 +750,16 @@ Partial Public Class NASSCOValidate
                                             ' A null or invalid condition code with no differing
                                             ' substitution is stored as "MGO".
                                             If IsDBNull(fldCurrentPipe.Value) Then
-                                                LogDataProblem(mCurrentInspectionNameStruct, "The field MACP_Code is required and must contain a valid MACP Condition Code. (ConditionID = " & rsDetails.Fields("ConditionID").Value.ToString & ")", DataProblem.dpStructural, False, InspectionTypes.itManhole, InspectionID)
+                                                If mbValidateLorriLia Then
+                                                    LogDataProblem(mCurrentInspectionNameStruct, "The field MACP_Code is required and must contain a valid MACP Condition Code. (DetailID = " & rsDetails.Fields("DetailID").Value.ToString & ")", DataProblem.dpStructural, False, InspectionTypes.itManhole, InspectionID)
+                                                Else
+                                                    LogDataProblem(mCurrentInspectionNameStruct, "The field MACP_Code is required and must contain a valid MACP Condition Code. (ConditionID = " & rsDetails.Fields("ConditionID").Value.ToString & ")", DataProblem.dpStructural, False, InspectionTypes.itManhole, InspectionID)
+                                                End If
                                                 rsConditions.Fields("MACP_Code").Value = "MGO"
                                             Else
                                                 If NASSCOValueValidate("Valid_MH_Codes", fldCurrentPipe.Value, rsConditions.Fields("MACP_Code")) = False Then
                                                     strText = "Invalid MACP Code: '" & fldCurrentPipe.Value.ToString & "'"
+                                                    WriteLine = False
                                                     strMsg = SubstituteValue("MACP_Code", fldCurrentPipe.Value.ToString, msngValidationMajorVersion)
                                                     If Not (fldCurrentPipe.Value.ToString = strMsg) Then WriteLine = True : strText = strText & ".  Substitution: '" & strMsg & "'"
                                                     If WriteLine Then
@@ -784,7 +794,7 @@ Partial Public Class NASSCOValidate
                                                 End If
                                                 Select Case com2.ErrorCode
                                                     Case &H80020005
-                                                        LogDataProblem(mCurrentInspectionNameStruct, TypeMismatchDescription(rsManhole2.Fields(fldCurrentPipe.Name), fldCurrentPipe), DataProblem.dpStructural, False, InspectionTypes.itManhole, InspectionID)
+                                                        LogDataProblem(mCurrentInspectionNameStruct, TypeMismatchDescription(rsConditions.Fields(NASSCOFieldName(fldCurrentPipe.Name)), fldCurrentPipe), DataProblem.dpStructural, False, InspectionTypes.itManhole, InspectionID)
                                                     Case Else
                                                         LogDataProblem(mCurrentInspectionNameStruct, com2.Message, DataProblem.dpStructural, False, InspectionTypes.itManhole, InspectionID)
                                                 End Select
@@ -818,9 +828,9 @@ Partial Public Class NASSCOValidate
 
                         'Copy MH_Connections Data to new table
                         If mbValidateLorriLia Then
-                            sSQL = "SELECT * FROM MHRuns WHERE MHID = " & NewInspectionID
+                            sSQL = "SELECT * FROM MHRuns WHERE MHID = " & InspectionID
                         Else
-                            sSQL = "SELECT * FROM MH_Connections WHERE InspectionID = " & NewInspectionID
+                            sSQL = "SELECT * FROM MH_Connections WHERE InspectionID = " & InspectionID
                         End If
                         ' Connection rows are selected by the same ID used for the conditions. The
                         ' whole target MH_Connections table is opened for appending.
@@ -1027,10 +1037,18 @@ Partial Public Class NASSCOValidate
                 Catch com7
                 End Try
 
-                ' An exception anywhere in the copy loop ends the loop with nothing logged, and
-                ' the Close calls inside this Try are skipped.
+                ' An exception anywhere in the copy loop ends the loop; it is logged, and the
+                ' recordsets and connection still open are closed in the Catch.
                 rsManhole.Close()
             Catch ex5
+                LogDataProblem(mCurrentInspectionNameStruct, ex5.Message, DataProblem.dpStructural, True, InspectionTypes.itManhole, InspectionID)
+                Try
+                    If rsDetails.State = 1 Then rsDetails.Close()
+                    If rsLines.State = 1 Then rsLines.Close()
+                    If rsManhole.State = 1 Then rsManhole.Close()
+                    If mconDest.State = 1 Then mconDest.Close()
+                Catch ex
+                End Try
             End Try
         End If
 
