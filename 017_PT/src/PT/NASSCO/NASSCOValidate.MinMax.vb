@@ -41,6 +41,7 @@ Partial Public Class NASSCOValidate
         If rs.RecordCount > 0 Then
             'Data Exists in the CONDITIONS table...
             InspectionDataExists = True
+            rs.Close()
             Exit Function
         End If
         rs.Close()
@@ -59,6 +60,7 @@ Partial Public Class NASSCOValidate
         If rs.RecordCount > 0 Then
             'Data Exists in the CONNECTIONS table...
             InspectionDataExists = True
+            rs.Close()
             Exit Function
         End If
         rs.Close()
@@ -77,6 +79,7 @@ Partial Public Class NASSCOValidate
         ' A row whose Frame_Seal_Inflow and Chimney_InI are both empty counts as having no data.
         blnExists = rs.Fields("Frame_Seal_Inflow").Value.ToString.Length > 0
         blnExists = blnExists Or rs.Fields("Chimney_InI").Value.ToString.Length > 0
+        rs.Close()
 
         Return blnExists
 
@@ -290,15 +293,14 @@ Partial Public Class NASSCOValidate
                 If CBool(rs.Fields("NearestEighth").Value) Then
                     If strDecimals.Length > 0 Then
                         'The value has decimals...
-                        If sngInvalid = Val(strDecimals) / 0.125 Then
-                            If sngInvalid <> Int(sngInvalid) Then
-                                LogDataProblem(mCurrentInspectionNameProc, _
-                                    ErrorPrefix & "The [" & FieldName & "] value " & dbValue & _
-                                    " is considered 'too accurate'.  The measurement must be " & _
-                                    "rounded to the nearest 1/8 inch for compliance.", _
-                                    DataProblem.dpProceduralFoolish, _
-                                    Not blnFieldExists, mCurrentInspectionTypeProc, InspectionID)
-                            End If
+                        sngInvalid = CSng(Val("0." & strDecimals) / 0.125)
+                        If sngInvalid <> Int(sngInvalid) Then
+                            LogDataProblem(mCurrentInspectionNameProc, _
+                                ErrorPrefix & "The [" & FieldName & "] value " & dbValue & _
+                                " is considered 'too accurate'.  The measurement must be " & _
+                                "rounded to the nearest 1/8 inch for compliance.", _
+                                DataProblem.dpProceduralFoolish, _
+                                Not blnFieldExists, mCurrentInspectionTypeProc, InspectionID)
                         End If
                     End If
                 End If
@@ -310,6 +312,10 @@ Partial Public Class NASSCOValidate
             rs.Close()
         Catch ex As Exception
             'Disregard this partial record!
+            Try
+                rs.Close()
+            Catch exClose As Exception
+            End Try
         End Try
 
         rs = Nothing
@@ -657,7 +663,7 @@ skip4:
 
         ' The range checks need both coordinates present and both columns readable.
         If blnNorthing And blnEasting And blnGoodType Then
-            If sngNorthing = 1 And sngEasting = 0 Then
+            If sngNorthing = 0 And sngEasting = 0 Then
                 Dim strNorthing As String = Format(sngNorthing, "0.00000°N")
                 Dim strEasting As String = Format(sngEasting, "0.00000°E")
 
