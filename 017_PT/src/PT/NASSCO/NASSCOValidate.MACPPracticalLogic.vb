@@ -286,7 +286,7 @@ Partial Public Class NASSCOValidate
                                     End If
                                 End If
                             Else
-                                If msngValidationMajorVersion >= 6.0 Then
+                                If msngValidationMajorVersion >= 6.0 AndAlso Not HasData(rs.Fields("Frame_Seal_Inflow").Value) Then
                                     LogDataProblem(mCurrentInspectionNameProc, "The field [Frame_Seal_Inflow] is required.", DataProblem.dpProcedural, True, InspectionTypes.itManhole, InspectionID)
                                 End If
                             End If
