@@ -106,12 +106,18 @@ Partial Public Class NASSCOValidate
 
                 Dim strNewDate As String = strDay & "-" & strMonth & "-" & strYear
 
-                Return New Date(CInt(strYear), CInt(strMonth), CInt(strDay))
+                Try
+                    Return New Date(CInt(strYear), CInt(strMonth), CInt(strDay))
+                Catch
+                    If bStructural = False Then _
+                                LogDataProblem(mCurrentInspectionNameProc, "Invalid Date: " & strDate, DataProblem.dpStructural, True, mCurrentInspectionTypeProc, InspectionID)
+                    Return New Date()
+                End Try
             Else
                 ' The problem is logged only for non-structural calls. The returned New Date() is
                 ' 01-Jan-0001 (Date.MinValue), and callers get it for any unreadable date.
                 If bStructural = False Then _
-                                LogDataProblem(mCurrentInspectionNameStruct, "Invalid Date: " & strDate, DataProblem.dpStructural, True, mCurrentInspectionTypeStruct, InspectionID)
+                                LogDataProblem(mCurrentInspectionNameProc, "Invalid Date: " & strDate, DataProblem.dpStructural, True, mCurrentInspectionTypeProc, InspectionID)
                 Return New Date()
             End If
         End Try
@@ -146,8 +152,12 @@ Partial Public Class NASSCOValidate
             If Not File.Exists(strPath) Then
                 strPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles), "Example Software\" & strFile)
                 If Not File.Exists(strPath) Then
-                    strFolder = CStr(GetRegValueM("MACPExchangeFolder", VariantType.String))
-                    strPath = Path.Combine(strFolder, strFile)
+                    Try
+                        strFolder = CStr(GetRegValueM("MACPExchangeFolder", VariantType.String))
+                        strPath = Path.Combine(strFolder, strFile)
+                    Catch ex As Exception
+
+                    End Try
                 End If
             End If
         Else
@@ -468,7 +478,7 @@ Partial Public Class NASSCOValidate
                     rsVer = Nothing
                 End If
             Catch ex As Exception
-
+                mstrValidationLogProc &= vbCrLf & "Logic Validation File could not be read: " & mstrLogicDB & " " & ex.Message
             End Try
         End If
 
@@ -494,12 +504,16 @@ Partial Public Class NASSCOValidate
         If Not File.Exists(mstrLogicDB) Then
             'A possibility if the MSI file is not run for final installation.
             '6.1.2 Onward -- Check application directory next.
-            mstrLogicDB = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "PACPLogicv603.src")
+            mstrLogicDB = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, str)
             If Not File.Exists(mstrLogicDB) Then
                 Dim KeyStr As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Example Software\NASSCO Exchange"
                 Dim strPath As String
-                strPath = IO.Path.GetDirectoryName(CType(Microsoft.Win32.Registry.GetValue(KeyStr, "PACPLogicFile", ""), String))
-                mstrLogicDB = IO.Path.Combine(strPath, str)
+                Try
+                    strPath = IO.Path.GetDirectoryName(CType(Microsoft.Win32.Registry.GetValue(KeyStr, "PACPLogicFile", ""), String))
+                    mstrLogicDB = IO.Path.Combine(strPath, str)
+                Catch ex As Exception
+
+                End Try
                 If Not File.Exists(mstrLogicDB) Then mstrValidationLogProc &= vbCrLf & "Missing Logic Validation File: " & strLogicFileName
             End If
         End If
