@@ -304,6 +304,7 @@ Public Class PACPGrade
         ' The connection is opened once and kept for later calls until CloseConnection.
         If (mconSource Is Nothing) Then
             bCantOpen = Not OpenConnection()
+            If bCantOpen Then mconSource = Nothing
         End If
         ' If the database cannot be opened, nothing is graded, the totals stay zeroed and
         ' InspectionGraded is not raised.
@@ -327,6 +328,7 @@ Public Class PACPGrade
                     thisIncident.PositionTo = 0 'clear
 
                     thisIncident.Dimension1 = 0 'clear
+                    thisIncident.Footage = 0 'clear
 
                     If mbolPTSource = True Then
                         strFootageFldName = "Footage"
@@ -464,6 +466,7 @@ Public Class PACPGrade
                     End If
                     .MoveNext()
                 Loop
+                .Close()
 
             End With
             If m_bWriteScores = True Then
@@ -486,7 +489,14 @@ gradeError:
                 Resume Next
             ' Error 3265 is a missing field name. Switch to the underscore spellings of the non-PT
             ' field names and retry the failing statement; the PT field names are not changed.
+            ' If they are already switched, or the source is PT, grading stops with a message.
             Case 3265 '## This change was needed because the PACP schema was changed
+                If mbolPTSource = True Or strCodeFldName = "PACP_Code" Then
+                    strMsg = "Error " & CStr(Err.Number) & ": " & Err.Description & vbCrLf & "in GradingCalc."
+                    System.Windows.Forms.Cursor.Current = Cursors.Default
+                    MessageBox.Show(strMsg, "Intercepted Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Exit Sub
+                End If
                 strCodeFldName = "PACP_Code"
                 strValuePercentFldName = "Value_Percent"
                 strValue1stDimensionFldName = "Value_1st_Dimension"
@@ -546,7 +556,12 @@ gradeError:
             rsInspection.Close()
             rsInspection = Nothing
         Catch ex As Exception
-
+            Throw
+        Finally
+            If rsInspection IsNot Nothing AndAlso rsInspection.State <> 0 Then
+                If rsInspection.EditMode <> 0 Then rsInspection.CancelUpdate()
+                rsInspection.Close()
+            End If
         End Try
     End Sub
 
@@ -556,7 +571,8 @@ gradeError:
 
     ''' <summary>
     ''' Counts clock positions covered, inclusive, wrapping past 12: 3 to 5 gives 3, and 11 to 2
-    ''' gives 13 - 11 + 2 = 4. Both zero or both equal mean the full circumference, 12. Only one end
+    ''' gives 13 - 11 + 2 = 4. Both zero mean the full circumference, 12; both equal mean that one
+    ''' position. Only one end
     ''' zero counts as a single position.
     ''' </summary>
     Private Function ClocksSpanned(ByVal iClockFrom As Integer, ByVal iClockTo As Integer) As Integer
@@ -567,7 +583,7 @@ gradeError:
         ElseIf iClockTo > 0 And iClockFrom = 0 Then
             ClocksSpanned = 1
         ElseIf iClockTo = iClockFrom Then
-            ClocksSpanned = 12
+            ClocksSpanned = 1
         ElseIf iClockTo > iClockFrom Then
             ClocksSpanned = iClockTo - iClockFrom + 1
         ElseIf iClockFrom > iClockTo Then
@@ -769,9 +785,9 @@ gradeError:
         If defectCount >= 0 And defectCount <= 9 Then
             Number2Letter = defectCount.ToString
         ElseIf defectCount > 9 And defectCount <= 139 Then
-            ' "/" is floating division, and the result is rounded, not truncated, when passed to
-            ' Chr: 12 gives 0.4 and "A", 13 gives 0.6 and "B".
-            Number2Letter = Chr(65 + ((defectCount - 10) / 5))
+            ' "\" is integer division, so each letter covers five counts: 10 to 14 give "A",
+            ' 15 to 19 give "B".
+            Number2Letter = Chr(65 + ((defectCount - 10) \ 5))
         Else
             Number2Letter = "Z"
         End If
