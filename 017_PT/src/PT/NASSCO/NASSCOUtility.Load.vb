@@ -268,7 +268,9 @@ Partial Public Class NASSCOUtility
                             ' first. An existing file is replaced.
                             IO.File.WriteAllLines(strSettingsFile, {"PACPAutoLog=" & PACPAutoLog, "AutoCloseContinuous=" & AutoCloseContinuous, "ExportToMultiSegmentDB=" & ExportToMultiSegmentDB, "ExportToInspectionFolder=" & ExportToInspectionFolder, "NASSCOFileExport=" & NASSCOFileExport, "NASSCOMHFileExport=" & NASSCOMHFileExport, "DuplicateBehavior=" & DuplicateBehavior, "MediaHandling=" & MediaHandling, "RelativePaths=" & RelativePaths})
                         Catch ex As Exception
-
+                            DialogResult = DialogResult.Abort
+                            Me.Close()
+                            Exit Sub
                         End Try
 
                         DialogResult = DialogResult.OK
@@ -331,7 +333,9 @@ Partial Public Class NASSCOUtility
 
                                 End Using
                             Catch ex As Exception
-
+                                DialogResult = DialogResult.Abort
+                                Me.Close()
+                                Exit Sub
                             End Try
                         End If
                         DialogResult = DialogResult.OK
