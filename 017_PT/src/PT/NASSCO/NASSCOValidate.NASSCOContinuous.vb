@@ -247,6 +247,11 @@ Partial Public Class NASSCOValidate
             rsComplianceLocation.Close()
         Next
 
+        fntText.Dispose()
+        fntSmall.Dispose()
+        fmtLeft.Dispose()
+        fmtRight.Dispose()
+
     End Sub
 
     ''' <summary>
@@ -429,6 +434,7 @@ Partial Public Class NASSCOValidate
                           conPACPData,
                           ADOR.CursorTypeEnum.adOpenStatic,
                           ADOR.LockTypeEnum.adLockReadOnly)
+        If rsNASSCOPACP.State <> ADOR.ObjectStateEnum.adStateOpen Then Exit Sub
         ' Set up the dictionaries to store the values
 125:    dicUnmatchedStarts = New Dictionary(Of String, String)
         dicUnmatchedFinishes = New Dictionary(Of String, String)
@@ -479,6 +485,14 @@ Partial Public Class NASSCOValidate
         End If
         For Each kvpKeyValuePair In dicUnmatchedFinishes
             strUpstreamStart = Replace(kvpKeyValuePair.Value, "F", "S")
+            If Not dicUnmatchedStarts.ContainsValue(strUpstreamStart) Then
+                LogDataProblem(mCurrentInspectionNameProc,
+                               "The code [" & Split(kvpKeyValuePair.Key, ";")(2) & "] requires a starting continuous defect.",
+                               DataProblem.dpProcedural,
+                               False,
+                               mCurrentInspectionTypeProc,
+                               InspectionID)
+            End If
         Next
         'Test if a continuous code has multiples of the same finishing tag.  'S' and 'F' are considered equal.
         Do While Not rsNASSCOPACP.EOF
@@ -487,9 +501,14 @@ Partial Public Class NASSCOValidate
                 strContinuous = rsNASSCOPACP.Fields("Continuous").Value.ToString.ToUpper
                 If Left(rsNASSCOPACP.Fields("Continuous").Value.ToString, 1) = "F" Then
                     strUpstreamStart = Replace(strContinuous, "F", "S")
-                    ' Remove returns False without an error when no entry has that key. Replace
+                    ' The first start entry whose value matches is removed. Replace
                     ' turns every F into S, so "F01" looks up "S01".
-                    dicUnmatchedStarts.Remove(strUpstreamStart)
+                    For Each kvpKeyValuePair In dicUnmatchedStarts
+                        If kvpKeyValuePair.Value = strUpstreamStart Then
+                            dicUnmatchedStarts.Remove(kvpKeyValuePair.Key)
+                            Exit For
+                        End If
+                    Next
                 End If
             End If
 
@@ -529,6 +548,7 @@ Partial Public Class NASSCOValidate
 
         Next
 
+        rsNASSCOPACP.Close()
         rsNASSCOPACP = Nothing
 
         Exit Sub
