@@ -100,13 +100,15 @@ Partial Public Class NASSCOValidate
                     mbIsMetric = Not CBool(rsInspections.Fields("IsImperial").Value)
 
                     ' A missing InspectionLevel column means Level 1. A value other than the four
-                    ' listed leaves mMHInspectionLevel as it was set before.
+                    ' listed also means Level 1.
                     If FieldExists(rsInspections, "InspectionLevel") Then
                         Select Case rsInspections.Fields("InspectionLevel").Value.ToString
                             Case "Level 1", "1"
                                 mMHInspectionLevel = 1
                             Case "Level 2", "2"
                                 mMHInspectionLevel = 2
+                            Case Else
+                                mMHInspectionLevel = 1
                         End Select
                     Else
                         mMHInspectionLevel = 1
@@ -461,6 +463,9 @@ Partial Public Class NASSCOValidate
 
         Catch ex As Exception
             mstrValidationLogProc &= vbNewLine & ex.Message
+        Finally
+            If rsConnects.State = 1 Then rsConnects.Close()
+            If rsInspections.State = 1 Then rsInspections.Close()
         End Try
 
         ' Both events may fire in the same run. They reflect the flags as they stand after
