@@ -30,6 +30,7 @@ Public Class PTTextVA
         r.Height = Me.ClientRectangle.Height - 1
 
         e.Graphics.DrawRectangle(p, r)
+        p.Dispose()
     End Sub
 
     Private Sub PTTextVA_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
