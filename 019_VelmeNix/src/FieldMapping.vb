@@ -169,6 +169,7 @@ Friend Class FieldMapping
                     ' Runs is preferred when present. Any selection raises
                     ' cboDestinationTables_SelectedIndexChanged, which lists that table's columns.
                     Me.cboDestinationTables.Text = "Runs"
+                    If Me.cboDestinationTables.SelectedIndex < 0 Then Me.cboDestinationTables.SelectedIndex = 0
                 Catch ex As Exception
                     Me.cboDestinationTables.SelectedIndex = 0
                 End Try
@@ -444,6 +445,12 @@ Friend Class FieldMapping
         Try
             If mbolDirty Then
                 If MessageBox.Show("Changing the customer will clear any changes made." & ControlChars.NewLine & "Do you want to continue?", "Lose Changes", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.No Then
+                    RemoveHandler Me.cboCustomer.SelectedIndexChanged, AddressOf cboCustomer_SelectedIndexChanged
+                    Try
+                        Me.cboCustomer.SelectedIndex = Me.cboCustomer.FindStringExact(Me.CustomerName)
+                    Finally
+                        AddHandler Me.cboCustomer.SelectedIndexChanged, AddressOf cboCustomer_SelectedIndexChanged
+                    End Try
                     Exit Sub
                 End If
             End If
