@@ -61,7 +61,9 @@ Public Class ActivePOD
                             Dim strCommData As String = ""
                             ' bolDelay is False here, so this thread neither sleeps between bytes
                             ' nor pumps messages. It only takes what is already buffered.
-                            strData += GetCommData(strCommData, False)
+                            SyncLock Me
+                                strData += GetCommData(strCommData, False)
+                            End SyncLock
                             strCurrentCommData += strCommData
                             ' Signed devices send a sign followed by five digits in tenths, six
                             ' characters in all.
@@ -85,11 +87,11 @@ Public Class ActivePOD
                                         SetLocation = Convert.ToSingle(Val(strData.Substring(intNegSignPosition, 6))) / 10
                                         strData = strData.Substring(intNegSignPosition + 6)
                                         strCurrentCommData = strCurrentCommData.Substring(strCurrentCommData.LastIndexOf("-") + 6)
-                                    ElseIf intPosSignPosition + 6 <= strData.Length Then
+                                    ElseIf intPosSignPosition >= 0 And intPosSignPosition + 6 <= strData.Length Then
                                         SetLocation = Convert.ToSingle(Val(strData.Substring(intPosSignPosition, 6))) / 10
                                         strData = strData.Substring(intPosSignPosition + 6)
                                         strCurrentCommData = strCurrentCommData.Substring(strCurrentCommData.LastIndexOf("+") + 6)
-                                    ElseIf intNegSignPosition + 6 <= strData.Length Then
+                                    ElseIf intNegSignPosition >= 0 And intNegSignPosition + 6 <= strData.Length Then
                                         SetLocation = Convert.ToSingle(Val(strData.Substring(intNegSignPosition, 6))) / 10
                                         strData = strData.Substring(intNegSignPosition + 6)
                                         strCurrentCommData = strCurrentCommData.Substring(strCurrentCommData.LastIndexOf("-") + 6)
@@ -132,7 +134,7 @@ Public Class ActivePOD
             ' everything from it to the end. A closed pair is removed. Any exception returns the
             ' text as it stands.
             Do Until Data.IndexOf("{") < 0 And Data.IndexOf("}") < 0
-                If Data.IndexOf("}") < Data.IndexOf("{") And Data.IndexOf("}") >= 0 Then
+                If (Data.IndexOf("}") < Data.IndexOf("{") Or Data.IndexOf("{") < 0) And Data.IndexOf("}") >= 0 Then
                     Data = Data.Substring(Data.IndexOf("}") + 1)
                 ElseIf Data.IndexOf("{") >= 0 And Data.IndexOf("}") < 0 Then
                     Data = Data.Substring(0, Data.IndexOf("{"))
@@ -223,9 +225,9 @@ Public Class ActivePOD
                                 Data = Data.Substring(1)
                             End Try
                         Loop
+                        ' The reply is read inside the lock, with the delayed per-byte read.
+                        If bolReturnValue = True Then GetCommData(strReturnValue, True)
                     End SyncLock
-                    ' The reply is read outside the lock, with the delayed per-byte read.
-                    If bolReturnValue = True Then GetCommData(strReturnValue, True)
                     bolReturn = True
                 End If
             End If
@@ -726,6 +728,9 @@ Public Class ActivePOD
                     Else
                         SendCommData("{P" & (msngLocation * 10).ToString("00000"))
                     End If
+                End If
+                If Compensation.Enabled = True Then
+                    msngLocation = Convert.ToSingle((Compensation.Value * msngLocation).ToString("0.0"))
                 End If
                 RaiseEvent LocationChanged()
             End If
