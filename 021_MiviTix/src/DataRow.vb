@@ -230,8 +230,8 @@ Public Class DataRow
                                 'This line contains a segment that may be dynamically filled in with data
                                 If Not Me.ShowDynamicLabels Then
                                     strTempString = strLines(intPos)
-                                    Do Until strTempString.IndexOf("[") < 0 And strTempString.IndexOf("]") < 0
-                                        strTempString = strTempString.Replace(strTempString.Substring(strTempString.IndexOf("["), strTempString.IndexOf("]") - strTempString.IndexOf("[") + 1), "")
+                                    Do Until strTempString.IndexOf("[") < 0 OrElse strTempString.IndexOf("]", strTempString.IndexOf("[")) < 0
+                                        strTempString = strTempString.Replace(strTempString.Substring(strTempString.IndexOf("["), strTempString.IndexOf("]", strTempString.IndexOf("[")) - strTempString.IndexOf("[") + 1), "")
                                     Loop
                                     SplitString(strTempString, strDisplayableData)
                                 Else
@@ -374,7 +374,7 @@ Public Class DataRow
                                         strData &= strData2.Substring(0, strData2.LastIndexOf(")", AvailableColumns - 1)) & vbCrLf
                                         strData2 = strData2.Substring(strData2.LastIndexOf(")", AvailableColumns - 1) + 1)
                                     Case strData2.LastIndexOf("(", AvailableColumns - 1) > 0
-                                        strData &= strData2.Substring(0, strData2.LastIndexOf("(", AvailableColumns - 1) - 1) & vbCrLf
+                                        strData &= strData2.Substring(0, strData2.LastIndexOf("(", AvailableColumns - 1)) & vbCrLf
                                         strData2 = strData2.Substring(strData2.LastIndexOf("(", AvailableColumns - 1))
                                     Case strData2.LastIndexOf("=", AvailableColumns - 1) >= 0
                                         strData &= strData2.Substring(0, strData2.LastIndexOf("=", AvailableColumns - 1)) & vbCrLf
@@ -398,7 +398,7 @@ Public Class DataRow
                                         strData &= strData2.Substring(0, strData2.LastIndexOf("%", AvailableColumns - 1)) & vbCrLf
                                         strData2 = strData2.Substring(strData2.LastIndexOf("%", AvailableColumns - 1) + 1)
                                     Case strData2.LastIndexOf("$", AvailableColumns - 1) > 0
-                                        strData &= strData2.Substring(0, strData2.LastIndexOf("$", AvailableColumns - 1) - 1) & vbCrLf
+                                        strData &= strData2.Substring(0, strData2.LastIndexOf("$", AvailableColumns - 1)) & vbCrLf
                                         strData2 = strData2.Substring(strData2.LastIndexOf("$", AvailableColumns - 1))
 
                                     ' With no break character in range, the text is cut hard at
