@@ -465,6 +465,12 @@ Public Class [DisplayData]
             For Each currIDataRow In mcolRows
                 ' Listeners see every row before the list is emptied.
                 RaiseEvent RowRemoving(currIDataRow)
+                Dim actRow As DataRow = CType(currIDataRow, DataRow)
+                RemoveHandler actRow.RawDataChanged, AddressOf DataChanged
+                RemoveHandler actRow.ColorChanged, AddressOf DataColorChanged
+                RemoveHandler actRow.ShowDynamicChanged, AddressOf DataDynamicChanged
+                RemoveHandler actRow.DataRequest, AddressOf RowDataRequest
+                RemoveHandler actRow.ColumnChange, AddressOf ColumnChange
             Next
             mcolRows.Clear()
         Catch ex1 As Threading.ThreadAbortException
