@@ -126,6 +126,8 @@ Public Class ISTOSD
         Catch ex As Exception
             'Exception test failed
             bolOK = False
+            ErrorType = ILocationChanged.ErrorType.Other
+            ErrorText = ex.Message
         End Try
     End Sub
 
@@ -307,6 +309,7 @@ Public Class ISTOSD
                 Else
                     ' Wait for any running session
                     Do While objPrintThread.IsAlive
+                        If System.Threading.Monitor.IsEntered(Me) Then Exit Sub
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(1)
                     Loop
@@ -665,6 +668,8 @@ Public Class ISTOSD
                         intWhitePadding = (mobjFonts.ActiveFont.Rows / 2) - intWhitePadding
                     Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
                         intWhitePadding = mobjFonts.ActiveFont.Rows - 1 - intWhitePadding
+                    Case Else
+                        intWhitePadding = 0
                 End Select
                 If intWhitePadding < 0 Then intWhitePadding = 0
                 ' Determine horizontal offset
@@ -686,12 +691,10 @@ Public Class ISTOSD
                         Select Case True
                             Case (mobjTitle.Position And ITitle.TextPosition.Center) = ITitle.TextPosition.Center
                                 ' Position bytes are the raw row and column values. A line
-                                ' longer than the offset gives a negative column, Chr throws,
-                                ' and the catch below reopens the port, so the remaining title
-                                ' lines are not drawn.
-                                SendCommand(MULTICMD & CHARPOSITION & Chr(intWhitePadding + intCount) & Chr(intStartAt - strPageData.Length / 2) & strPageData, 1, False)
+                                ' longer than the offset starts at column 0.
+                                SendCommand(MULTICMD & CHARPOSITION & Chr(intWhitePadding + intCount) & Chr(Math.Max(0, CInt(intStartAt - strPageData.Length / 2))) & strPageData, 1, False)
                             Case (mobjTitle.Position And ITitle.TextPosition.Right) = ITitle.TextPosition.Right
-                                SendCommand(MULTICMD & CHARPOSITION & Chr(intWhitePadding + intCount) & Chr(intStartAt - strPageData.Length) & strPageData, 1, False)
+                                SendCommand(MULTICMD & CHARPOSITION & Chr(intWhitePadding + intCount) & Chr(Math.Max(0, intStartAt - strPageData.Length)) & strPageData, 1, False)
                             Case Else
                                 SendCommand(MULTICMD & CHARPOSITION & Chr(intWhitePadding + intCount) & Chr(intStartAt) & strPageData, 1, False)
                         End Select
@@ -730,8 +733,12 @@ Public Class ISTOSD
                 ' Unable to dereference
             End Try
             If Not IsNothing(mobjPort) Then
-                mobjPort.Close()
-                mobjPort.Open()
+                Try
+                    mobjPort.Close()
+                    mobjPort.Open()
+                Catch
+                    ' Unable to reopen
+                End Try
             End If
         Finally
             ' bolSinglePage becomes True only after this call takes the guard. An early exit
@@ -768,10 +775,10 @@ Public Class ISTOSD
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Dim lngBreakDown As Long = 0
         Try
-            ' The disposing flag is set first so that events and Print stop sending.
-            mbolDisposing = True
             ' Clear display
             Clear()
+            ' The disposing flag is set next so that events and Print stop sending.
+            mbolDisposing = True
             If Not IsNothing(objPrintThread) Then
                 ' Wait until the print thread is completed
                 Do While objPrintThread.IsAlive
