@@ -413,6 +413,7 @@ Public Class MIRAVEL
 
                                 'flush the serial port toss out the garbage data from the buffer
                                 mobjPort.BaseStream.Flush()
+                                mobjPort.DiscardOutBuffer()
 
                                 'empty out the read buffer,
                                 'then try to send those things one last time 
@@ -1082,7 +1083,11 @@ Public Class MIRAVEL
                     End If
 
                     ' Set the length value
-                    bytLocation = System.BitConverter.GetBytes(System.Int16.Parse(System.Math.Round(Value * 10, 0)))
+                    If mobjLateral.Value Then
+                        bytLocation = System.BitConverter.GetBytes(System.Int16.Parse(System.Math.Round(Value * 10, 0)))
+                    Else
+                        bytLocation = System.BitConverter.GetBytes(CInt(System.Math.Round(Value * 10, 0)))
+                    End If
 
                     ' Send the value
                     If mobjLateral.Value Then
@@ -1092,7 +1097,7 @@ Public Class MIRAVEL
                         ' nothing is sent and no event is raised.
                         SendCommand(CommandTypes.Write, CW_SET_LC2, Chr(bytLocation(0)) & Chr(bytLocation(1)) & ControlChars.NullChar & ControlChars.NullChar, False, strData)
                     Else
-                        SendCommand(CommandTypes.Write, CW_SET_LC1, Chr(bytLocation(0)) & Chr(bytLocation(1)) & ControlChars.NullChar & ControlChars.NullChar, False, strData)
+                        SendCommand(CommandTypes.Write, CW_SET_LC1, Chr(bytLocation(0)) & Chr(bytLocation(1)) & Chr(bytLocation(2)) & Chr(bytLocation(3)), False, strData)
                     End If
 
                     ' Raise the location changed event
@@ -1142,7 +1147,8 @@ Public Class MIRAVEL
                         End If
                     End If
 
-                    If Not (menuStyle And IGOB.OverlayStyle.FootageOnly) = IGOB.OverlayStyle.FootageOnly Then Refresh(IDataRow.ValueType.Location)
+                    Refresh(IDataRow.ValueType.RealTimeClock, True)
+                    If Not (menuStyle And IGOB.OverlayStyle.FootageOnly) = IGOB.OverlayStyle.FootageOnly Then Refresh()
                 End If
             Catch ex As Exception
             End Try
@@ -1414,9 +1420,12 @@ Public Class MIRAVEL
         Catch ex As ThreadAbortException
         Catch ex As Exception
             ' After any other error the port is flushed, closed and reopened. If Open throws
-            ' here, the exception escapes Print.
+            ' here, the port is left closed.
             Try : mobjPort.BaseStream.Flush() : Catch exInner As Exception : End Try
-            If Not IsNothing(mobjPort) Then mobjPort.Close() : mobjPort.Open()
+            Try
+                If Not IsNothing(mobjPort) Then mobjPort.Close() : mobjPort.Open()
+            Catch exPort As Exception
+            End Try
         Finally
             ' bolDone is True only once the wait above has passed, so an early exit while
             ' disposing leaves the flags untouched.
