@@ -300,13 +300,17 @@ Public Class PassivePOD
                             Catch innerEx As Exception
 
                             End Try
-                            mobjPort.Close()
-                            ' # let the application process pending events before the port is reopened
-                            Application.DoEvents()
-                            ' # Wait 200 ms for all classes to cleanup
-                            Threading.Thread.Sleep(200)
-                            ' # now that every thing is cleaned up we can open the port again.
-                            mobjPort.Open()
+                            Try
+                                mobjPort.Close()
+                                ' # let the application process pending events before the port is reopened
+                                Application.DoEvents()
+                                ' # Wait 200 ms for all classes to cleanup
+                                Threading.Thread.Sleep(200)
+                                ' # now that every thing is cleaned up we can open the port again.
+                                mobjPort.Open()
+                            Catch reopenEx As Exception
+
+                            End Try
                         End Try
                         ' This waits up to 2000 ms. A location reply pulses the monitor, so the
                         ' next {Q goes out as soon as the last answer is in.
@@ -519,9 +523,9 @@ Public Class PassivePOD
         Dim lngCount As Long = 0
 
         Try
-            ' The flag is set first so the loops, handlers and setters stop starting new work.
-            mbolDisposing = True
+            ' The display is cleared, then the flag is set so the loops, handlers and setters stop starting new work.
             Me.Clear()
+            mbolDisposing = True
             If Not IsNothing(objPrintThread) Then
                 Do Until objPrintThread.IsAlive = False
                     Application.DoEvents()
@@ -676,18 +680,19 @@ Public Class PassivePOD
                         If Not NegativeLocation Then
                             ' Unsigned devices store and send the absolute value, so -5.0 becomes
                             ' 5.0.
-                            msngLocation = System.Math.Abs(sngCalculatedLocation)
+                            sngCalculatedLocation = System.Math.Abs(sngCalculatedLocation)
                             ' The value goes out as tenths in five digits: 80.0 becomes "{P00800".
-                            mobjPort.Write("{P" & (msngLocation * 10).ToString("00000")) ' multiplied by 10 to factor out decimal place
+                            mobjPort.Write("{P" & (sngCalculatedLocation * 10).ToString("00000")) ' multiplied by 10 to factor out decimal place
+                            msngLocation = System.Math.Abs(value)
                         Else
-                            msngLocation = sngCalculatedLocation
-                            If msngLocation >= 0 Then
+                            If sngCalculatedLocation >= 0 Then
                                 ' Signed devices need an explicit "+"; a negative value gets its
                                 ' "-" from the format, so -5.0 becomes "{P-00050".
-                                mobjPort.Write("{P+" & (msngLocation * 10).ToString("00000")) ' multiplied by 10 to factor out decimal place
+                                mobjPort.Write("{P+" & (sngCalculatedLocation * 10).ToString("00000")) ' multiplied by 10 to factor out decimal place
                             Else
-                                mobjPort.Write("{P" & (msngLocation * 10).ToString("00000")) ' multiplied by 10 to factor out decimal place
+                                mobjPort.Write("{P" & (sngCalculatedLocation * 10).ToString("00000")) ' multiplied by 10 to factor out decimal place
                             End If
+                            msngLocation = value
                         End If
                     End SyncLock
 
