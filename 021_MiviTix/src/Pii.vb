@@ -312,9 +312,10 @@ Public Class Pii
     ''' <summary>
     ''' With bolDelay, it waits mintBufferTime ms and calls DoEvents before the first byte and
     ''' after each byte. UI messages, including ones that call back into this object, can
-    ''' therefore run during the wait. The loop stops after more than mintBufferTime bytes or
-    ''' more than 20 chars. With the default of 50, that is at most 21 chars and 22 waits, about
-    ''' 1.1 s. RawData gets the chars as read, while the return value has NULs removed. With a
+    ''' therefore run during the wait. The loop stops after more than mintBufferTime bytes or,
+    ''' without bolDelay, more than 20 chars. With the default of 50 and bolDelay, that is at
+    ''' most 51 chars and 52 waits, about 2.6 s. RawData gets the chars as read, while the
+    ''' return value has NULs removed. With a
     ''' missing or closed port, or once disposing, the return is empty and RawData keeps what
     ''' was passed in.
     ''' </summary>
@@ -336,7 +337,7 @@ Public Class Pii
                             System.Threading.Thread.Sleep(mintBufferTime)
                         End If
                         i = i + 1
-                        If i > mintBufferTime Or strBuff.Length > 20 Then Exit While
+                        If i > mintBufferTime Or (bolDelay = False And strBuff.Length > 20) Then Exit While
                     End While
                     RawData = strBuff
                     strBuff = strBuff.Replace(Chr(0), "")
@@ -392,9 +393,9 @@ Public Class Pii
                         Catch ex As Exception
 
                         End Try
+                        ' The reply is read before the lock is released.
+                        If bolReturnValue = True Then GetCommData(strReturnValue)
                     End SyncLock
-                    ' The reply is read after the lock has been released.
-                    If bolReturnValue = True Then GetCommData(strReturnValue)
                     bolQuery = True
                 End If
 
@@ -414,7 +415,7 @@ Public Class Pii
     Private Function RemoveBracketedData(ByVal Data As String) As String
         Try
             While Not (Data.IndexOf("{") < 0 And Data.IndexOf("}") < 0)
-                If Data.IndexOf("}") < Data.IndexOf("{") And Data.IndexOf("}") >= 0 Then
+                If (Data.IndexOf("}") < Data.IndexOf("{") Or Data.IndexOf("{") < 0) And Data.IndexOf("}") >= 0 Then
                     Data = Data.Substring(Data.IndexOf("}") + 1)
                 ElseIf Data.IndexOf("{") >= 0 And Data.IndexOf("}") < 0 Then
                     Data = Data.Substring(0, Data.IndexOf("{"))
@@ -456,7 +457,9 @@ Public Class Pii
                     If IsNothing(mobjPort) = False Then
                         If mobjPort.IsOpen = True Then
                             strTemp = ""
-                            strData = strData & GetCommData(strTemp, False)
+                            SyncLock Me
+                                strData = strData & GetCommData(strTemp, False)
+                            End SyncLock
                             strBrakedData = strBrakedData & strTemp
 
                             ' Once {n} shows up, every setting is pushed to the unit again and
@@ -632,7 +635,6 @@ Public Class Pii
                                     Else
                                         strTICs = strBrakedData.Substring(strBrakedData.LastIndexOf("{g") + 2, 2)
                                     End If
-                                    strTICs = strBrakedData.Substring(strBrakedData.LastIndexOf("{g") + 2, 2)
 
                                     sngVolume = 0
                                     ' Here the second char is the high byte, the reverse of
@@ -1365,13 +1367,11 @@ Public Class Pii
 
                     Select Case True
                         Case ((mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle)
-                            ' Splitting on CR and LF as separate chars makes each CRLF add an
-                            ' empty element, so "A" & vbCrLf & "B" splits into three with
-                            ' upper bound 2. With Middle and 16 rows, the title then starts at
-                            ' row 8 - 2 = 6.
-                            intRow = CInt(CType(mobjFonts.ActiveFont, Font).Rows / 2 - strData.Split(vbCrLf.ToCharArray).GetUpperBound(0))
+                            ' "A" & vbCrLf & "B" splits into two with upper bound 1. With
+                            ' Middle and 16 rows, the title then starts at row 8 - 1 = 7.
+                            intRow = CInt(CType(mobjFonts.ActiveFont, Font).Rows / 2 - strData.Split(New String() {vbCrLf}, System.StringSplitOptions.None).GetUpperBound(0))
                         Case ((mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom)
-                            intRow = CType(mobjFonts.ActiveFont, Font).Rows - 1 - strData.Split(vbCrLf.ToCharArray).GetUpperBound(0)
+                            intRow = CType(mobjFonts.ActiveFont, Font).Rows - 1 - strData.Split(New String() {vbCrLf}, System.StringSplitOptions.None).GetUpperBound(0)
                     End Select
 
                     If intRow < 0 Then intRow = 0
@@ -1387,7 +1387,7 @@ Public Class Pii
                     If intCol < 0 Then intCol = 0
 
                     i = 0
-                    For Each strText In strData.Split(vbCrLf.ToCharArray)
+                    For Each strText In strData.Split(New String() {vbCrLf}, System.StringSplitOptions.None)
                         'this code was originally created for centered aligned titles
                         'it will change the code to align left without modifying the code
                         'line the text to be aligned to the center when intCol is greater than 0
@@ -1443,7 +1443,7 @@ Public Class Pii
                                 Exit For
                             Else
                                 If objRow.DisplayableData(False).IndexOf(vbCrLf) >= 0 Then
-                                    i = i + (objRow.DisplayableData(False).Split(vbCrLf.ToCharArray).GetLength(0) - 1)
+                                    i = i + (objRow.DisplayableData(False).Split(New String() {vbCrLf}, System.StringSplitOptions.None).GetLength(0) - 1)
                                 ElseIf String.IsNullOrEmpty(objRow.DisplayableData(False)) Then
                                     i = i - 1
                                 End If
