@@ -199,6 +199,8 @@ Public Class VL2000
             End If
         Catch ex As Exception
             bolOK = False
+            ErrorType = ILocationChanged.ErrorType.Other
+            ErrorText = ex.Message
         End Try
     End Sub
 
@@ -507,8 +509,11 @@ Public Class VL2000
             Catch exInner As Exception
             End Try
             If Not IsNothing(mobjPort) Then
-                mobjPort.Close()
-                mobjPort.Open()
+                Try
+                    mobjPort.Close()
+                    mobjPort.Open()
+                Catch exReopen As Exception
+                End Try
             End If
         Finally
             If bolLock Then bolPrinting = False
