@@ -193,11 +193,11 @@ Imports System.IO.Ports
                                     System.Windows.Forms.Application.DoEvents()
                                 Loop
                                 Array.Clear(chrData, 0, 1023)
-                                mobjPort.Read(chrData, 0, mobjPort.BytesToRead)
+                                If mobjPort.Read(chrData, 0, mobjPort.BytesToRead) < mobjPort.ReceivedBytesThreshold Then Return False
                                 strRetVal &= New String(chrData)
                                 ' chrData holds 1025 characters, so the joined string is always
                                 ' long enough to cut to the requested length. A short reply is
-                                ' padded with Chr(0) rather than rejected.
+                                ' rejected above.
                                 strRetVal = strRetVal.Substring(0, mobjPort.ReceivedBytesThreshold)
                             End If
                             Return True
@@ -670,9 +670,9 @@ Imports System.IO.Ports
                                     ' On 40 columns, a 10-character line starts at 20 - 5 = 15.
                                     ' The "S" command takes the row and column as single
                                     ' characters.
-                                    SendSecondLevelCommand("S" & CStr(Chr(intLines + intIndex)) & CStr(Chr(CInt(intCenter - (strTitle.Length / 2)))), -1, False)
+                                    SendSecondLevelCommand("S" & CStr(Chr(intLines + intIndex)) & CStr(Chr(Math.Max(0, CInt(intCenter - (strTitle.Length / 2))))), -1, False)
                                 Case (mobjTitle.Position And ITitle.TextPosition.Right) = ITitle.TextPosition.Right
-                                    SendSecondLevelCommand("S" & CStr(Chr(intLines + intIndex)) & CStr(Chr(intCenter - strTitle.Length)), -1, False)
+                                    SendSecondLevelCommand("S" & CStr(Chr(intLines + intIndex)) & CStr(Chr(Math.Max(0, intCenter - strTitle.Length))), -1, False)
                                 Case Else
                                     SendSecondLevelCommand("S" & CStr(Chr(intLines + intIndex)) & CStr(Chr(intCenter)), -1, False)
                             End Select
@@ -747,16 +747,21 @@ Imports System.IO.Ports
                 Exit Do
             Loop
         Catch ex As Exception
-            ' On any failure the port is flushed and reopened so the next print starts from a
-            ' fresh connection.
+            ' On any failure the port is flushed and, if it is still open, reopened so the next
+            ' print starts from a fresh connection.
             Try
                 mobjPort.BaseStream.Flush()
             Catch exFlush As Exception
             End Try
-            If Not IsNothing(mobjPort) Then
-                mobjPort.Close()
-                mobjPort.Open()
-            End If
+            Try
+                If Not IsNothing(mobjPort) AndAlso mobjPort.IsOpen AndAlso Not mbolDisposing Then
+                    SyncLock objLocationQueryThread
+                        mobjPort.Close()
+                        mobjPort.Open()
+                    End SyncLock
+                End If
+            Catch exReopen As Exception
+            End Try
         Finally
             ' Tell the world the printing is complete.
             If bolPrinted Then bolPrint = False
