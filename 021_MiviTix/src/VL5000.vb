@@ -561,15 +561,15 @@ Public Class VL5000
         Return "." & match.Value & "."
     End Function
     Private Function prepVersion(ByVal VersionValue As String) As String()
-        Dim regex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("/[_\-+]/g")
+        Dim regex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("[_\-+]")
 
         'replace dots, hyphens, underscores and spaces with .
         VersionValue = regex.Replace(VersionValue, ".")
         'insert dots between non-numbers
-        VersionValue = System.Text.RegularExpressions.Regex.Replace(VersionValue, "/([^.\d]+)/g", AddressOf Eval)
+        VersionValue = System.Text.RegularExpressions.Regex.Replace(VersionValue, "([^.\d]+)", AddressOf Eval)
 
         'remove repeating dots
-        regex = New System.Text.RegularExpressions.Regex("/\.{2,}/g")
+        regex = New System.Text.RegularExpressions.Regex("\.{2,}")
         VersionValue = regex.Replace(VersionValue, ".")
         'trim
         If VersionValue.Length > 0 Then
@@ -880,7 +880,7 @@ Public Class VL5000
                                 SendCommand(STX & "V" & Chr(27) & "[" & (intTextRow + intRow).ToString("0") & ";" & intTextColumn.ToString("0") & "H" & strDisplayableData & ETX, 3, False)
                         End Select
                     Else
-                        SendCommand(STX & "V" & Chr(27) & "[" & intTextColumn.ToString("0") & "H" & strDisplayableData & ETX, 3, False)
+                        SendCommand(STX & "V" & Chr(27) & "[" & (intTextRow + intRow).ToString("0") & ";" & intTextColumn.ToString("0") & "H" & strDisplayableData & ETX, 3, False)
                     End If
                     Thread.Sleep(mintBufferTime)
                     intRow = intRow + 1
@@ -935,8 +935,11 @@ Public Class VL5000
             Catch exp As Exception
             End Try
             If Not IsNothing(mobjPort) Then
-                mobjPort.Close()
-                mobjPort.Open()
+                Try
+                    mobjPort.Close()
+                    mobjPort.Open()
+                Catch exp As Exception
+                End Try
             End If
         Finally
             ' Only a call that claimed the flag clears it, so an early exit while disposing leaves
