@@ -137,7 +137,7 @@ Public Class VT150
                     If (value >= 0) Then
                         strTempValue = msngLocation.ToString("+0000.0")
                     Else
-                        strTempValue = msngLocation.ToString("-0000.0")
+                        strTempValue = Math.Abs(msngLocation).ToString("-0000.0")
                     End If
 
                     ' Value is clamped to ±9999.99 and, for a unit without unit reporting,
@@ -456,6 +456,8 @@ Public Class VT150
             End If
         Catch ex As Exception
             bolOK = False
+            ErrorType = ILocationChanged.ErrorType.Other
+            ErrorText = ex.Message
         End Try
     End Sub
 
@@ -787,9 +789,12 @@ Public Class VT150
             End Try
 
             ' After a failed print the port is closed and reopened to recover communication.
-            If (Not IsNothing(mobjPort)) Then
-                mobjPort.Close()
-                mobjPort.Open()
+            If (Not IsNothing(mobjPort)) AndAlso (Not Me.mbolDisposing) Then
+                Try
+                    mobjPort.Close()
+                    mobjPort.Open()
+                Catch e As Exception
+                End Try
             End If
         Finally
             If (bolInMTHREAD) Then bb = False
@@ -854,9 +859,9 @@ Public Class VT150
         Dim iTimeOut As Long = 0
 
         Try
-            ' Set first so that commands and property writers stop acting during disposal.
-            Me.mbolDisposing = True
+            ' Set after the final clear so that commands and property writers stop acting during disposal.
             Me.Clear()
+            Me.mbolDisposing = True
 
             If Not IsNothing(Me.objPrintThread) Then
                 ' Waits about 2000 polls for the print thread, then aborts it.
