@@ -72,9 +72,9 @@ Imports System.Windows.Forms
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Dim intCount As Integer = 0
         Try
-            ' Set first so the query loop, SetLocation events and SendCommData all stop.
-            mbolDisposing = True
+            ' The screen is cleared first; the flag then stops the query loop, SetLocation events and SendCommData.
             Clear()
+            mbolDisposing = True
             ' The pass counter is shared by both waits, so about 2000 passes in total are allowed.
             ' Once reached, Abort is requested again on every pass until the thread ends.
             If Not IsNothing(objQueryThread) Then
@@ -268,7 +268,11 @@ Imports System.Windows.Forms
                         ' The version is the text after the "v" of "v4" up to the next space, so a
                         ' reply holding "v4.1 " gives "4.1". An empty reply makes Substring throw,
                         ' which leaves the version empty and reports the unit as not detected.
-                        Me.mstrVersion = strWork.Substring(strWork.IndexOf("v4") + 1, strWork.IndexOf(" ", strWork.IndexOf("v4") + 1) - (strWork.IndexOf("v4") + 1))
+                        If strWork.IndexOf("v4") >= 0 Then
+                            Me.mstrVersion = strWork.Substring(strWork.IndexOf("v4") + 1, strWork.IndexOf(" ", strWork.IndexOf("v4") + 1) - (strWork.IndexOf("v4") + 1))
+                        Else
+                            Me.mstrVersion = ""
+                        End If
                     Catch ex As Exception
                         Me.mstrVersion = ""
                     End Try
