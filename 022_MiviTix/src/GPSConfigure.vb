@@ -138,6 +138,11 @@ Friend Class GPSConfigure
             My.Settings.Save()
         End If
 
+        ' The test connection is not left open after the dialog ends.
+        If gobjPTGPS.IsOpen Then
+            gobjPTGPS.COMPortClose()
+        End If
+
     End Sub
 
     ''' <summary>OK_Button_Click</summary>
