@@ -12,7 +12,7 @@ Module DBMerge
 
     ''' <summary>
     ''' Both connections must be open before AddRuns, which closes them when it ends. A failed open
-    ''' is only written to the console, so AddRuns still runs.
+    ''' is written to the console and rethrown, so AddRuns does not run.
     ''' </summary>
     Public Sub AddToLibrary(ByVal LibraryPath As String, ByVal InspectionDBPath As String)
 
@@ -62,6 +62,8 @@ Module DBMerge
         Catch ex As Exception
 
             Console.WriteLine("Error connecting to database: '{0}'", ex)
+            If IsLibrary AndAlso mconInspectionDB IsNot Nothing Then mconInspectionDB.Dispose()
+            Throw
 
         End Try
 
