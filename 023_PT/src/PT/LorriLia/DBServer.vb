@@ -124,8 +124,11 @@ Public Class DBServer
             strSQL = "SELECT * FROM MH_Assets"
 
             ' GetMySQLData logs its own failures and returns Nothing instead of throwing, so
-            ' strError mostly reflects the Open step.
+            ' a Nothing result is reported here as a failed query.
             dtData = Me.GetMySQLData(strSQL)
+            If dtData Is Nothing AndAlso strError.Length = 0 Then
+                strError = "The test query on MH_Assets could not be run."
+            End If
 
         Catch ex As Exception
 
@@ -143,6 +146,7 @@ Public Class DBServer
         End If
 
         pnlStatus.Text = strError
+        mobjMySQLConnection.Close()
 
     End Sub
 
@@ -201,8 +205,8 @@ Public Class DBServer
 
                 NETLog.LogFlow("MySQL Data Adapter Error: " & ex.Message, NETLog.enuCommonEvent.ceNA, 0)
 
-                ' Error codes other than -2147467259 are rethrown to the outer Catch, which logs
-                ' them and returns Nothing.
+                ' Errors are rethrown to the outer Catch, which logs them and returns Nothing;
+                ' code -2147467259 is rethrown with a hint added to its message.
                 Select Case ex.ErrorCode
 
                     Case -2147467259
@@ -212,6 +216,7 @@ Public Class DBServer
                            "This error can be caused by spaces or reserved words in queries.  "
 
                         strErrorMsg = strErrorMsg & "Enclosing field names in [brackets] may resolve the problem."
+                        Throw New Exception(strErrorMsg, ex)
 
 
                     Case -2147217865 'table or view does not exists in Oracle
