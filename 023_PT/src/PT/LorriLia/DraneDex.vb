@@ -898,9 +898,10 @@ Public NotInheritable Class DraneDex
     Private Sub LoadModules()
         For i As Integer = grpModules.Controls.Count - 1 To 0 Step -1
             Dim ctrl As Control = grpModules.Controls(i)
-            If TypeName(ctrl).ToString.ToUpper = "CHECKBOX" Then
+            If TypeName(ctrl).ToString.ToUpper = "CHECKBOX" OrElse "LoadModules".Equals(ctrl.Tag) Then
                 Try
                     grpModules.Controls.Remove(ctrl)
+                    ctrl.Dispose()
                 Catch ex As Exception
 
                 End Try
@@ -930,6 +931,7 @@ Public NotInheritable Class DraneDex
                     lbl.Top = Top
                     lbl.Left = Left
                     lbl.BorderStyle = BorderStyle.None
+                    lbl.Tag = "LoadModules"
                     lbl.TextAlign = ContentAlignment.MiddleLeft
                     Top += lbl.Height
 
@@ -944,6 +946,7 @@ Public NotInheritable Class DraneDex
                         pic.Image = iml16.Images(1)
                     End If
                     pic.BorderStyle = lbl.BorderStyle
+                    pic.Tag = "LoadModules"
 
                     ' The icon sits just left of its label, centred on the label's height.
                     pic.Left = lbl.Left - pic.Width
