@@ -90,7 +90,7 @@ Module General
     Public Function GetRegValue(ByVal strValueName As String, _
      Optional ByVal DefaultValue As Object = "", _
      Optional ByVal ReturnType As ReturnTypes = ReturnTypes.String) As Object
-        Dim regKey As RegistryKey
+        Dim regKey As RegistryKey = Nothing
         Dim strSubKey As String
         Dim strTemp As String = ""
         Try
@@ -138,6 +138,7 @@ Module General
             Trace.WriteLine(ex.ToString)
             Return DefaultValue
         Finally
+            If regKey IsNot Nothing Then regKey.Close()
             Trace.Flush()
         End Try
     End Function
@@ -148,7 +149,7 @@ Module General
     ''' </summary>
     Public Sub SetRegValue(ByVal strValueName As String, _
      ByVal strValueData As String)
-        Dim regKey As RegistryKey
+        Dim regKey As RegistryKey = Nothing
         Try
             regKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Example Software\LorriLia Library Agent", True)
             If regKey Is Nothing Then
@@ -161,6 +162,7 @@ Module General
             MessageBox.Show("Error setting registry value: " & ex.Message)
             Trace.WriteLine(ex.ToString)
         Finally
+            If regKey IsNot Nothing Then regKey.Close()
             Trace.Flush()
         End Try
     End Sub
@@ -270,7 +272,7 @@ Module General
 
     Public Function KeyFieldsGet(ByVal inspType As InspectionType) As System.Collections.Specialized.StringCollection
         Dim scKeyFields As New System.Collections.Specialized.StringCollection
-        Dim strtmp As String
+        Dim strtmp As String = ""
         Dim strSQL As String
         Dim con As ADODB.Connection
         Dim rs As ADOR.Recordset
@@ -290,21 +292,24 @@ Module General
         con = General.ConnectionADO(gstrLibraryDBPath, True)
         strSQL = "SELECT * FROM Variables WHERE VariableName = '" & strVariableName & "'"
         rs = New ADOR.Recordset
-        rs.Open(strSQL, con, ADOR.CursorTypeEnum.adOpenStatic, _
-                ADOR.LockTypeEnum.adLockReadOnly)
-        If rs.RecordCount = 1 Then
-            strtmp = CType(rs.Fields("VariableValue").Value, String)
-        Else
-            strtmp = ""
-        End If
-        ' Cleanup errors are ignored so the value already read is still returned.
         Try
-            rs.Close()
-            con.Close()
-            rs = Nothing
-            con = Nothing
-            System.GC.Collect()
-        Catch ex As Exception
+            rs.Open(strSQL, con, ADOR.CursorTypeEnum.adOpenStatic, _
+                    ADOR.LockTypeEnum.adLockReadOnly)
+            If rs.RecordCount = 1 Then
+                strtmp = CType(rs.Fields("VariableValue").Value, String)
+            Else
+                strtmp = ""
+            End If
+        Finally
+            ' Cleanup errors are ignored so the value already read is still returned.
+            Try
+                If rs.State <> 0 Then rs.Close()
+                con.Close()
+                rs = Nothing
+                con = Nothing
+                System.GC.Collect()
+            Catch ex As Exception
+            End Try
         End Try
 
         If strtmp.Length > 0 Then
