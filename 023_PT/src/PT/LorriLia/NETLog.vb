@@ -46,7 +46,7 @@ Namespace PT.LorriLia
 
 		Private mlngIndentLevel As Long
 
-		Private Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Long
+		Private Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As UInteger
 
 		''' <summary>
 		''' On Error Resume Next lets closing continue when a writer was never created and is still
