@@ -58,7 +58,7 @@ Public Class frmAddField
                 strTempFieldValues = strTempFieldValues & val & ";||"
             Next
 
-            If strTempFieldValues.Length > 0 Then
+            If ReturnValue AndAlso strTempFieldValues.Length > 0 Then
                 SqlStr = "INSERT INTO FieldValues(FieldName, FieldValue, Typed_Value) VALUES(?, ?, ?)"
                 Try
                     SqlCmd = New OleDbCommand(SqlStr, DbConnect)
@@ -108,9 +108,15 @@ Public Class frmAddField
                 End If
             ElseIf stype = "NUMBER" Then
                 ' UIRefresh empties txtSize whenever Number is chosen, so in this dialog's flow
-                ' this branch yields INTEGER.
+                ' the size combo picks the type: Double, Single, or INTEGER otherwise.
                 If Val(txtSize.Text) = 0 Then
-                    DDLDataType = " INTEGER"
+                    If cboSizeNumber.Text = "Double" Then
+                        DDLDataType = " FLOAT"
+                    ElseIf cboSizeNumber.Text = "Single" Then
+                        DDLDataType = " REAL"
+                    Else
+                        DDLDataType = " INTEGER"
+                    End If
                 Else
                     DDLDataType = " SINGLE"
                 End If
