@@ -212,6 +212,7 @@ Partial Public Class frmMain
 			MessageBox.Show(ex.Message & vbCrLf & "Stack: " & ex.StackTrace, "Error", MessageBoxButtons.OK)
 		Finally
 			Trace.Flush()
+			If srStagingPath IsNot Nothing Then srStagingPath.Close()
 			' This is set even when loading fails part way.
 			mbolLoaded = True
 		End Try
@@ -513,7 +514,7 @@ Partial Public Class frmMain
 			' A match whose parent folder has the same name as the search root is not listed as an
 			' inspection. This covers files lying directly in the root.
 			If strInspectionName = My.Computer.FileSystem.GetDirectoryInfo(SubDir).Name Then blnSubDir = True
-			If UserFileName.ToUpper = "FORMATS.PTD" Then blnSubDir = True
+			If fi.Name.ToUpper = "FORMATS.PTD" Then blnSubDir = True
 
 			If Not blnSubDir Then
 				' The inspection is named after the folder that contains its file.
