@@ -221,6 +221,7 @@ Partial Public Class frmMain
                 folderName = subKeyNames(CInt(lngFind))
                 FoundPath = My.Computer.FileSystem.CombinePath(strBase, folderName)
             Next
+            path2Key.Close()
         End If
     End Sub
 
