@@ -99,7 +99,9 @@ Public Class UNCPath
                     Dim shr As LocalShares
                     ' Is it on a local share?
                     For Each shr In GetLocalShares()
-                        If FullPath.ToUpper.IndexOf(shr.Path.ToUpper()) = 0 Then
+                        If FullPath.ToUpper.IndexOf(shr.Path.ToUpper()) = 0 AndAlso _
+                            (FullPath.Length = shr.Path.Length OrElse shr.Path.EndsWith("\") OrElse _
+                             FullPath.Substring(shr.Path.Length, 1) = "\") Then
                             ' It is on a local share
                             Status = ShareTypes.LocalShare
                             ' Turn it to a UNC path
@@ -109,7 +111,7 @@ Public Class UNCPath
                             ' starts with a backslash. The leading separator is stripped so the
                             ' share name is kept. For a share named Data at D:\Shared, the path
                             ' D:\Shared\Lib\x.mdb becomes \\MACHINE\Data\Lib\x.mdb.
-                            If FullPath.Substring(shr.Path.Length).Substring(0, 1) = "\" Then
+                            If FullPath.Substring(shr.Path.Length).StartsWith("\") Then
                                 RetVal = Path.Combine(RetVal, FullPath.Substring(shr.Path.Length + 1))
                             Else
                                 RetVal = Path.Combine(RetVal, FullPath.Substring(shr.Path.Length))
@@ -172,6 +174,7 @@ Public Class UNCPath
     Private Shared Function GetLocalShares() As LocalShares()
         Dim str As String = "SELECT * FROM Win32_Share"
         Dim searcher As ManagementObjectSearcher = Nothing
+        Dim results As ManagementObjectCollection = Nothing
         Dim shr As LocalShares = Nothing
 
         Dim list As List(Of LocalShares) = Nothing
@@ -179,7 +182,8 @@ Public Class UNCPath
         Try
             list = New List(Of LocalShares)
             searcher = New ManagementObjectSearcher("root\CIMV2", str)
-            For Each FoundObject As ManagementObject In searcher.Get()
+            results = searcher.Get()
+            For Each FoundObject As ManagementObject In results
                 ' In Win32_Share, type 0 is a disk drive share. Printer, IPC and administrative
                 ' shares are left out.
                 If FoundObject("Type").ToString() = "0" Then
@@ -212,6 +216,13 @@ Public Class UNCPath
         Finally
             shr = New LocalShares()
             list = Nothing
+            If results IsNot Nothing Then
+                results.Dispose()
+                results = Nothing
+            End If
+            If searcher IsNot Nothing Then
+                searcher.Dispose()
+            End If
             searcher = Nothing
         End Try
     End Function
