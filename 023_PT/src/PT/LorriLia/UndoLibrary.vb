@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Reflection
+Imports System.Globalization
 
 Namespace PT.LorriLia
 Public Class UndoLibrary
@@ -43,9 +44,9 @@ Public Class UndoLibrary
                     li = lvwBackup.Items.Add(Path.GetFileName(strFilePath))
                     ' The text after the last "backup" in the file name is read as the date it was
                     ' made. It is split on spaces and hyphens. The first three parts are joined as
-                    ' day/month/year parts and parsed with the current culture. Parts four to six
-                    ' are read as the time.
-                    strDateMade = strFilePath.Substring(strFilePath.LastIndexOf("backup") + "backup".Length)
+                    ' month/day/year, as the backups are named. Parts four to six are read as the
+                    ' time.
+                    strDateMade = strFilePath.Substring(strFilePath.LastIndexOf("backup", StringComparison.OrdinalIgnoreCase) + "backup".Length)
                     If strDateMade.Length > 0 Then
                         ' If fewer than three parts are found, the date shown is
                         ' DateTime.MaxValue.
@@ -54,12 +55,12 @@ Public Class UndoLibrary
                         If strDateParts.Length > 2 Then
                             ' A part that does not parse throws. The Catch then shows the error,
                             ' and the list keeps only the files added so far.
-                            dDateMade = DateTime.Parse(strDateParts(0) & "/" & strDateParts(1) & "/" & strDateParts(2))
+                            dDateMade = DateTime.Parse(strDateParts(0) & "/" & strDateParts(1) & "/" & strDateParts(2), CultureInfo.InvariantCulture)
                         End If
                         If strDateParts.Length > 5 Then
-                            dDateMade = DateTime.Parse(dDateMade.ToString("MM/dd/yyyy") & " " & strDateParts(3) & ":" & strDateParts(4) & ":" & strDateParts(5))
+                            dDateMade = DateTime.Parse(dDateMade.ToString("MM/dd/yyyy", CultureInfo.InvariantCulture) & " " & strDateParts(3) & ":" & strDateParts(4) & ":" & strDateParts(5), CultureInfo.InvariantCulture)
                         End If
-                        strDateMade = dDateMade.ToString("MM/dd/yyyy hh:mm:ss")
+                        strDateMade = dDateMade.ToString("MM/dd/yyyy HH:mm:ss")
                     End If
                     li.SubItems.Add(strDateMade)
                     li = Nothing
