@@ -72,6 +72,7 @@ Public Class frmRegSettings
   End Function
 
   Private Sub SetRegValueM(ByVal strValueName As String, ByVal strValueData As String)
+    Dim rKey As Microsoft.Win32.RegistryKey = Nothing
 
     Try
       Dim strKey As String
@@ -82,7 +83,6 @@ Public Class frmRegSettings
         strKey = "SOFTWARE\" & txtLocation.Text
       End If
 
-      Dim rKey As Microsoft.Win32.RegistryKey
       rKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(strKey, True)
 
       ' Create registry key if it doesn't exist.
@@ -97,6 +97,7 @@ Public Class frmRegSettings
       Trace.WriteLine(ex.ToString)
 
     Finally
+      If rKey IsNot Nothing Then rKey.Close()
       Call Trace.Flush()
     End Try
   End Sub
