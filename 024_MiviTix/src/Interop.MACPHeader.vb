@@ -279,9 +279,14 @@ Partial Public Class MACPHeader
         Dim bolOldChangeOnID As Boolean = mbolChangeOnID
         mbolChangeOnID = True
         ' The flag must be set before MHID changes so GetData sees it. If MHID is already
-        ' Integer.MinValue, no reload happens and the flag stays set.
+        ' Integer.MinValue, the setter skips the reload, so it is done here instead.
         mbolLoadFirst = True
         Me.MHID = Integer.MinValue
+        If mbolLoadFirst Then
+            Call GetData()
+            mbolLoadFirst = False
+            mbolModified = False
+        End If
         mbolChangeOnID = bolOldChangeOnID
     End Sub
 
