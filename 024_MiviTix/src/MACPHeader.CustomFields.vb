@@ -387,9 +387,9 @@ Partial Public Class MACPHeader
                                         ' separated by semicolons. Each description is wrapped in
                                         ' one character on each side, which Substring strips. For
                                         ' example, A;'Alpha';B;'Beta' gives the rows (A, Alpha)
-                                        ' and (B, Beta). An odd number of items, or a description
-                                        ' shorter than two characters, throws. The outer Catch
-                                        ' then skips all remaining columns.
+                                        ' and (B, Beta). A last item with no description after it
+                                        ' is ignored. A description shorter than two characters
+                                        ' throws. The outer Catch then skips all remaining columns.
                                         arstrValues = objRSFields.Fields("FieldValue").Value.ToString.Split(";"c)
 
                                         Dim i As Integer = 0
@@ -405,7 +405,7 @@ Partial Public Class MACPHeader
                                             objRowTemp("Description") = ""
                                             objTable.Rows.Add(objRowTemp)
                                         End If
-                                        For i = arstrValues.GetLowerBound(0) To arstrValues.GetUpperBound(0) Step 2
+                                        For i = arstrValues.GetLowerBound(0) To arstrValues.GetUpperBound(0) - 1 Step 2
                                             Dim objRow As DataRow = objTable.NewRow
                                             objRow("Value") = arstrValues(i)
                                             objRow("Description") = arstrValues(i + 1).Substring(1, arstrValues(i + 1).Length - 2)
