@@ -136,16 +136,21 @@ Partial Public Class MACPHeader
                     CreateCustomFields(rs)
 
                     'Set the video file
-                    If IsNothing(.Fields("Video_File").Value) = False Then
-                        'DBNull?
-                        If .Fields("Video_File").Value.GetType.Equals(GetType(DBNull)) Then
-                            VideoPath = ""
+                    Try
+                        If IsNothing(.Fields("Video_File").Value) = False Then
+                            'DBNull?
+                            If .Fields("Video_File").Value.GetType.Equals(GetType(DBNull)) Then
+                                VideoPath = ""
+                            Else
+                                VideoPath = CStr(.Fields("Video_File").Value)
+                            End If
                         Else
-                            VideoPath = CStr(.Fields("Video_File").Value)
+                            VideoPath = ""
                         End If
-                    Else
+                    Catch ex As Exception
+                        ' Video_File field may not exist in old databases
                         VideoPath = ""
-                    End If
+                    End Try
 
                     ' The defaults are set before the read. A missing InspectionLevel column then
                     ' leaves Level 1, and so does a null, whose text is empty.
@@ -331,7 +336,7 @@ Partial Public Class MACPHeader
                                 'couldn't find exact match, try to find a row that contains the text
                                 'This works for MACP2002 where PSDC and PSRC are first code followed
                                 'by other stuff
-                                If Not bolFound Then
+                                If Not bolFound AndAlso Params(1).ToString.Length > 0 Then
                                     For Each drRange In CType(objControl, PTMACPCombo).Table.Rows
                                         If drRange(CType(objControl, PTMACPCombo).DisplayMember).ToString.ToUpper.IndexOf(Params(1).ToString.ToUpper) >= 0 Then
                                             CType(objControl, PTMACPCombo).SelectedRow = drRange
@@ -561,7 +566,7 @@ Partial Public Class MACPHeader
                         ' objResult, even when ReturnValue is False.
                         objResult = Me.CompareObjects(objResult, funcSearchDelegate.Method.Invoke(Me, Reflection.BindingFlags.Default, Nothing, New Object() {ctl, Params}, Nothing), DefaultOperation)
                     End If
-                    objResult = CompareObjects(objResult, SearchControls(funcSearchDelegate, ctl.Controls, Params, ReturnValue, objResult, DefaultOperation), DefaultOperation)
+                    objResult = SearchControls(funcSearchDelegate, ctl.Controls, Params, ReturnValue, objResult, DefaultOperation)
 
                 Catch ex As Exception
                     'Sometimes controls will throw an exception on an invoke
