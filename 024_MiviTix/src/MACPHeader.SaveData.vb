@@ -129,8 +129,8 @@ Partial Public Class MACPHeader
                                 If IsNumeric(DirectCast(objControl, TextBoxExtraInfo).ExtraTag) Then
                                     .Fields(objControl.Tag.ToString).Value = DirectCast(objControl, TextBoxExtraInfo).ExtraTag
                                 Else
-                                    If DirectCast(objControl, System.Windows.Forms.TextBox).Text.Length > .Fields(objControl.Tag.ToString).DefinedSize Then
-                                        .Fields(objControl.Tag.ToString).Value = DirectCast(objControl, System.Windows.Forms.TextBox).Text.Substring(0, .Fields(objControl.Tag.ToString).DefinedSize)
+                                    If IsNumeric(DirectCast(objControl, TextBoxExtraInfo).Text) Then
+                                        .Fields(objControl.Tag.ToString).Value = DirectCast(objControl, TextBoxExtraInfo).Text
                                     Else
                                         .Fields(objControl.Tag.ToString).Value = DBNull.Value
                                     End If
