@@ -405,11 +405,11 @@ Partial Public Class MACPHeader
                     Case GetType(System.Windows.Forms.ComboBox).Name
                         '' Check if the control has no value. Assign something to it
                         With CType(objControl, System.Windows.Forms.ComboBox)
-                            If .SelectedText.Length <= 0 Then
-                                ' With an empty list, Next(0, -1) throws because the minimum is
-                                ' greater than the maximum, and the Catch ignores it. With one
-                                ' item, Next(0, 0) returns 0.
-                                .SelectedIndex = New Random().Next(0, (.Items.Count - 1))
+                            If .Text.Length <= 0 Then
+                                ' With an empty list, Next(0, 0) returns 0 and setting
+                                ' SelectedIndex to 0 throws, and the Catch ignores it. With one
+                                ' item, Next(0, 1) returns 0.
+                                .SelectedIndex = New Random().Next(0, .Items.Count)
                             End If
                         End With
                     Case GetType(PTMACPComboCtl.PTMACPCombo).Name
@@ -417,7 +417,7 @@ Partial Public Class MACPHeader
                             If .Text.Length <= 0 Then
                                 ' Each fill creates a new Random. Rows.Count of zero throws the
                                 ' same way and is ignored.
-                                .SelectedRow = .Table.Rows(New Random().Next(0, (.Table.Rows.Count - 1)))
+                                .SelectedRow = .Table.Rows(New Random().Next(0, .Table.Rows.Count))
                             End If
                         End With
                     Case GetType(GaldeVio).Name
