@@ -74,9 +74,11 @@ Partial Public Class MACPHeader
                 End If
 
                 If txtGradeToInvert.Text.Length <= 0 Then
-                    Me.tabHeader.SelectedTab = GetTabPage(txtGradeToInvert)
+                    If Not SkipFocusOnValidate Then
+                        Me.tabHeader.SelectedTab = GetTabPage(txtGradeToInvert)
+                    End If
                     If bolShowMessage Then MessageBox.Show(csRequiredFieldMessage.Replace("FIELD_NAME", "Grade to Invert"), csRequiredFieldCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    txtGradeToInvert.Focus()
+                    If Not SkipFocusOnValidate Then txtGradeToInvert.Focus()
                     ValidateFields = True
                     Exit Function
                 End If
@@ -199,9 +201,11 @@ Partial Public Class MACPHeader
             End If
 
             If cboPurpose.Text.Length <= 0 Then
-                Me.tabHeader.SelectedTab = GetTabPage(cboPurpose)
+                If Not SkipFocusOnValidate Then
+                    Me.tabHeader.SelectedTab = GetTabPage(cboPurpose)
+                End If
                 If bolShowMessage Then MessageBox.Show(csRequiredFieldMessage.Replace("FIELD_NAME", "Purpose"), csRequiredFieldCaption, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                cboPurpose.Focus()
+                If Not SkipFocusOnValidate Then cboPurpose.Focus()
                 ValidateFields = True
                 Exit Function
             End If
@@ -921,7 +925,7 @@ Partial Public Class MACPHeader
             ValidateFields = False
 
         Catch ex As Exception
-            ValidateFields = False
+            ValidateFields = True
         End Try
     End Function
 
