@@ -291,7 +291,8 @@ Friend Class PTADO
         Select Case DataType
             Case DataTypeEnum.adBigInt, DataTypeEnum.adDecimal, DataTypeEnum.adDouble, DataTypeEnum.adInteger, _
                  DataTypeEnum.adNumeric, DataTypeEnum.adSingle, DataTypeEnum.adSmallInt, DataTypeEnum.adTinyInt, _
-                 DataTypeEnum.adUnsignedBigInt, DataTypeEnum.adUnsignedInt, DataTypeEnum.adVarNumeric
+                 DataTypeEnum.adUnsignedBigInt, DataTypeEnum.adUnsignedInt, DataTypeEnum.adUnsignedSmallInt, _
+                 DataTypeEnum.adUnsignedTinyInt, DataTypeEnum.adVarNumeric
                 TypeNumeric = True
             Case Else
                 TypeNumeric = False
@@ -420,7 +421,11 @@ Friend Class PTADO
                                             "Initial Catalog='" & Split(strDBPath, "|")(0) & "';" & _
                                             "User ID='sa';Password='YOUR_DB_PASSWORD';"
                     Else
-                        File.SetAttributes(strDBPath, File.GetAttributes(strDBPath) And Not (FileAttributes.ReadOnly))
+                        Try
+                            File.SetAttributes(strDBPath, File.GetAttributes(strDBPath) And Not (FileAttributes.ReadOnly))
+                        Catch exSetAttributes As Exception
+                            'Unable to clear read-only bit, continue on!
+                        End Try
                         .Provider = "Microsoft.Jet.OLEDB.4.0"
                         .Properties("Jet OLEDB:Database Password").Value = "YOUR_DB_PASSWORD"
                         .ConnectionString = "Data Source=" & strDBPath
