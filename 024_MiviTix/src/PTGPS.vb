@@ -15,22 +15,13 @@ Friend Class PTGPS
     End Enum
 
     ''' <summary>
-    ''' Truncates toward zero by keeping the text up to the decimal point, e.g. 12.75 becomes "12."
-    ''' and then 12. A value printed without "." is returned as is. On error it shows the message
+    ''' Truncates toward zero, e.g. 12.75 becomes 12. On error it shows the message
     ''' and returns 0.
     ''' </summary>
     Private Shared Function roundDown(ByVal dblValue As Double) As Double
         On Error GoTo Err_Handler
 
-        Dim lngPointPos As Long
-
-        lngPointPos = InStr(1, CStr(dblValue), ".", CompareMethod.Text)
-
-        If lngPointPos > 0 Then
-            roundDown = CSng(Left$(CStr(dblValue), CInt(lngPointPos)))
-        Else
-            roundDown = dblValue
-        End If
+        roundDown = Math.Truncate(dblValue)
 
         Exit Function
 
@@ -240,6 +231,8 @@ Err_Handler:
 
 123:                If CoordInDD >= 0 Then
 124:                    strReturnCoord = "+" & strReturnCoord
+                    ElseIf intAngUnit = 1 Or intAngUnit = 2 Then
+                        strReturnCoord = "-" & strReturnCoord
                     End If
 125:
                 ' Zero counts as north or east.
