@@ -9,14 +9,14 @@ Friend Module ControlExtensions
   ' Columns must exist before rows are filled, because each cell is found by property name. An
   ' empty source gives a table with columns and no rows.
   For Each prop As PropertyDescriptor In properties
-   Dim myColumn As DataColumn = table.Columns.Add(prop.Name, prop.PropertyType)
+   Dim myColumn As DataColumn = table.Columns.Add(prop.Name, If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType))
    myColumn.Caption = prop.DisplayName
    myColumn.ReadOnly = prop.IsReadOnly
   Next
   For Each item As T In source
    Dim row As DataRow = table.NewRow()
    For Each prop As PropertyDescriptor In properties
-    row(prop.Name) = prop.GetValue(item)
+    row(prop.Name) = If(prop.GetValue(item), DBNull.Value)
    Next
    table.Rows.Add(row)
   Next
@@ -106,7 +106,7 @@ Friend Module ControlExtensions
    Select Case True
     Case value.Equals(GetType(DateTime))
      Return True
-    Case value.Equals(GetType(DateTime))
+    Case value.Equals(GetType(DateTimeOffset))
      Return True
     Case Else
      Return False
