@@ -77,6 +77,7 @@ Public Module DatabaseHelpers
       ' statements from it. dt.TableName must therefore match the table in the database.
       Using adapt As DbDataAdapter = DatabaseHelpers.CreateAdapter( _
                                         "SELECT * FROM [" & dt.TableName & "]", conn)
+        adapt.SelectCommand.Transaction = trans
         Using builder As DbCommandBuilder = DatabaseHelpers.CreateCommandBuilder( _
                                             adapt)
           '' Insert the Insert Command ''
@@ -1370,11 +1371,12 @@ Public Module DatabaseHelpers
               End If
 
               If col.DataType.Equals(GetType(Boolean)) Then
-                Dim ss As String = CSRow("IS_NULLABLE").ToString
-                If ss = "FALSE" OrElse ss = "NO" OrElse ss = "0" Then
-                  sql &= "DEFAULT" & openparam & "0" & closeparam & " "
-                Else
+                Dim ss As String = CSRow("COLUMN_DEFAULT").ToString.Trim("("c, ")"c, "'"c, " "c).ToUpper
+                If ss = "TRUE" OrElse ss = "YES" OrElse ss = "ON" OrElse _
+                   (IsNumeric(ss) AndAlso Val(ss) <> 0) Then
                   sql &= "DEFAULT" & openparam & "1" & closeparam & " "
+                Else
+                  sql &= "DEFAULT" & openparam & "0" & closeparam & " "
                 End If
               ElseIf col.IsStringType Then
                 ' Double quotes in a text default become single quotes, so a default read as "N/A"
@@ -1661,6 +1663,7 @@ Public Module DatabaseHelpers
                                    "_FK" & _
                                    ConstraintCounterByTable.ToString("00")
             End If
+            ConstraintCounterByTable += 1
           Next
 
           adapt.Fill(dt)
