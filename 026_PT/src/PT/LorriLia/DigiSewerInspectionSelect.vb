@@ -78,12 +78,15 @@ Public Class DigiSewerInspectionSelect
                         If Not blnValidated Then
                             mData.Tables("SI_T").Rows.Remove(InspectionRow)
                         Else
-                            ' This throws when no section matches. The Catch below then closes as
-                            ' OK with no selection.
+                            ' An inspection whose section is not found is dropped.
                             Dim MySections As EnumerableRowCollection(Of DataRow) = From section In mData.Tables("S_T") Where section.Item("S_ID") = InspectionRow.Item("SI_Section_ID")
-                            InspectionRow.Item("SI_OrigStartNode") = MySections(0).Item("S_StartNode")
-                            InspectionRow.Item("SI_OrigEndNode") = MySections(0).Item("S_EndNode")
-                            intRow += 1
+                            If MySections.Count <= 0 Then
+                                mData.Tables("SI_T").Rows.Remove(InspectionRow)
+                            Else
+                                InspectionRow.Item("SI_OrigStartNode") = MySections(0).Item("S_StartNode")
+                                InspectionRow.Item("SI_OrigEndNode") = MySections(0).Item("S_EndNode")
+                                intRow += 1
+                            End If
                         End If
                     End If
                 End If
@@ -146,9 +149,9 @@ Public Class DigiSewerInspectionSelect
             Next
             '
         Catch ex As Exception
-            ' Any failure is reported as OK with no selection.
+            ' Any failure is reported as Cancel with no selection.
             mSelectedRow = Nothing
-            Me.DialogResult = Windows.Forms.DialogResult.OK
+            Me.DialogResult = Windows.Forms.DialogResult.Cancel
             Me.Close()
         End Try
     End Sub
