@@ -67,6 +67,16 @@ Public Class FrameIDTests
     End Sub
 
     <Fact>
+    Public Sub UpdateDB_FillsTheOtherTablesWhenAdditionalDataHasItsOwnKey()
+        Execute("DROP TABLE AdditionalData",
+                "CREATE TABLE AdditionalData (ID COUNTER PRIMARY KEY, RunID LONG, MHID LONG, ConnectionID LONG, DetailID LONG, VideoFrameNumber LONG, IncData MEMO)",
+                "INSERT INTO AdditionalData (RunID, MHID, ConnectionID, DetailID, VideoFrameNumber, IncData) VALUES (1, 0, 0, 1, 120, 'x')")
+        Assert.True(FrameID.UpdateDB(Db, Key))
+        Dim expected As String = ElraVik.StringEncrypt.EncryptText("120", FrameID.GetVideoID(Db, 2, 1), True)
+        Assert.Equal({expected}, Column("Details", "FrameID"))
+    End Sub
+
+    <Fact>
     Public Sub WrongKeyOrMissingFile_ChangesNothing()
         Assert.False(FrameID.UpdateDB(Db, "other key"))
         Assert.False(FrameID.FillFrameID(Db, "Details", "other key"))
@@ -101,6 +111,7 @@ Public Class CommonTests
     Public Sub RelativePathAndRegistryValue()
         Assert.Equal(Path.Combine(".", "Video", "a.mpg"), Common.RelativePathTo(Path.Combine("/data", "lib", "x.ptd"), Path.Combine("/data", "lib", "Video", "a.mpg")))
         Assert.Equal(Path.Combine("..", "a.mpg"), Common.RelativePathTo(Path.Combine("/data", "lib", "sub", "x.ptd"), Path.Combine("/data", "lib", "a.mpg")))
+        Assert.Equal(Path.Combine(".", "Video", "a.mpg"), Common.RelativePathTo(Path.Combine("/data", "lib") & Path.DirectorySeparatorChar, Path.Combine("/data", "lib", "Video", "a.mpg")))
         Common.SetRegValue("TestValue", "17")
         Using k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\VelviRix\LorriLia Library Agent")
             Assert.Equal("17", CStr(k.GetValue("TestValue")))
