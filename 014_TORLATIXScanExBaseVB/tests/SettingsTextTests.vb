@@ -34,6 +34,7 @@ Public Class SettingsTextTests
         Assert.Equal("1;9;Pipe;Letter;2;False;30;15;12;10", s.ToString)
         Assert.Equal(s.ToString, New clsPrintSettings(s.ToString.Split(";"c)).ToString)
         Assert.Equal(New clsPrintSettings().ToString, New clsPrintSettings("a;b;c").ToString)
+        Assert.Equal("1;9;Pipe_1;Letter;2;False;30;15;12;10", New clsPrintSettings(New clsPrintSettings(line) With {.filterLabel = "Pipe;1"}.ToString).ToString)
     End Sub
 
     <Fact>
