@@ -198,6 +198,7 @@ Public Module DatabaseHelpers
 
       Using adapt As DbDataAdapter = DatabaseHelpers.CreateAdapter( _
                                         "SELECT * FROM [" & dt.TableName & "]", conn)
+        adapt.SelectCommand.Transaction = trans
         Using builder As DbCommandBuilder = DatabaseHelpers.CreateCommandBuilder( _
                                             adapt)
           '' Insert the Insert Command ''
@@ -1791,6 +1792,7 @@ Public Module DatabaseHelpers
                         "_FK" & _
                         ConstraintCounterByTable.ToString("00")
                   End If
+                  ConstraintCounterByTable += 1
                 Next
 
                 adapt.Fill(dt)
@@ -2066,6 +2068,7 @@ Public Module DatabaseHelpers
                                "_FK" & _
                                ConstraintCounterByTable.ToString("00")
         End If
+        ConstraintCounterByTable += 1
       Next
 
       adapt.Fill(dt)
@@ -2183,6 +2186,7 @@ Public Module DatabaseHelpers
                       CType(cst, ForeignKeyConstraint).RelatedTable.TableName & "_FK" & _
                       ConstraintCounterByTable.ToString("00")
                 End If
+                ConstraintCounterByTable += 1
               Next
 
               adapt.Fill(dt)
@@ -2982,6 +2986,7 @@ Public Module DatabaseHelpers
                                  "_FK" & _
                                   ConstraintCounterByTable.ToString("00")
         End If
+        ConstraintCounterByTable += 1
       Next
 
       adapt.Fill(dt)
@@ -3376,6 +3381,7 @@ Public Module DatabaseHelpers
                       CType(cst, ForeignKeyConstraint).RelatedTable.TableName & "_FK" & _
                       ConstraintCounterByTable.ToString("00")
                 End If
+                ConstraintCounterByTable += 1
               Next
 
               adapt.Fill(dt)
