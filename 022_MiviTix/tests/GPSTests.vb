@@ -201,6 +201,22 @@ Public Class GPSTests
         End Using
     End Sub
 
+    ' A test connection still open when the dialog is closed without OK is closed with it.
+    <Fact>
+    Public Sub ClosingTheConfigureDialogClosesTheTestConnection()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Dim receiver As New GPSReceiver(OpenLine()) With {.PeriodMs = 200}
+        receiver.Start()
+        Dim gps = NewDevice(GPSDevice.Angular_Units.auDecimalDegrees, GPSDevice.Directional_Units.duPlusMinus, GPSDevice.Linear_Units.luFeet, 5)
+        Using dlg = ShowConfigure(gps)
+            dlg.cmdTestConnection.PerformClick()
+            Assert.True(gps.IsOpen)
+            dlg.Close()
+            Assert.False(gps.IsOpen)
+            dlg.gobjPTGPS = Nothing
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TestConnectionReportsASilentPortAndAnOpenError()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
