@@ -297,6 +297,30 @@ Public Class PTGISMapTests
         Assert.Equal({"Selected Item 1", "Selected Item 2*"}, Segments(map))
     End Sub
 
+    ' Answering No to "Lose Changes" on picking another customer leaves the dialog showing the
+    ' customer whose links it holds and saves.
+    <Fact>
+    Public Sub FieldMapping_DecliningCustomerChangeKeepsCustomer()
+        Dim other As New PTGISMap()
+        maps.Add(other)
+        other.Customer = "D" & customer
+        other.PTFile = Db
+        Dim map As Form = Open()
+        MapFields(map, Sub(frm)
+                           Link(frm, "Pipes", "PIPEID", "Runs", "PipeID")
+                           Using tmr As New Timer With {.Interval = 100}
+                               AddHandler tmr.Tick, Sub()
+                                                        For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible).ToList()
+                                                            box.DialogResult = DialogResult.No
+                                                        Next
+                                                    End Sub
+                               tmr.Start()
+                               Find(Of ComboBox)(frm, "cboCustomer").SelectedItem = "D" & customer
+                           End Using
+                           Assert.Equal(customer, Find(Of ComboBox)(frm, "cboCustomer").Text)
+                       End Sub)
+    End Sub
+
     <Fact>
     Public Sub ZoomLevel_DefinedFromToolbarMenu()
         Dim map As Form = Open()
