@@ -297,6 +297,22 @@ Public Class PTGISMapTests
         Assert.Equal({"Selected Item 1", "Selected Item 2*"}, Segments(map))
     End Sub
 
+    ' A customer data file without a Runs table still shows a destination table with its columns.
+    <Fact>
+    Public Sub FieldMapping_WithoutRunsTableShowsAnotherTable()
+        Dim noRuns As String = Path.Combine(Path.GetDirectoryName(Db), customer & ".mdb")
+        File.Copy(Db, noRuns)
+        Using conn As New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & noRuns)
+            conn.Open()
+            Using cmd As New OleDb.OleDbCommand("DROP TABLE Runs", conn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Dim map As Form = Open()
+        maps.Last().PTFile = noRuns
+        MapFields(map, Sub(frm) Assert.NotEmpty(Find(Of ListView)(frm, "lvwDestinationFields").Items))
+    End Sub
+
     ' Answering No to "Lose Changes" on picking another customer leaves the dialog showing the
     ' customer whose links it holds and saves.
     <Fact>
