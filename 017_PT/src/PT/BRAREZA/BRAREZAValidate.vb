@@ -88,7 +88,7 @@ Partial Public Class NASSCOValidate
                 strSQL = "SELECT * FROM Conditions WHERE InspectionID=" & InspectionID
                 ' Source versions up to 2.2 name the code column with a space, and later versions
                 ' use an underscore.
-                If msngSourceMajorVersion <= 2.2 Then   'code field name changed from PACP Code to PACP_Code at some version of PACP 4.0
+                If msngSourceMajorVersion <= 2.2F Then   'code field name changed from PACP Code to PACP_Code at some version of PACP 4.0
                     CodeFieldName = "PACP Code"
                 Else
                     CodeFieldName = "PACP_Code"
@@ -141,7 +141,7 @@ Partial Public Class NASSCOValidate
 
                     ' CondID is read only for source versions above 2.2. Otherwise, messages carry
                     ' whatever strErrorMsg last held, which starts as "".
-                    If msngSourceMajorVersion > 2.2 Then
+                    If msngSourceMajorVersion > 2.2F Then
                         'Get the condition ID or the detail ID for reporting
                         If mbValidateLorriLia Then
                             CondID = ValCodes.Fields("DetailID").Value
