@@ -203,7 +203,7 @@ ErrHandler:
 
         ' Custom fields are copied only for exchange files with a version above 2.2. For older
         ' files the target is left untouched.
-        If Not Me.msngNASSCOFileVersion > 2.2 Then Exit Sub
+        If Not Me.msngNASSCOFileVersion > 2.2F Then Exit Sub
 
         rsPTTable = New ADOR.Recordset
 100:    rsPLACPCustom = New ADOR.Recordset
