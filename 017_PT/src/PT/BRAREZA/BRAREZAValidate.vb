@@ -106,6 +106,8 @@ Partial Public Class NASSCOValidate
             ' A static cursor is used so that RecordCount is accurate after the loop. A
             ' forward-only cursor would report -1.
             ValCodes.Open(strSQL, conPACPData, adOpenStatic, adLockReadOnly)
+            ' The lateral code column is LACP_Code where the file has one, as the import reads it.
+            If CodeFieldName = "PACP_Code" AndAlso FieldExists(ValCodes, "LACP_Code") Then CodeFieldName = "LACP_Code"
 
             'Cycle through the recordset until at the end
             Do While Not ValCodes.EOF
