@@ -54,7 +54,7 @@ Friend Module TestData
         Dim ptd = LorriLiaFile(dir)
         Exec(ptd, "INSERT INTO Connections (ConnectionID, Lateral_Segment_Reference, Surveyed_By, [Date], Distance, Clock_Position, [Height_(Diameter)], Shape, Material) VALUES (7,'L1','Ann','2020-05-01',40,9,6,'Circular','PVC');" &
                   "INSERT INTO RunsConns (RunID, ConnectionID, Distance, Clock_Position) VALUES (1,7,40,9);" &
-                  "INSERT INTO Details (DetailID, ConnectionID, ConditionCode, Footage) VALUES (20,7,'AMH',0),(21,7,'CL',5);" &
+                  "INSERT INTO Details (DetailID, ConnectionID, ConditionCode, Footage, Position_From) VALUES (20,7,'AMH',0,NULL),(21,7,'CL',5,9);" &
                   "INSERT INTO Manholes (MHID, Manhole_Number, Surveyed_By, [Date], [Time]) VALUES (5,'MH9','Ann','2020-05-04','10:30');" &
                   "INSERT INTO MHRuns (MHRunID, MHID, Pipe_Number, Clock_Position, Outgoing, Material, Shape, Diam_1, Special_Condition, Video_Path) VALUES (1,5,1,6,0,'PVC','Circular',8,'None',''),(2,5,2,12,1,'VCP','Circular',10,'None','');" &
                   "INSERT INTO Details (DetailID, MHID, ConditionCode, Footage, Component) VALUES (30,5,'MWL',1,'D');")
