@@ -74,4 +74,37 @@ Public Class ExportTests
         Assert.Equal("In|PVC|8.0;Out|VCP|10.0", Scalar(mdb, "SELECT group_concat(Direction || '|' || Material || '|' || Height, ';') FROM (SELECT * FROM MH_Connections ORDER BY Pipe_Number)"))
         Assert.Equal(1L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM MH_Connections c JOIN MH_Inspections i ON c.InspectionID = i.InspectionID WHERE c.Pipe_Number = 2")))
     End Sub
+
+    ' After an aborted run the next manhole export runs.
+    <Fact>
+    Public Sub A_manhole_export_after_an_abort_runs()
+        Dim dir = NewFolder("exportmhabort")
+        Dim ptd = FullLorriLiaFile(dir)
+        Dim mdb = Path.Combine(dir, "MH.mdb")
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.LorriLiaDBPath = ptd
+            nx.MACPDBPath = mdb
+            nx.Abort()
+            Export(nx, True)
+        End Using
+        Assert.Equal("MH9", Scalar(mdb, "SELECT Manhole_Number FROM MH_Inspections"))
+    End Sub
+
+    ' Frame 1790 at 29.97 frames a second is 59.7 s, which carries into the minute: 000100.
+    <Fact>
+    Public Sub A_condition_time_just_under_a_minute_is_written_as_one_minute()
+        Dim dir = NewFolder("exportvcr")
+        Dim ptd = LorriLiaFile(dir)
+        Exec(ptd, "UPDATE Details SET VideoFrameNumber = 1790 WHERE DetailID = 3")
+        Dim mdb = Path.Combine(dir, "Out.mdb")
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.ExportTimeCode = True
+            nx.LorriLiaDBPath = ptd
+            nx.PACPorLACP_DBPath = mdb
+            Export(nx, False)
+        End Using
+        Assert.Equal("000100", Scalar(mdb, "SELECT VCR_Time FROM Conditions WHERE PACP_Code = 'CL'"))
+    End Sub
 End Class
