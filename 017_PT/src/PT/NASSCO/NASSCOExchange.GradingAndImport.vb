@@ -63,6 +63,7 @@ Partial Public Class NASSCOExchange
         Dim objPACPGrade As PACPGrade
         Dim strSQL As String
 
+        mbolAbort = False
         ' Connect to the LorriLia data file
         tempCon = TempADODB_OLEDB_Connection(mstrPTFilePath, False, True)
         If tempCon Is Nothing Then Return False
