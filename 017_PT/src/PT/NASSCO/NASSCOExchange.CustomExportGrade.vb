@@ -278,6 +278,7 @@ ErrHandler:
         rsInspections = New ADOR.Recordset
         rsLabels = New ADOR.Recordset
         rsCFields = New ADOR.Recordset
+        mbolAbort = False
 
         ' The connection is opened only when needed. On failure nothing is written.
         If mconPLACP Is Nothing Then
