@@ -204,6 +204,41 @@ Public Class ImportTests
         Assert.Equal(1L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")))
     End Sub
 
+    ' A lateral of the exchange file whose CL lacks its clock is reported before the import,
+    ' as the same condition on a mainline is.
+    <Fact>
+    Public Sub A_lateral_condition_without_its_clock_gets_the_import_warning()
+        Dim dir = NewFolder("importlateralclock")
+        Dim mdb = ExchangeFile(dir, False)
+        Exec(mdb, "DELETE FROM Conditions WHERE InspectionID = 2; DELETE FROM Inspections WHERE InspectionID = 2;" &
+                  "UPDATE LACP_Conditions SET Clock_At_From = NULL WHERE LACP_Code = 'CL'")
+        Dim ptl = NewLibrary(dir)
+        Dim shown As New List(Of String)
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility AndAlso Not TypeOf d Is PT.BRAREZA.PTAdminCode)
+                               If dlg Is Nothing Then Return
+                               shown.Add(dlg.GetType().Name)
+                               dlg.DialogResult = DialogResult.OK
+                           End Sub
+        t.Start()
+        Using f As New NASSCOUtility
+            f.Show()
+            Application.DoEvents()
+            UtilityJobTests.EnterAdminCodes(f, "M_IM2")
+            Ctl(Of RadioButton)(f, "optImport").Checked = True
+            Ctl(Of RadioButton)(f, "optPipeline").Checked = True
+            Ctl(Of RadioButton)(f, "optMedia_Leave").Checked = True
+            Ctl(Of TextBox)(f, "txtFile_PTExchange").Text = ptl
+            Ctl(Of TextBox)(f, "txtFile_NASSCOExchange").Text = mdb
+            Ctl(Of Button)(f, "cmdImport").PerformClick()
+            WaitFor(Function() CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs")) > 0)
+        End Using
+        t.Dispose()
+        Assert.Equal({"ImportWarning"}, shown.ToArray())
+        Assert.Contains("The code [CL] at 5.0", File.ReadAllText(Path.Combine(Path.GetTempPath(), "NASSCODataValidation.log")))
+    End Sub
+
     Private Shared Sub WaitFor(done As Func(Of Boolean))
         Dim t = Now
         While Not done() AndAlso (Now - t).TotalSeconds < 30
