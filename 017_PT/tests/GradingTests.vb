@@ -27,4 +27,16 @@ Public Class GradingTests
         Assert.Equal("5131", Scalar(ptd, "SELECT Structural_Quick FROM Runs WHERE RunID = 1"))
         Assert.Equal(5L, CLng(Scalar(ptd, "SELECT Structural_Grade_5 FROM Runs WHERE RunID = 1")))
     End Sub
+
+    ' A break at one clock position (from and to equal) covers that one position and grades 3.
+    <Fact>
+    Public Sub A_break_at_one_clock_position_grades_3()
+        Dim ptd = LorriLiaFile(NewFolder("gradingbreak"))
+        Exec(ptd, "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Position_From, Position_To) VALUES (40,1,'B',20,3,3)")
+        Using nx As New NASSCOExchange
+            nx.LorriLiaDBPath = ptd
+            Assert.True(nx.LorriLiaFileGrade())
+        End Using
+        Assert.Equal("3|0", Scalar(ptd, "SELECT Structural_Grade_3 || '|' || Structural_Grade_5 FROM Runs WHERE RunID = 1"))
+    End Sub
 End Class
