@@ -108,6 +108,14 @@ Public Class ValidationTests
         Assert.Contains("MH2-MH3 on 02-May-2020", log)
     End Sub
 
+    ' An imperial continuous defect of exactly 3.3 feet is long enough.
+    <Fact>
+    Public Sub A_continuous_defect_of_exactly_3_3_feet_is_long_enough()
+        Dim ptd = LorriLiaFile(NewFolder("continuous"))
+        Exec(ptd, "INSERT INTO Details (DetailID, RunID, ConditionCode, Footage, Position_From, Continuous) VALUES (7,1,'CL',20,3,'S01'),(8,1,'CL',23.3,3,'F01')")
+        Assert.DoesNotContain(ProblemsOf(Validate(ptd), 1), Function(p) p.Contains("must extend at least"))
+    End Sub
+
     <Fact>
     Public Sub A_clean_file_reports_no_problems_and_no_report()
         Dim ptd = LorriLiaFile(NewFolder("clean"))
