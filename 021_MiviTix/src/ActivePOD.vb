@@ -164,9 +164,9 @@ Public Class ActivePOD
                         System.Threading.Thread.Sleep(mintBufferTime)
                     End If
                     i = 0
-                    ' At most 21 characters per call, fewer if mintBufferTime is smaller. With
-                    ' bolDelay each byte is followed by a message pump and a wait of
-                    ' mintBufferTime ms.
+                    ' At most mintBufferTime + 1 characters per call, and without bolDelay at
+                    ' most 21. With bolDelay each byte is followed by a message pump and a wait
+                    ' of mintBufferTime ms.
                     Do While mobjPort.BytesToRead > 0
                         strReturn += Chr(mobjPort.ReadByte())
                         If bolDelay = True Then
@@ -174,7 +174,7 @@ Public Class ActivePOD
                             System.Threading.Thread.Sleep(mintBufferTime)
                         End If
                         i = i + 1
-                        If i > mintBufferTime Or strReturn.Length > 20 Then Exit Do
+                        If i > mintBufferTime Or (bolDelay = False And strReturn.Length > 20) Then Exit Do
                     Loop
                     ' RawData keeps NUL characters. The returned text has them removed.
                     RawData = strReturn
@@ -817,7 +817,7 @@ Public Class ActivePOD
                         ' bottom at 15 - 2 = 13.
                         intStartRow = ((mobjFonts.ActiveFont.Rows / 2) - intStartRow)
                     Case False
-                        If (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom Then intStartRow = (mobjFonts.ActiveFont.Rows - 1) - intStartRow
+                        If (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom Then intStartRow = (mobjFonts.ActiveFont.Rows - 1) - intStartRow Else intStartRow = 0
                 End Select
                 If intStartRow < 0 Then intStartRow = 0
 
