@@ -1315,13 +1315,14 @@ Public Class MIRAVEL
 
                     ' intStartCol holds the title's line count minus one. With a 16-row font
                     ' and 3 lines that is 2: Middle gives 16/2-2 = 6, Bottom gives 16-1-2 =
-                    ' 13, and Top leaves 2. Results below 1 are raised to 1.
+                    ' 13, and Top gives 0. Results below 1 are raised to 1.
                     Select Case True
                         Case (mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle
                             intStartCol = CInt(((CType(mobjFonts.ActiveFont, IFont)).Rows / 2) - intStartCol)
                         Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
                             intStartCol = CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intStartCol
                         Case Else
+                            intStartCol = 0
                     End Select
 
 
