@@ -499,8 +499,11 @@ Public Class PassivePOD
             ' After a read I/O error the buffers are dropped and the port is reopened.
             strDataIn = ""
             strData = ""
-            mobjPort.Close()
-            mobjPort.Open()
+            Try
+                mobjPort.Close()
+                mobjPort.Open()
+            Catch exReopen As Exception
+            End Try
         Catch ex As Exception
             strDataIn = ""
             strData = ""
@@ -806,6 +809,8 @@ Public Class PassivePOD
                         ' Bottom: last row index minus the extra lines. Example: 16 rows and 3
                         ' lines give 15 - 2 = 13.
                         intRowOffset = (mobjFonts.ActiveFont.Rows - 1) - intRowOffset
+                    Case Else
+                        intRowOffset = 0
                 End Select
 
                 If intRowOffset < 0 Then
@@ -926,8 +931,11 @@ Public Class PassivePOD
                 ' catch only
             End Try
             ' After any print failure the port is flushed, closed and reopened.
-            mobjPort.Close()
-            mobjPort.Open()
+            Try
+                mobjPort.Close()
+                mobjPort.Open()
+            Catch exReopen As Exception
+            End Try
         Finally
             If bolBusy Then bolPrint = False
 
