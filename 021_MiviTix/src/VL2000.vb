@@ -249,10 +249,10 @@ Public Class VL2000
         Dim lngTimeout As Long = 0
 
         Try
-            ' This flag is set first so the poll loop ends and Print, Refresh and SendCommand stop
-            ' issuing commands.
-            mbolDisposing = True
+            ' The screen is cleared, then this flag is set so the poll loop ends and Print, Refresh
+            ' and SendCommand stop issuing commands.
             Clear()
+            mbolDisposing = True
 
             If Not IsNothing(objPrintThread) Then
                 While objPrintThread.IsAlive
@@ -425,6 +425,7 @@ Public Class VL2000
                     ' rows and 3 lines, bottom gives row 8, so the lines sit on rows 8 to 10.
                     Case (mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle : intYPos = CType(CType(mobjFonts.ActiveFont, IFont).Rows / 2 - intYPos, Integer)
                     Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom : intYPos = CType(CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intYPos, Integer)
+                    Case Else : intYPos = 0
                 End Select
                 If intYPos < 0 Then intYPos = 0
 
