@@ -347,6 +347,8 @@ Imports System.IO.Ports
             End If
         Catch ex As Exception
             bolOK = False
+            ErrorType = ILocationChanged.ErrorType.Other
+            ErrorText = ex.Message
         End Try
     End Sub
 
@@ -650,6 +652,8 @@ Imports System.IO.Ports
                             intLines = CInt((CType(mobjFonts.ActiveFont, IFont).Rows / 2) - intLines)
                         Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
                             intLines = CInt((CType(mobjFonts.ActiveFont, IFont).Rows - 1) - intLines)
+                        Case Else
+                            intLines = 0
                     End Select
                     If intLines < 0 Then intLines = 0
 
