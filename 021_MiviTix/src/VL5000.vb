@@ -164,6 +164,8 @@ Public Class VL5000
             End If
         Catch ex As Exception
             bolOK = False
+            ErrorType = ILocationChanged.ErrorType.Other
+            ErrorText = ex.Message
         End Try
     End Sub
 
@@ -857,6 +859,8 @@ Public Class VL5000
                         intTextRow = CInt((mobjFonts.ActiveFont.Rows / 2) - intTextRow)
                     Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
                         intTextRow = mobjFonts.ActiveFont.Rows - 1 - intTextRow
+                    Case Else
+                        intTextRow = 0
                 End Select
                 If intTextRow < 0 Then intTextRow = 0
                 Select Case True
@@ -997,15 +1001,15 @@ Public Class VL5000
         MyBase.New()
     End Sub
     ''' <summary>
-    ''' The flag is set first, so SendCommand, Clear and the setters do nothing from here on. The
-    ''' print thread is aborted after 2000 polls.
+    ''' The screen is cleared, then the flag is set, so SendCommand, Clear and the setters do
+    ''' nothing from here on. The print thread is aborted after 2000 polls.
     ''' </summary>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Dim intCounter As Long = 0
 
         Try
-            mbolDisposing = True
             Clear()
+            mbolDisposing = True
             If Not IsNothing(objPrintThread) Then
                 Do While objPrintThread.IsAlive
                     Application.DoEvents()
