@@ -734,6 +734,7 @@ Public Class VT150
                 ' Bottom alignment: with 5 rows and 3 title lines, the lines go on rows 2, 3 and
                 ' 4.
                 If ((Me.mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom) Then intStartLine = (CType(Me.mobjFonts.ActiveFont, IFont).Rows - 1) - intStartLine
+                If (Me.mobjTitle.Position And (ITitle.TextPosition.Middle Or ITitle.TextPosition.Bottom)) = 0 Then intStartLine = 0
                 If intStartLine < 0 Then intStartLine = 0
 
                 ' With 25 columns, centred text is anchored at column 12. A 10-character line then
