@@ -521,6 +521,8 @@ Imports System.Windows.Forms
                         ' The last line lands on row Rows - 1, so a 3-line title on 15 rows starts
                         ' at row 12.
                         intTitleEndRow = CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intTitleEndRow
+                    Case Else
+                        intTitleEndRow = 0
                 End Select
                 If intTitleEndRow < 0 Then intTitleEndRow = 0
                 Select Case True
