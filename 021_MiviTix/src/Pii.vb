@@ -1057,8 +1057,8 @@ Public Class Pii
                 mobjVolume.Record = False
             End If
 
-            mbolDisposing = True
             Clear()
+            mbolDisposing = True
 
             If IsNothing(objQueryThread) = False Then
                 ' Each thread gets about 2000 passes of at least 1 ms each to end on its own,
