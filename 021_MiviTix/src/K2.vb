@@ -1148,6 +1148,8 @@ Public Class K2
                         intRow = CType(mobjFonts.ActiveFont, IFont).Rows / 2 - intRow
                     Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
                         intRow = CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intRow
+                    Case Else
+                        intRow = 0
                 End Select
                 If intRow < 0 Then intRow = 0
 
@@ -1301,8 +1303,12 @@ Public Class K2
             Catch
 
             End Try
-            mobjPort.Close()
-            mobjPort.Open()
+            Try
+                mobjPort.Close()
+                mobjPort.Open()
+            Catch
+
+            End Try
         Finally
             If bolLooping Then
                 bolInUse = False
