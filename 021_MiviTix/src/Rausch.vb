@@ -908,6 +908,8 @@ Public Class Rausch
                     Case False
                         If (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom Then
                             intLine = mobjFonts.ActiveFont.Rows - 1 - intLine
+                        Else
+                            intLine = 0
                         End If
                 End Select
 
@@ -1054,9 +1056,10 @@ Public Class Rausch
                 mobjPort.BaseStream.Flush()
             Catch x As Exception
             End Try
-            If Not IsNothing(mobjPort) Then
-                mobjPort.Close() : mobjPort.Open()
-            End If
+            Try
+                If Not IsNothing(mobjPort) Then mobjPort.Close() : mobjPort.Open()
+            Catch x As Exception
+            End Try
         Finally
             If bolHoldingClosed Then
                 mbolHolding = False
