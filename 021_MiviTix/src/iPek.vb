@@ -801,6 +801,8 @@ Imports MiviTix.IGOB.OverlayFonts
                                 intRowTitle = CInt((CType(mobjFonts.ActiveFont, IFont).Rows / 2) - intRowTitle)
                             Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
                                 intRowTitle = CInt(CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intRowTitle)
+                            Case Else
+                                intRowTitle = 0
                         End Select
 
                         If intRowTitle < 0 Then intRowTitle = 0
@@ -826,13 +828,13 @@ Imports MiviTix.IGOB.OverlayFonts
                                         ' rows are sent with an offset of 2, and data rows use
                                         ' 3.
                                         SendCommand(Chr(98) & Chr(2) & Chr(2) & Chr(0) & _
-                                                    Chr(CInt(intColumn - (strRowString.Length / 2))) & _
+                                                    Chr(Math.Max(0, CInt(intColumn - (strRowString.Length / 2)))) & _
                                                     Chr(intRowTitle + intScrollCount + 2), _
                                                     1, False, "")
                                     Case (mobjTitle.Position And ITitle.TextPosition.Right) = ITitle.TextPosition.Right
 
                                         SendCommand(Chr(98) & Chr(2) & Chr(2) & Chr(0) & _
-                                                    Chr(intColumn - strRowString.Length) & Chr(intRowTitle + intScrollCount + 2), _
+                                                    Chr(Math.Max(0, intColumn - strRowString.Length)) & Chr(intRowTitle + intScrollCount + 2), _
                                                     1, False, "")
                                     Case Else
 
@@ -1010,8 +1012,11 @@ Imports MiviTix.IGOB.OverlayFonts
             End Try
 
             If Not IsNothing(mobjPort) Then
-                mobjPort.Close()
-                mobjPort.Open()
+                Try
+                    mobjPort.Close()
+                    mobjPort.Open()
+                Catch exReopen As Exception
+                End Try
             End If
         Finally
             If bolDefault Then
