@@ -461,8 +461,7 @@ Public Class ProData
 
         Catch exc4 As Exception
             Try : mobjPort.BaseStream.Flush() : Catch exc5 As Exception : End Try
-            mobjPort.Close()
-            mobjPort.Open()
+            Try : mobjPort.Close() : mobjPort.Open() : Catch exc6 As Exception : End Try
         Finally
             If bolPrinting Then bolBusy = False
         End Try
