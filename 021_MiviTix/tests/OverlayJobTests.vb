@@ -118,6 +118,69 @@ Public Class OverlayJobTests
     End Sub
 
     <Fact>
+    Public Sub Counter_is_preset_behind_the_start()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Using u As OverlayUnit = Unit("VT150", "COM38")
+            Dim overlay As IGOB = Detect("COM38", IGOB.OverlayTypes.VT150)
+            Try
+                u.Moving = False
+                overlay.Location = -5.0F
+                Until(Function() Math.Abs(u.Counter + 5.0) < 0.01)
+                Assert.Equal(-5.0, u.Counter, 2)
+            Finally
+                overlay.ReleaseObject()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub A_title_of_two_lines_shows_both()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Using u As OverlayUnit = Unit("VL5000", "COM39")
+            Dim overlay As IGOB = Detect("COM39", IGOB.OverlayTypes.VL5000)
+            Try
+                overlay.TitleInfo.Text = "MH-12 to MH-13" & vbCrLf & "Main St"
+                overlay.Style = IGOB.OverlayStyle.TitleOnly
+                overlay.Refresh(IDataRow.ValueType.Normal, True)
+                Until(Function() u.ScreenText.Contains("Main St"))
+                Assert.Contains("MH-12 to MH-13", u.ScreenText)
+                Assert.Contains("Main St", u.ScreenText)
+            Finally
+                overlay.ReleaseObject()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Release_clears_the_unit_screen()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        ForEachUnit(
+            Sub(name, type, version)
+                Using u As OverlayUnit = Unit(name, "COM40")
+                    Dim overlay As IGOB = Detect("COM40", type)
+                    overlay.Data.Add("Main St, 8 in VCP")
+                    overlay.Refresh(IDataRow.ValueType.Normal, True)
+                    Until(Function() u.ScreenText.Contains("Main St"))
+                    overlay.ReleaseObject()
+                    Until(Function() u.ScreenText.Trim = "")
+                    Assert.Equal("", u.ScreenText.Trim)
+                End Using
+            End Sub, "PII", "PODPASSIVE", "VL2000", "VL5000", "VT150")
+        OverlayUnitJobTests.ForEachUnit(
+            Sub(name, type, version, feet)
+                Using u As OverlayUnit = Unit(name, "COM40")
+                    Dim overlay As IGOB = Detect("COM40", type)
+                    overlay.Data.Add("Main St, 8 in VCP")
+                    overlay.Refresh(IDataRow.ValueType.Normal, True)
+                    Until(Function() u.ScreenText.Contains("Main St"))
+                    overlay.ReleaseObject()
+                    Until(Function() u.ScreenText.Trim = "")
+                    Assert.Equal("", u.ScreenText.Trim)
+                End Using
+            End Sub, "XBOB4", "ISTOSD")
+    End Sub
+
+    <Fact>
     Public Sub Pressure_and_inclination_follow_the_unit()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
         ForEachUnit(

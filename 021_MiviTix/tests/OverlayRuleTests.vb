@@ -67,6 +67,28 @@ Public Class OverlayRuleTests
     End Sub
 
     <Fact>
+    Public Sub Compensated_counter_reads_back_as_set()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        ForEachUnit(
+            Sub(name, type, version)
+                Using u As OverlayUnit = Unit(name, "COM47")
+                    Dim overlay As IGOB = Detect("COM47", type)
+                    Try
+                        u.Moving = False
+                        overlay.Compensation.Enabled = True
+                        overlay.Compensation.Value = 2
+                        overlay.Location = 40.0F
+                        Assert.Equal(40.0F, overlay.Location)
+                        Until(Function() u.Counter = 20.0)
+                        Assert.Equal(20.0, u.Counter, 2)
+                    Finally
+                        overlay.ReleaseObject()
+                    End Try
+                End Using
+            End Sub, "PODACTIVE", "PODPASSIVE")
+    End Sub
+
+    <Fact>
     Public Sub Pii_capability_letter_enables_only_its_sensors()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
         Using u As PiiUnit = CType(Unit("PII", "COM44"), PiiUnit)
