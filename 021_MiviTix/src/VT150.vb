@@ -204,6 +204,7 @@ Public Class VT150
 
                 ' Lets any earlier print finish first, so pages are not sent concurrently.
                 Do While objPrintThread.IsAlive	'wait for thread to finish
+                    If System.Threading.Monitor.IsEntered(Me) Then Exit Sub
                     Application.DoEvents()
                     Thread.Sleep(1)
                 Loop
