@@ -530,7 +530,10 @@ Public Class VL2000
             ' This waits for the previous print to end, then starts a new one with the requested
             ' row type and the current row.
             If IsNothing(objPrintThread) Then objPrintThread = New Thread(AddressOf Print)
-            While objPrintThread.IsAlive : System.Windows.Forms.Application.DoEvents() : Thread.Sleep(1) : End While
+            While objPrintThread.IsAlive
+                If System.Threading.Monitor.IsEntered(objLocationQueryThread) Then Exit Sub
+                System.Windows.Forms.Application.DoEvents() : Thread.Sleep(1)
+            End While
             If Not objPrintThread.IsAlive Then
                 objPrintThread = Nothing
                 objPrintThread = New Thread(AddressOf Print)
