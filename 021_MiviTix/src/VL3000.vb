@@ -785,6 +785,7 @@ Imports System.IO.Ports
             If Not HoldRefresh And Not mbolDisposing Then
                 If IsNothing(objPrintThread) Then objPrintThread = New System.Threading.Thread(AddressOf Print)
                 Do Until objPrintThread.IsAlive = False
+                    If System.Threading.Monitor.IsEntered(objLocationQueryThread) Then Exit Sub
                     System.Windows.Forms.Application.DoEvents()
                     System.Threading.Thread.Sleep(1)
                 Loop
