@@ -457,6 +457,7 @@ Public Class VL5000
                     objPrintThread = New Thread(AddressOf Print)
                 End If
                 Do While objPrintThread.IsAlive
+                    If System.Threading.Monitor.IsEntered(Me) Then Exit Sub
                     Application.DoEvents()
                     Thread.Sleep(1)
                 Loop
