@@ -474,6 +474,7 @@ Public Class ProData
             If HoldRefresh = True Or mbolDisposing Then Exit Sub
             If Not IsNothing(objPrintThread) Then
                 Do While objPrintThread.IsAlive
+                    If System.Threading.Monitor.IsEntered(Me) Then Exit Sub
                     System.Windows.Forms.Application.DoEvents()
                     System.Threading.Thread.Sleep(1)
                 Loop
