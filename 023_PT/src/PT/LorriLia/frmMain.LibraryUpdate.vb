@@ -61,7 +61,7 @@ Partial Public Class frmMain
                     ' The transfer fills a timestamped copy of the chosen structure file, so the
                     ' chosen file itself is not passed to the transfer. The copy becomes the
                     ' library only if no incompatible templates are found.
-                    destinationLibrary = sourceLibrary & ".backup" & Now.ToString("MM-dd-yyyy hh mm ss")
+                    destinationLibrary = sourceLibrary & ".backup" & Now.ToString("MM-dd-yyyy HH mm ss")
                     NETLog.LogCustom("Backup new structure to " & destinationLibrary, 0)
                     File.Copy(sourceLibrary, destinationLibrary, True)
                     Try
@@ -85,7 +85,7 @@ Partial Public Class frmMain
                     If Not mbIncompatibleTemplates Then
                         ' The current library is backed up before it is overwritten below, so the
                         ' update can be reverted from that backup.
-                        libraryBackupPath = txtLibrary.Text & ".backup" & Now.ToString("MM-dd-yyyy hh mm ss")
+                        libraryBackupPath = txtLibrary.Text & ".backup" & Now.ToString("MM-dd-yyyy HH mm ss")
                         NETLog.LogCustom("Backup library to " & libraryBackupPath, 0)
                         File.Copy(txtLibrary.Text, libraryBackupPath, True)
                         NETLog.LogCustom("Copy new updated structure data to " & txtLibrary.Text, 0)
@@ -147,7 +147,7 @@ Partial Public Class frmMain
                     End If
                     ' The current library is backed up before the restore overwrites it, so the
                     ' restore itself can be undone.
-                    backupLibraryFilepath = txtLibrary.Text & ".backup" & Now.ToString("MM-dd-yyyy hh mm ss")
+                    backupLibraryFilepath = txtLibrary.Text & ".backup" & Now.ToString("MM-dd-yyyy HH mm ss")
                     NETLog.LogCustom("Backup current library to " & backupLibraryFilepath, 0)
                     File.Copy(txtLibrary.Text, backupLibraryFilepath, True)
                     NETLog.LogCustom("Restoring backup from " & .SelectedBackupPath, 0)
