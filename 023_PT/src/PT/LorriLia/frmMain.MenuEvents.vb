@@ -491,10 +491,9 @@ End Sub
                     mbDBQuickCompare = True
 
                     If My.Settings.LibraryType <> DatabaseType.SQLServerType Then
-                        ' The timestamp uses a 12-hour "hh" with no AM/PM marker, so runs twelve
-                        ' hours apart on the same day produce the same name. File.Copy does not
-                        ' overwrite: an existing name throws here, before any merge.
-                        strBackupPath = txtLibrary.Text & ".backup" & Now.ToString("MM-dd-yyyy hh mm ss")
+                        ' File.Copy does not overwrite: an existing name throws here, before any
+                        ' merge.
+                        strBackupPath = txtLibrary.Text & ".backup" & Now.ToString("MM-dd-yyyy HH mm ss")
                         NETLog.LogCustom("Backup library to " & strBackupPath, 0)
                         File.Copy(txtLibrary.Text, strBackupPath)
                     End If
