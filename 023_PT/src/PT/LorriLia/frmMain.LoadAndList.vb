@@ -143,6 +143,7 @@ Partial Public Class frmMain
 			Catch ex As Exception
 				NETLog.LogFlow("Error Reading LorriLia View Registry Values", NETLog.enuCommonEvent.ceNA, 0)
 			End Try
+			If rk IsNot Nothing Then rk.Close()
 			Me.cboTemplateFilter.DropDownStyle = ComboBoxStyle.DropDownList
 
 			mstrStagingPathList = IO.Path.Combine(My.Application.Info.DirectoryPath, "StagingPaths.txt")
