@@ -271,6 +271,7 @@ Partial Public Class frmMain
                         ' still returned.
                         rkHKLM = rkHKLM.OpenSubKey("SOFTWARE\VelviRix\LorriLia View", True)
                         rkHKLM.SetValue("NewLibraryFromLibraryAgent", txtLibrary.Text)
+                        rkHKLM.Close()
                     Catch excRegistry As Exception
                         NETLog.LogFlow("Error Setting Registry Key: " & excRegistry.Message, NETLog.enuCommonEvent.ceNA, 0)
                     End Try
