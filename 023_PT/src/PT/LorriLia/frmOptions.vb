@@ -1056,6 +1056,7 @@ Public Class frmOptions
             Catch ex As Exception
                 Badness = ex.Message
             End Try
+            If mysqlc IsNot Nothing Then mysqlc.Close()
 
         Catch ex As Exception
             Badness = ex.Message
@@ -1099,6 +1100,7 @@ Public Class frmOptions
                         Dim Buffer As String = ex.Message
                         Buffer &= vbNewLine & vbNewLine & "This error can be caused by spaces or reserved words in queries.  "
                         Buffer &= "Enclosing field names in [brackets] may resolve the problem."
+                        Throw New Exception(Buffer, ex)
                     Case -2147217865
                         'Field not found
                         Throw
@@ -1109,6 +1111,7 @@ Public Class frmOptions
                         Throw
                 End Select
             End Try
+            SQLmyConnection.Close()
             Return SQLmyDatatable
 
         Catch ex As Exception
