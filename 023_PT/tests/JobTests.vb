@@ -312,6 +312,26 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub AddField_DoubleNumberKeepsFractions()
+        Dim libFile As String = MakeLibrary(Path.Combine(NewRoot(), "Lib.ptl"))
+        Dim f As frmMain = NewForm(libFile, "", Nothing)
+        Try
+            Using a As New frmAddField()
+                a.Show()
+                a.txtFieldName.Text = "Depth"
+                a.cboDataType.Text = "Number"
+                a.cboSizeNumber.Text = "Double"
+                a.cmdAdd.PerformClick()
+                Assert.Equal(DialogResult.OK, a.DialogResult)
+            End Using
+            Exec(libFile, "INSERT INTO Runs (Upstream_MH, Depth) VALUES ('MH1', 2.75)")
+            Assert.Equal(2.75, CDbl(Scalar(libFile, "SELECT Depth FROM Runs WHERE Upstream_MH = 'MH1'")))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Options_SavedWithKeyFieldsWrittenToLibrary()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
