@@ -332,6 +332,23 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub AddField_ColumnNotMadeAddsNoPickList()
+        Dim libFile As String = MakeLibrary(Path.Combine(NewRoot(), "Lib.ptl"))
+        Dim f As frmMain = NewForm(libFile, "", Nothing)
+        Try
+            Using a As New frmAddField()
+                a.Show()
+                a.txtFieldName.Text = "Street"
+                a.txtFieldValues.Text = "Main St"
+                a.cmdAdd.PerformClick()
+            End Using
+            Assert.Equal(0L, CLng(Scalar(libFile, "SELECT COUNT(*) FROM FieldValues WHERE FieldName = 'Street'")))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Options_SavedWithKeyFieldsWrittenToLibrary()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
