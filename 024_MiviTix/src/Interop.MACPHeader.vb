@@ -35,42 +35,42 @@ Partial Public Class MACPHeader
 
             ' The date is always replaced, even when a value was already set.
             txtDate.Value = Now
-            ' Random.Next excludes its upper bound, so this picks an index from 1 to Count - 2 and
-            ' never the first or last row. A table with fewer than two rows makes Next throw,
-            ' which the Catch swallows, and every step after it is skipped.
-            If cboMHUse.Text.Length <= 0 Then cboMHUse.SelectedRow = cboMHUse.Table.Rows(New Random().Next(1, cboMHUse.Table.Rows.Count - 1)) 'MH use is only used in the stamp report
-            If cboPurpose.Text.Length <= 0 Then cboPurpose.SelectedRow = cboPurpose.Table.Rows(New Random().Next(1, cboPurpose.Table.Rows.Count - 1))
-            If cboLocationCode.Text.Length <= 0 Then cboLocationCode.SelectedRow = cboLocationCode.Table.Rows(New Random().Next(1, cboLocationCode.Table.Rows.Count - 1))
-            If cboAccessPointType.Text.Length <= 0 Then cboAccessPointType.SelectedRow = cboAccessPointType.Table.Rows(New Random().Next(1, cboAccessPointType.Table.Rows.Count - 1))
-            If cboInspectionStatus.Text.Length <= 0 Then cboInspectionStatus.SelectedRow = cboInspectionStatus.Table.Rows(New Random().Next(1, cboInspectionStatus.Table.Rows.Count - 1))
-            If cboEvidenceSurcharge.Text.Length <= 0 Then cboEvidenceSurcharge.SelectedRow = cboEvidenceSurcharge.Table.Rows(New Random().Next(1, cboEvidenceSurcharge.Table.Rows.Count - 1))
+            ' Random.Next excludes its upper bound, so this picks an index from 1 to Count - 1 and
+            ' never the first row. A table with fewer than two rows throws, which the Catch
+            ' swallows, and every step after it is skipped.
+            If cboMHUse.Text.Length <= 0 Then cboMHUse.SelectedRow = cboMHUse.Table.Rows(New Random().Next(1, cboMHUse.Table.Rows.Count)) 'MH use is only used in the stamp report
+            If cboPurpose.Text.Length <= 0 Then cboPurpose.SelectedRow = cboPurpose.Table.Rows(New Random().Next(1, cboPurpose.Table.Rows.Count))
+            If cboLocationCode.Text.Length <= 0 Then cboLocationCode.SelectedRow = cboLocationCode.Table.Rows(New Random().Next(1, cboLocationCode.Table.Rows.Count))
+            If cboAccessPointType.Text.Length <= 0 Then cboAccessPointType.SelectedRow = cboAccessPointType.Table.Rows(New Random().Next(1, cboAccessPointType.Table.Rows.Count))
+            If cboInspectionStatus.Text.Length <= 0 Then cboInspectionStatus.SelectedRow = cboInspectionStatus.Table.Rows(New Random().Next(1, cboInspectionStatus.Table.Rows.Count))
+            If cboEvidenceSurcharge.Text.Length <= 0 Then cboEvidenceSurcharge.SelectedRow = cboEvidenceSurcharge.Table.Rows(New Random().Next(1, cboEvidenceSurcharge.Table.Rows.Count))
 
             'COVER
-            If cboCoverShape.Text.Length <= 0 Then cboCoverShape.SelectedRow = cboCoverShape.Table.Rows(New Random().Next(1, cboCoverShape.Table.Rows.Count - 1))
-            If cboCoverMaterial.Text.Length <= 0 Then cboCoverMaterial.SelectedRow = cboCoverMaterial.Table.Rows(New Random().Next(1, cboCoverMaterial.Table.Rows.Count - 1))
-            If cboCoverFit.Text.Length <= 0 Then cboCoverFit.SelectedRow = cboCoverFit.Table.Rows(New Random().Next(1, cboCoverFit.Table.Rows.Count - 1))
-            If cboInsertType.Text.Length <= 0 Then cboInsertType.SelectedRow = cboInsertType.Table.Rows(New Random().Next(1, cboInsertType.Table.Rows.Count - 1))
+            If cboCoverShape.Text.Length <= 0 Then cboCoverShape.SelectedRow = cboCoverShape.Table.Rows(New Random().Next(1, cboCoverShape.Table.Rows.Count))
+            If cboCoverMaterial.Text.Length <= 0 Then cboCoverMaterial.SelectedRow = cboCoverMaterial.Table.Rows(New Random().Next(1, cboCoverMaterial.Table.Rows.Count))
+            If cboCoverFit.Text.Length <= 0 Then cboCoverFit.SelectedRow = cboCoverFit.Table.Rows(New Random().Next(1, cboCoverFit.Table.Rows.Count))
+            If cboInsertType.Text.Length <= 0 Then cboInsertType.SelectedRow = cboInsertType.Table.Rows(New Random().Next(1, cboInsertType.Table.Rows.Count))
 
             'FRAME
-            If cboRingType.Text.Length <= 0 Then cboRingType.SelectedRow = cboRingType.Table.Rows(New Random().Next(1, cboRingType.Table.Rows.Count - 1))
-            If cboAdjustmentRingMaterial.Text.Length <= 0 Then cboAdjustmentRingMaterial.SelectedRow = cboAdjustmentRingMaterial.Table.Rows(New Random().Next(1, cboAdjustmentRingMaterial.Table.Rows.Count - 1))
-            If cboFrameMaterial.Text.Length <= 0 Then cboFrameMaterial.SelectedRow = cboFrameMaterial.Table.Rows(New Random().Next(1, cboFrameMaterial.Table.Rows.Count - 1))
-            If cboFrameSealInflow.Text.Length <= 0 Then cboFrameSealInflow.SelectedRow = cboFrameSealInflow.Table.Rows(New Random().Next(1, cboFrameSealInflow.Table.Rows.Count - 1))
+            If cboRingType.Text.Length <= 0 Then cboRingType.SelectedRow = cboRingType.Table.Rows(New Random().Next(1, cboRingType.Table.Rows.Count))
+            If cboAdjustmentRingMaterial.Text.Length <= 0 Then cboAdjustmentRingMaterial.SelectedRow = cboAdjustmentRingMaterial.Table.Rows(New Random().Next(1, cboAdjustmentRingMaterial.Table.Rows.Count))
+            If cboFrameMaterial.Text.Length <= 0 Then cboFrameMaterial.SelectedRow = cboFrameMaterial.Table.Rows(New Random().Next(1, cboFrameMaterial.Table.Rows.Count))
+            If cboFrameSealInflow.Text.Length <= 0 Then cboFrameSealInflow.SelectedRow = cboFrameSealInflow.Table.Rows(New Random().Next(1, cboFrameSealInflow.Table.Rows.Count))
 
             'CHIMNEY
-            If cboChimneyMaterial.Text.Length <= 0 Then cboChimneyMaterial.SelectedRow = cboChimneyMaterial.Table.Rows(New Random().Next(1, cboChimneyMaterial.Table.Rows.Count - 1))
-            If cboChannelInstalled.Text.Length <= 0 Then cboChannelInstalled.SelectedRow = cboChannelInstalled.Table.Rows(New Random().Next(1, cboChannelInstalled.Table.Rows.Count - 1))
+            If cboChimneyMaterial.Text.Length <= 0 Then cboChimneyMaterial.SelectedRow = cboChimneyMaterial.Table.Rows(New Random().Next(1, cboChimneyMaterial.Table.Rows.Count))
+            If cboChannelInstalled.Text.Length <= 0 Then cboChannelInstalled.SelectedRow = cboChannelInstalled.Table.Rows(New Random().Next(1, cboChannelInstalled.Table.Rows.Count))
 
-            If cboConeType.Text.Length <= 0 Then cboConeType.SelectedRow = cboConeType.Table.Rows(New Random().Next(1, cboConeType.Table.Rows.Count - 1))
-            If cboConeMaterial.Text.Length <= 0 Then cboConeMaterial.SelectedRow = cboConeMaterial.Table.Rows(New Random().Next(1, cboConeMaterial.Table.Rows.Count - 1))
+            If cboConeType.Text.Length <= 0 Then cboConeType.SelectedRow = cboConeType.Table.Rows(New Random().Next(1, cboConeType.Table.Rows.Count))
+            If cboConeMaterial.Text.Length <= 0 Then cboConeMaterial.SelectedRow = cboConeMaterial.Table.Rows(New Random().Next(1, cboConeMaterial.Table.Rows.Count))
 
-            If cboWallMaterial.Text.Length <= 0 Then cboWallMaterial.SelectedRow = cboWallMaterial.Table.Rows(New Random().Next(1, cboWallMaterial.Table.Rows.Count - 1))
+            If cboWallMaterial.Text.Length <= 0 Then cboWallMaterial.SelectedRow = cboWallMaterial.Table.Rows(New Random().Next(1, cboWallMaterial.Table.Rows.Count))
 
-            If cboStepMaterial.Text.Length <= 0 Then cboStepMaterial.SelectedRow = cboStepMaterial.Table.Rows(New Random().Next(1, cboStepMaterial.Table.Rows.Count - 1))
+            If cboStepMaterial.Text.Length <= 0 Then cboStepMaterial.SelectedRow = cboStepMaterial.Table.Rows(New Random().Next(1, cboStepMaterial.Table.Rows.Count))
 
             ' The lower bound of 2 also skips the second row. This needs at least three rows to
             ' avoid an exception.
-            If cboBenchPresent.Text.Length <= 0 Then cboBenchPresent.SelectedRow = cboBenchPresent.Table.Rows(New Random().Next(2, cboBenchPresent.Table.Rows.Count - 1))
+            If cboBenchPresent.Text.Length <= 0 Then cboBenchPresent.SelectedRow = cboBenchPresent.Table.Rows(New Random().Next(2, cboBenchPresent.Table.Rows.Count))
 
             'DEFAULT CHECKBOXES
             chkCC_Broken.Checked = True
@@ -128,19 +128,18 @@ Partial Public Class MACPHeader
                 If txtConeDepth.Text.Length <= 0 Then txtConeDepth.Text = "36"
                 If txtWallDepth.Text.Length <= 0 Then txtWallDepth.Text = "36"
 
-                ' Level 2 combos start at index 0, so the first row can be picked here. The last
-                ' row still cannot.
-                If cboPrecleaning.Text.Length <= 0 Then cboPrecleaning.SelectedRow = cboPrecleaning.Table.Rows(New Random().Next(0, cboPrecleaning.Table.Rows.Count - 1))
+                ' Level 2 combos start at index 0, so the first row can be picked here.
+                If cboPrecleaning.Text.Length <= 0 Then cboPrecleaning.SelectedRow = cboPrecleaning.Table.Rows(New Random().Next(0, cboPrecleaning.Table.Rows.Count))
 
-                If cboHoleDiameter.Text.Length <= 0 Then cboHoleDiameter.SelectedRow = cboHoleDiameter.Table.Rows(New Random().Next(0, cboHoleDiameter.Table.Rows.Count - 1))
+                If cboHoleDiameter.Text.Length <= 0 Then cboHoleDiameter.SelectedRow = cboHoleDiameter.Table.Rows(New Random().Next(0, cboHoleDiameter.Table.Rows.Count))
 
-                If cboChannelMaterial.Text.Length <= 0 Then cboChannelMaterial.SelectedRow = cboChannelMaterial.Table.Rows(New Random().Next(0, cboChannelMaterial.Table.Rows.Count - 1))
-                If cboChannelType.Text.Length <= 0 Then cboChannelType.SelectedRow = cboChannelType.Table.Rows(New Random().Next(0, cboChannelType.Table.Rows.Count - 1))
-                If cboChannelExposure.Text.Length <= 0 Then cboChannelExposure.SelectedRow = cboChannelExposure.Table.Rows(New Random().Next(0, cboChannelExposure.Table.Rows.Count - 1))
+                If cboChannelMaterial.Text.Length <= 0 Then cboChannelMaterial.SelectedRow = cboChannelMaterial.Table.Rows(New Random().Next(0, cboChannelMaterial.Table.Rows.Count))
+                If cboChannelType.Text.Length <= 0 Then cboChannelType.SelectedRow = cboChannelType.Table.Rows(New Random().Next(0, cboChannelType.Table.Rows.Count))
+                If cboChannelExposure.Text.Length <= 0 Then cboChannelExposure.SelectedRow = cboChannelExposure.Table.Rows(New Random().Next(0, cboChannelExposure.Table.Rows.Count))
 
             Else 'LEVEL1 ONLY
 
-                If cboChimneyII.Text.Length <= 0 Then cboChimneyII.SelectedRow = cboChimneyII.Table.Rows(New Random().Next(1, cboChimneyII.Table.Rows.Count - 1))
+                If cboChimneyII.Text.Length <= 0 Then cboChimneyII.SelectedRow = cboChimneyII.Table.Rows(New Random().Next(1, cboChimneyII.Table.Rows.Count))
 
             End If
 
@@ -157,7 +156,7 @@ Partial Public Class MACPHeader
                 txtRimToInvert.Text = "12"
                 txtGradeToInvert.Text = "14"
 
-                cboMHUse.SelectedRow = cboMHUse.Table.Rows(New Random().Next(1, cboMHUse.Table.Rows.Count - 1))
+                cboMHUse.SelectedRow = cboMHUse.Table.Rows(New Random().Next(1, cboMHUse.Table.Rows.Count))
 
                 txtYearBuilt.Text = "1977"
                 txtYearRehabilitated.Text = "1999"
@@ -165,16 +164,16 @@ Partial Public Class MACPHeader
                 txtCategory.Text = "A"
 
                 'INSPECTION
-                cboLocationCode.SelectedRow = cboLocationCode.Table.Rows(New Random().Next(1, cboLocationCode.Table.Rows.Count - 1))
-                cboRunoffPotential.SelectedRow = cboRunoffPotential.Table.Rows(New Random().Next(1, cboRunoffPotential.Table.Rows.Count - 1))
-                cboAccessPointType.SelectedRow = cboAccessPointType.Table.Rows(New Random().Next(1, cboAccessPointType.Table.Rows.Count - 1))
+                cboLocationCode.SelectedRow = cboLocationCode.Table.Rows(New Random().Next(1, cboLocationCode.Table.Rows.Count))
+                cboRunoffPotential.SelectedRow = cboRunoffPotential.Table.Rows(New Random().Next(1, cboRunoffPotential.Table.Rows.Count))
+                cboAccessPointType.SelectedRow = cboAccessPointType.Table.Rows(New Random().Next(1, cboAccessPointType.Table.Rows.Count))
 
                 'GPS
                 txtGPSX.Text = "0"
                 txtGPSY.Text = "0"
                 txtGPSZ.Text = "0"
                 txtGPSCoordinateSystem.Text = "Decimal Degrees"
-                cboGPSAccuracy.SelectedRow = cboGPSAccuracy.Table.Rows(New Random().Next(1, cboGPSAccuracy.Table.Rows.Count - 1))
+                cboGPSAccuracy.SelectedRow = cboGPSAccuracy.Table.Rows(New Random().Next(1, cboGPSAccuracy.Table.Rows.Count))
 
                 'SURVEY 
                 txtSurveyCustomer.Text = "My Survey Customer"
@@ -187,9 +186,9 @@ Partial Public Class MACPHeader
                 ' Hour and minute are not zero-padded, so 9:05 becomes "9:5".
                 txtTime.Text = Now.Hour & ":" & Now.Minute
                 txtMediaNumber.Text = "My Media Number"
-                cboPurpose.SelectedRow = cboPurpose.Table.Rows(New Random().Next(1, cboPurpose.Table.Rows.Count - 1))
+                cboPurpose.SelectedRow = cboPurpose.Table.Rows(New Random().Next(1, cboPurpose.Table.Rows.Count))
                 txtDateCleaned.Value = Now
-                cboWeather.SelectedRow = cboWeather.Table.Rows(New Random().Next(1, cboWeather.Table.Rows.Count - 1))
+                cboWeather.SelectedRow = cboWeather.Table.Rows(New Random().Next(1, cboWeather.Table.Rows.Count))
                 txtPressureValue.Text = "12"
                 txtLocationDetails.Text = "Location information"
 
@@ -199,10 +198,10 @@ Partial Public Class MACPHeader
                 txtCoverBearingSurfaceDiameter.Text = "48"
                 txtCoverBearingSurfaceDiameterWidth.Text = "48"
                 txtHoleNumber.Text = "12"
-                cboHoleDiameter.SelectedRow = cboHoleDiameter.Table.Rows(New Random().Next(1, cboHoleDiameter.Table.Rows.Count - 1))
-                cboCoverMaterial.SelectedRow = cboCoverMaterial.Table.Rows(New Random().Next(1, cboCoverMaterial.Table.Rows.Count - 1))
-                cboCoverFit.SelectedRow = cboCoverFit.Table.Rows(New Random().Next(1, cboCoverFit.Table.Rows.Count - 1))
-                cboInsertType.SelectedRow = cboInsertType.Table.Rows(New Random().Next(1, cboInsertType.Table.Rows.Count - 1))
+                cboHoleDiameter.SelectedRow = cboHoleDiameter.Table.Rows(New Random().Next(1, cboHoleDiameter.Table.Rows.Count))
+                cboCoverMaterial.SelectedRow = cboCoverMaterial.Table.Rows(New Random().Next(1, cboCoverMaterial.Table.Rows.Count))
+                cboCoverFit.SelectedRow = cboCoverFit.Table.Rows(New Random().Next(1, cboCoverFit.Table.Rows.Count))
+                cboInsertType.SelectedRow = cboInsertType.Table.Rows(New Random().Next(1, cboInsertType.Table.Rows.Count))
 
                 'FRAME
                 txtFrameBearingSurfaceDepth.Text = "12"
@@ -210,50 +209,50 @@ Partial Public Class MACPHeader
                 txtFrameClearOpeningDiameter.Text = "28"
                 txtFrameOffsetDistance.Text = "0"
                 txtFrameDepth.Text = "12"
-                cboFrameMaterial.SelectedRow = cboFrameMaterial.Table.Rows(New Random().Next(1, cboFrameMaterial.Table.Rows.Count - 1))
-                cboFrameSealInflow.SelectedRow = cboFrameSealInflow.Table.Rows(New Random().Next(1, cboFrameSealInflow.Table.Rows.Count - 1))
+                cboFrameMaterial.SelectedRow = cboFrameMaterial.Table.Rows(New Random().Next(1, cboFrameMaterial.Table.Rows.Count))
+                cboFrameSealInflow.SelectedRow = cboFrameSealInflow.Table.Rows(New Random().Next(1, cboFrameSealInflow.Table.Rows.Count))
 
                 'ADJUSTMENT RING
                 txtRingAdjustmentHeight.Text = "12"
-                cboRingType.SelectedRow = cboRingType.Table.Rows(New Random().Next(1, cboRingType.Table.Rows.Count - 1))
+                cboRingType.SelectedRow = cboRingType.Table.Rows(New Random().Next(1, cboRingType.Table.Rows.Count))
 
                 'CHIMNEY
                 txtChimneyDepth.Text = "12"
                 txtChimneyClearOpeningDiameter.Text = "24"
-                cboChimneyII.SelectedRow = cboChimneyII.Table.Rows(New Random().Next(1, cboChimneyII.Table.Rows.Count - 1))
-                cboChimneyMaterial.SelectedRow = cboChimneyMaterial.Table.Rows(New Random().Next(1, cboChimneyMaterial.Table.Rows.Count - 1))
-                cboChimneyMaterial2.SelectedRow = cboChimneyMaterial2.Table.Rows(New Random().Next(1, cboChimneyMaterial2.Table.Rows.Count - 1))
-                cboInteriorChimneyCoating.SelectedRow = cboInteriorChimneyCoating.Table.Rows(New Random().Next(1, cboInteriorChimneyCoating.Table.Rows.Count - 1))
-                cboExteriorChimneyCoating.SelectedRow = cboExteriorChimneyCoating.Table.Rows(New Random().Next(1, cboExteriorChimneyCoating.Table.Rows.Count - 1))
+                cboChimneyII.SelectedRow = cboChimneyII.Table.Rows(New Random().Next(1, cboChimneyII.Table.Rows.Count))
+                cboChimneyMaterial.SelectedRow = cboChimneyMaterial.Table.Rows(New Random().Next(1, cboChimneyMaterial.Table.Rows.Count))
+                cboChimneyMaterial2.SelectedRow = cboChimneyMaterial2.Table.Rows(New Random().Next(1, cboChimneyMaterial2.Table.Rows.Count))
+                cboInteriorChimneyCoating.SelectedRow = cboInteriorChimneyCoating.Table.Rows(New Random().Next(1, cboInteriorChimneyCoating.Table.Rows.Count))
+                cboExteriorChimneyCoating.SelectedRow = cboExteriorChimneyCoating.Table.Rows(New Random().Next(1, cboExteriorChimneyCoating.Table.Rows.Count))
 
                 'CONE
                 txtConeDepth.Text = "13"
-                cboConeType.SelectedRow = cboConeType.Table.Rows(New Random().Next(1, cboConeType.Table.Rows.Count - 1))
-                cboConeMaterial.SelectedRow = cboConeMaterial.Table.Rows(New Random().Next(1, cboConeMaterial.Table.Rows.Count - 1))
-                cboExteriorConeCoating.SelectedRow = cboExteriorConeCoating.Table.Rows(New Random().Next(1, cboExteriorConeCoating.Table.Rows.Count - 1))
-                cboInteriorConeCoating.SelectedRow = cboInteriorConeCoating.Table.Rows(New Random().Next(1, cboInteriorConeCoating.Table.Rows.Count - 1))
+                cboConeType.SelectedRow = cboConeType.Table.Rows(New Random().Next(1, cboConeType.Table.Rows.Count))
+                cboConeMaterial.SelectedRow = cboConeMaterial.Table.Rows(New Random().Next(1, cboConeMaterial.Table.Rows.Count))
+                cboExteriorConeCoating.SelectedRow = cboExteriorConeCoating.Table.Rows(New Random().Next(1, cboExteriorConeCoating.Table.Rows.Count))
+                cboInteriorConeCoating.SelectedRow = cboInteriorConeCoating.Table.Rows(New Random().Next(1, cboInteriorConeCoating.Table.Rows.Count))
 
                 'WALL
                 txtWallDepth.Text = "12"
                 txtWallDiameter.Text = "15"
                 txtWallWidth.Text = "15"
-                cboWallMaterial.SelectedRow = cboWallMaterial.Table.Rows(New Random().Next(1, cboWallMaterial.Table.Rows.Count - 1))
-                cboInteriorWallCoating.SelectedRow = cboInteriorWallCoating.Table.Rows(New Random().Next(1, cboInteriorWallCoating.Table.Rows.Count - 1))
-                cboExteriorWallCoating.SelectedRow = cboExteriorWallCoating.Table.Rows(New Random().Next(1, cboExteriorWallCoating.Table.Rows.Count - 1))
+                cboWallMaterial.SelectedRow = cboWallMaterial.Table.Rows(New Random().Next(1, cboWallMaterial.Table.Rows.Count))
+                cboInteriorWallCoating.SelectedRow = cboInteriorWallCoating.Table.Rows(New Random().Next(1, cboInteriorWallCoating.Table.Rows.Count))
+                cboExteriorWallCoating.SelectedRow = cboExteriorWallCoating.Table.Rows(New Random().Next(1, cboExteriorWallCoating.Table.Rows.Count))
 
                 'STEP
                 txtStepNumber.Text = "12"
-                cboStepMaterial.SelectedRow = cboStepMaterial.Table.Rows(New Random().Next(1, cboStepMaterial.Table.Rows.Count - 1))
+                cboStepMaterial.SelectedRow = cboStepMaterial.Table.Rows(New Random().Next(1, cboStepMaterial.Table.Rows.Count))
 
                 'BENCH
-                cboBenchMaterial.SelectedRow = cboBenchMaterial.Table.Rows(New Random().Next(1, cboBenchMaterial.Table.Rows.Count - 1))
-                cboBenchCoating.SelectedRow = cboBenchCoating.Table.Rows(New Random().Next(1, cboBenchCoating.Table.Rows.Count - 1))
+                cboBenchMaterial.SelectedRow = cboBenchMaterial.Table.Rows(New Random().Next(1, cboBenchMaterial.Table.Rows.Count))
+                cboBenchCoating.SelectedRow = cboBenchCoating.Table.Rows(New Random().Next(1, cboBenchCoating.Table.Rows.Count))
 
                 'CHANNEL
-                cboChannelInstalled.SelectedRow = cboChannelInstalled.Table.Rows(New Random().Next(1, cboChannelInstalled.Table.Rows.Count - 1))
-                cboChannelMaterial.SelectedRow = cboChannelMaterial.Table.Rows(New Random().Next(1, cboChannelMaterial.Table.Rows.Count - 1))
-                cboChannelType.SelectedRow = cboChannelType.Table.Rows(New Random().Next(1, cboChannelType.Table.Rows.Count - 1))
-                cboChannelExposure.SelectedRow = cboChannelExposure.Table.Rows(New Random().Next(1, cboChannelExposure.Table.Rows.Count - 1))
+                cboChannelInstalled.SelectedRow = cboChannelInstalled.Table.Rows(New Random().Next(1, cboChannelInstalled.Table.Rows.Count))
+                cboChannelMaterial.SelectedRow = cboChannelMaterial.Table.Rows(New Random().Next(1, cboChannelMaterial.Table.Rows.Count))
+                cboChannelType.SelectedRow = cboChannelType.Table.Rows(New Random().Next(1, cboChannelType.Table.Rows.Count))
+                cboChannelExposure.SelectedRow = cboChannelExposure.Table.Rows(New Random().Next(1, cboChannelExposure.Table.Rows.Count))
 
             End If
 
