@@ -224,7 +224,7 @@ Partial Public Class MACPHeader
                                         End If
                                     Next
                                     'If an exact match was not found, look for a partial match.
-                                    If bolFound = False Then
+                                    If bolFound = False AndAlso .Fields.Item(CType(objControl, ComboBox).Tag.ToString).Value.ToString.Length > 0 Then
                                         For Each objRow In CType(objControl, PTMACPComboCtl.PTMACPCombo).Table.Rows
                                             ' The partial pass takes the first row, in table
                                             ' order, whose display text contains the stored value.
