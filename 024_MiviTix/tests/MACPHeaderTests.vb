@@ -118,6 +118,20 @@ Public Class MACPHeaderTests
         Assert.Equal(1, mctl.MHID)
     End Sub
 
+    ' Load first on a header left at a new record loads the first record; an id set after it loads that id.
+    <Fact>
+    Public Sub LoadFirstFromANewRecordThenAnIDLoadsThatID()
+        Execute("INSERT INTO Manholes (Street) VALUES ('Oak Street')")
+        mctl.DBPath = ""
+        mctl.ChangeOnID = True
+        mctl.AddNew()
+        mctl.DBPath = mstrFile
+        mctl.LoadFirst()
+        Assert.Equal(1, mctl.MHID)
+        mctl.MHID = 2
+        Assert.Equal("Oak Street", Data("Street"))
+    End Sub
+
     ' Backspace on a date field empties the date shown, the field and the saved record.
     <Fact>
     Public Sub BackspaceEmptiesADateAndItsRecord()
