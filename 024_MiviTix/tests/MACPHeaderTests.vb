@@ -227,6 +227,41 @@ Public Class MACPHeaderTests
         Assert.Equal("Elm Street", Data("Street"))
     End Sub
 
+    ' Configure GPS in degrees, minutes and seconds, signed: a western longitude keeps its minus.
+    <Fact>
+    Public Sub ConfigureGPSInDMSKeepsTheSignOfAWesternLongitude()
+        Const GPS_KEY As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Mirelia Technologies\PTGPS"
+        Dim astrNames() As String = {"GPSAngularUnits", "GPSDirectionalUnits", "GPSAltitudeUnits", "GPSDecimalPlaces"}
+        Dim aobjSaved() As Object = Array.ConvertAll(astrNames, Function(n) Registry.GetValue(GPS_KEY, n, Nothing))
+        Try
+            Load()
+            Dim tsp = Ctl(Of ToolStrip)("tspGPS")
+            Dim tmr As New Timer With {.Interval = 200}
+            AddHandler tmr.Tick,
+                Sub()
+                    For Each f As Form In Application.OpenForms
+                        If f.GetType().Name = "GPSConfigure" Then
+                            tmr.Stop()
+                            DirectCast(f.Controls.Find("optAngularUnitsDMS", True)(0), RadioButton).Checked = True
+                            DirectCast(f.Controls.Find("optDirectionalUnitsPlusMinus", True)(0), RadioButton).Checked = True
+                            DirectCast(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                            Exit For
+                        End If
+                    Next
+                End Sub
+            tmr.Start()
+            tsp.Items("tspbConfigureGPS").PerformClick()
+            Assert.StartsWith("-73° 30'", Ctl(Of TextBox)("txtGPSX").Text)
+            Assert.StartsWith("+45° 30'", Ctl(Of TextBox)("txtGPSY").Text)
+        Finally
+            Using objKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Mirelia Technologies\PTGPS")
+                For i As Integer = 0 To astrNames.Length - 1
+                    If aobjSaved(i) Is Nothing Then objKey.DeleteValue(astrNames(i), False) Else objKey.SetValue(astrNames(i), aobjSaved(i))
+                Next
+            End Using
+        End Try
+    End Sub
+
     ' Get GPS: Configure GPS takes the receiver's port, Get GPS puts its fix into X, Y and Z.
     <Fact>
     Public Sub GetGPSReadsTheReceiversFix()
