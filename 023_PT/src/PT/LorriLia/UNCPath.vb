@@ -85,6 +85,7 @@ Public Class UNCPath
                     ' Found it
                     ptrUniversalName = Marshal.AllocCoTaskMem(Buffer)
                     Result = WNetGetUniversalName(FullPath, 1, ptrUniversalName, Buffer)
+                    If Result <> 0 Then Throw New System.ComponentModel.Win32Exception(Result)
                     ' Calculate the offset
                     Dim NamePtr As New IntPtr(ptrUniversalName.ToInt64 + IntPtr.Size)
                     ' Extract UNC name from buffer and return 
