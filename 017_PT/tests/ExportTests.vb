@@ -68,27 +68,13 @@ Public Class ExportTests
             nx.ExportVersionTarget = 6
             nx.LorriLiaDBPath = ptd
             nx.MACPDBPath = mdb
+            ' An abort of an earlier run does not stop this one.
+            nx.Abort()
             Export(nx, True)
         End Using
         Assert.Equal("MH9", Scalar(mdb, "SELECT Manhole_Number FROM MH_Inspections"))
         Assert.Equal("In|PVC|8.0;Out|VCP|10.0", Scalar(mdb, "SELECT group_concat(Direction || '|' || Material || '|' || Height, ';') FROM (SELECT * FROM MH_Connections ORDER BY Pipe_Number)"))
         Assert.Equal(1L, CLng(Scalar(mdb, "SELECT COUNT(*) FROM MH_Connections c JOIN MH_Inspections i ON c.InspectionID = i.InspectionID WHERE c.Pipe_Number = 2")))
-    End Sub
-
-    ' After an aborted run the next manhole export runs.
-    <Fact>
-    Public Sub A_manhole_export_after_an_abort_runs()
-        Dim dir = NewFolder("exportmhabort")
-        Dim ptd = FullLorriLiaFile(dir)
-        Dim mdb = Path.Combine(dir, "MH.mdb")
-        Using nx As New NASSCOExchange
-            nx.ExportVersionTarget = 6
-            nx.LorriLiaDBPath = ptd
-            nx.MACPDBPath = mdb
-            nx.Abort()
-            Export(nx, True)
-        End Using
-        Assert.Equal("MH9", Scalar(mdb, "SELECT Manhole_Number FROM MH_Inspections"))
     End Sub
 
     ' Frame 1790 at 29.97 frames a second is 59.7 s, which carries into the minute: 000100.

@@ -154,7 +154,7 @@ Public Class OverlayJobTests
     <Fact>
     Public Sub Release_clears_the_unit_screen()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
-        ForEachUnit(
+        Dim check As Action(Of String, IGOB.OverlayTypes, String) =
             Sub(name, type, version)
                 Using u As OverlayUnit = Unit(name, "COM40")
                     Dim overlay As IGOB = Detect("COM40", type)
@@ -165,19 +165,9 @@ Public Class OverlayJobTests
                     Until(Function() u.ScreenText.Trim = "")
                     Assert.Equal("", u.ScreenText.Trim)
                 End Using
-            End Sub, "PII", "PODPASSIVE", "VL2000", "VL5000", "VT150")
-        OverlayUnitJobTests.ForEachUnit(
-            Sub(name, type, version, feet)
-                Using u As OverlayUnit = Unit(name, "COM40")
-                    Dim overlay As IGOB = Detect("COM40", type)
-                    overlay.Data.Add("Main St, 8 in VCP")
-                    overlay.Refresh(IDataRow.ValueType.Normal, True)
-                    Until(Function() u.ScreenText.Contains("Main St"))
-                    overlay.ReleaseObject()
-                    Until(Function() u.ScreenText.Trim = "")
-                    Assert.Equal("", u.ScreenText.Trim)
-                End Using
-            End Sub, "XBOB4", "ISTOSD")
+            End Sub
+        ForEachUnit(check, "PII", "PODPASSIVE", "VL2000", "VL5000", "VT150")
+        OverlayUnitJobTests.ForEachUnit(Sub(name, type, version, feet) check(name, type, version), "XBOB4", "ISTOSD")
     End Sub
 
     <Fact>

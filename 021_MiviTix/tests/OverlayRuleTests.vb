@@ -43,44 +43,27 @@ Public Class OverlayRuleTests
     <Fact>
     Public Sub Compensation_scales_the_counter_both_ways()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
-        Using u As OverlayUnit = Unit("PODACTIVE", "COM43")
-            Dim overlay As IGOB = Detect("COM43", IGOB.OverlayTypes.PODActive)
-            Try
-                u.Moving = False
-                ' Enabled as made (value 1), the counter goes out unchanged.
-                overlay.Compensation.Enabled = True
-                overlay.Location = 12.5F
-                Until(Function() u.Counter = 12.5)
-                Assert.Equal(12.5, u.Counter, 2)
-                ' At 2 the unit counts half the distance, and its reports are doubled.
-                overlay.Compensation.Value = 2
-                overlay.Location = 40.0F
-                Until(Function() u.Counter = 20.0)
-                Assert.Equal(20.0, u.Counter, 2)
-                u.Counter = 30.0
-                Until(Function() overlay.Location = 60.0F)
-                Assert.Equal(60.0F, overlay.Location)
-            Finally
-                overlay.ReleaseObject()
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Compensated_counter_reads_back_as_set()
-        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
         ForEachUnit(
             Sub(name, type, version)
-                Using u As OverlayUnit = Unit(name, "COM47")
-                    Dim overlay As IGOB = Detect("COM47", type)
+                Using u As OverlayUnit = Unit(name, "COM43")
+                    Dim overlay As IGOB = Detect("COM43", type)
                     Try
                         u.Moving = False
+                        ' Enabled as made (value 1), the counter goes out unchanged.
                         overlay.Compensation.Enabled = True
+                        overlay.Location = 12.5F
+                        Until(Function() u.Counter = 12.5)
+                        Assert.Equal(12.5, u.Counter, 2)
+                        ' At 2 the unit counts half the distance, its reports are doubled, and
+                        ' the location set reads back as set.
                         overlay.Compensation.Value = 2
                         overlay.Location = 40.0F
                         Assert.Equal(40.0F, overlay.Location)
                         Until(Function() u.Counter = 20.0)
                         Assert.Equal(20.0, u.Counter, 2)
+                        u.Counter = 30.0
+                        Until(Function() overlay.Location = 60.0F)
+                        Assert.Equal(60.0F, overlay.Location)
                     Finally
                         overlay.ReleaseObject()
                     End Try
