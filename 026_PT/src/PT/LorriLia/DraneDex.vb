@@ -518,9 +518,9 @@ Public NotInheritable Class DraneDex
                     ' centre + image width / 2. The version is right-aligned to that edge.
                     .Left = (Me.ClientRectangle.Width / 2) + (imgWhiteLabel.Image.Width / 2) - Me.lblVersion.Width
                 Else
-                    ' Uses the zoomed width from the height ratio. For example, a 600x200 image in
-                    ' a 150-high box is drawn 450 wide, so its right edge is centre + 225.
-                    .Left = (Me.ClientRectangle.Width / 2) + (imgWhiteLabel.Image.Width * (imgWhiteLabel.Height / imgWhiteLabel.Image.Height) / 2) - Me.lblVersion.Width + 2
+                    ' Uses the zoomed width from the smaller of the width and height ratios. For
+                    ' example, a 600x200 image in a 150-high box is drawn 450 wide, so its right edge is centre + 225.
+                    .Left = (Me.ClientRectangle.Width / 2) + (imgWhiteLabel.Image.Width * Math.Min(imgWhiteLabel.Width / imgWhiteLabel.Image.Width, imgWhiteLabel.Height / imgWhiteLabel.Image.Height) / 2) - Me.lblVersion.Width + 2
                 End If
 
             End If
@@ -971,7 +971,7 @@ Public NotInheritable Class DraneDex
 
             ' Equal-width buttons with 4 px gaps. For example, width 412 with 4 columns gives (412
             ' - 12) / 4 = 100, raised to 130 at 96 DPI or 140 otherwise.
-            Dim width As Single = (grpLegal.Width - (4 * (columns - 1))) / columns
+            Dim width As Single = If(columns > 0, (grpLegal.Width - (4 * (columns - 1))) / columns, grpLegal.Width)
             If columns = 4 Then
                 If dpi = 96 Then
                     If width < 130 Then width = 130
@@ -1169,7 +1169,7 @@ Public NotInheritable Class DraneDex
                 cmdCertifications.BackColor = SystemColors.Window
         End Select
 
-        grpLegal.Visible = mTabIndex = 1
+        grpLegal.Visible = (mTabIndex = 1) AndAlso (mbPatentInfo OrElse Not mbAboutMode)
         grpModules.Visible = mTabIndex = 2
         grpPartners.Visible = mTabIndex = 3
         grpCertifications.Visible = mTabIndex = 4
@@ -1210,6 +1210,7 @@ Public NotInheritable Class DraneDex
             If ctl.Tag IsNot Nothing AndAlso ctl.Tag.ToString = "ModuleItem" Then
                 Try
                     grpModules.Controls.Remove(ctl)
+                    ctl.Dispose()
                 Catch ex As Exception
 
                 End Try
