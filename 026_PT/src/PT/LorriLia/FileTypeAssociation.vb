@@ -25,16 +25,19 @@ Friend Class FileTypeAssociation
             Try
                 ' A missing key makes OpenSubKey return Nothing. The resulting exception is caught
                 ' and "" is returned.
-                Return Registry.ClassesRoot.OpenSubKey(mstrExtension).GetValue("", "").ToString
+                Using key As RegistryKey = Registry.ClassesRoot.OpenSubKey(mstrExtension)
+                    Return key.GetValue("", "").ToString
+                End Using
             Catch ex As Exception
                 Return ""
             End Try
         End Get
         Set(ByVal value As String)
-            ' The key is created if needed, then reopened writable to set its default value.
+            ' CreateSubKey opens the key writable, creating it if needed, to set its default value.
             ' Writing under HKEY_CLASSES_ROOT needs rights to that hive.
-            If Registry.ClassesRoot.OpenSubKey(mstrExtension) Is Nothing Then Registry.ClassesRoot.CreateSubKey(mstrExtension)
-            Registry.ClassesRoot.OpenSubKey(mstrExtension, True).SetValue("", value)
+            Using key As RegistryKey = Registry.ClassesRoot.CreateSubKey(mstrExtension)
+                key.SetValue("", value)
+            End Using
         End Set
     End Property
     '
@@ -43,28 +46,34 @@ Friend Class FileTypeAssociation
             Try
                 ' This is looked up under the name DocumentType returns, so set DocumentType
                 ' before this property or DefaultIcon.
-                Return Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\shell\open\command").GetValue("", "").ToString
+                Using key As RegistryKey = Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\shell\open\command")
+                    Return key.GetValue("", "").ToString
+                End Using
             Catch ex As Exception
                 Return ""
             End Try
         End Get
         Set(ByVal value As String)
-            If Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\shell\open\command") Is Nothing Then Registry.ClassesRoot.CreateSubKey(Me.DocumentType & "\shell\open\command")
-            Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\shell\open\command", True).SetValue("", value)
+            Using key As RegistryKey = Registry.ClassesRoot.CreateSubKey(Me.DocumentType & "\shell\open\command")
+                key.SetValue("", value)
+            End Using
         End Set
     End Property
     '
     Public Property DefaultIcon() As String
         Get
             Try
-                Return Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\DefaultIcon").GetValue("", "").ToString
+                Using key As RegistryKey = Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\DefaultIcon")
+                    Return key.GetValue("", "").ToString
+                End Using
             Catch ex As Exception
                 Return ""
             End Try
         End Get
         Set(ByVal value As String)
-            If Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\DefaultIcon") Is Nothing Then Registry.ClassesRoot.CreateSubKey(Me.DocumentType & "\DefaultIcon")
-            Registry.ClassesRoot.OpenSubKey(Me.DocumentType & "\DefaultIcon", True).SetValue("", value)
+            Using key As RegistryKey = Registry.ClassesRoot.CreateSubKey(Me.DocumentType & "\DefaultIcon")
+                key.SetValue("", value)
+            End Using
         End Set
     End Property
 End Class
