@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 
+Imports System.Collections.Generic
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
 Namespace PT.LorriLia
@@ -60,11 +61,12 @@ Public Class PTDataBoundListview
         Try
             If Me.Sorting = SortOrder.None Or Me.Sorting = SortOrder.Descending Then
                 Me.Sorting = SortOrder.Ascending
-                dv.Sort = Me.Columns(0).Text & " ASC"
+                dv.Sort = "[" & Me.Columns(0).Text & "] ASC"
             ElseIf Me.Sorting = SortOrder.Ascending Then
                 Me.Sorting = SortOrder.Descending
-                dv.Sort = Me.Columns(0).Text & " DESC"
+                dv.Sort = "[" & Me.Columns(0).Text & "] DESC"
             End If
+            Me.ListViewItemSorter = New DataViewOrderComparer(dv)
         Catch ex As System.Exception
 
         End Try
@@ -81,12 +83,20 @@ Public Class PTDataBoundListview
     Private Sub Bind()
         Dim dtDataset As DataSet = Nothing
         Try
+            If Not cm Is Nothing Then
+                RemoveHandler cm.CurrentChanged, AddressOf cm_CurrentChanged
+                cm = Nothing
+            End If
             Me.Clear()
+            Me.ListViewItemSorter = Nothing
             If Not mdtData Is Nothing Then
-                ' BindingContext needs a data source and member name, so the table is wrapped in a
-                ' DataSet and bound by TableName.
-                dtDataset = New DataSet
-                dtDataset.Tables.Add(mdtData)
+                ' BindingContext needs a data source and member name, so the table is bound through
+                ' its DataSet (or a new one wrapping it) by TableName.
+                dtDataset = mdtData.DataSet
+                If dtDataset Is Nothing Then
+                    dtDataset = New DataSet
+                    dtDataset.Tables.Add(mdtData)
+                End If
                 cm = CType(Me.BindingContext(dtDataset, mdtData.TableName), CurrencyManager)
                 AddHandler cm.CurrentChanged, AddressOf cm_CurrentChanged
                 ' Through a DataSet the list is a DataView, so sorting dv reorders the positions
@@ -110,7 +120,8 @@ Public Class PTDataBoundListview
                 Next
 
                 Me.Sorting = SortOrder.Ascending
-                dv.Sort = Me.Columns(0).Text & " ASC"
+                dv.Sort = "[" & Me.Columns(0).Text & "] ASC"
+                Me.ListViewItemSorter = New DataViewOrderComparer(dv)
             End If
         Catch ex As System.Exception
 
@@ -221,6 +232,30 @@ Public Class PTDataBoundListview
             Dim s1 As String = "00000000" + Hex(lParam)
             Dim s0 As String = s1.Substring(s1.Length - 8, 8)
             GET_Y_LPARAM = CLng("&H" + s0.Substring(0, 4))
+        End Function
+    End Class
+
+    Private Class DataViewOrderComparer
+        Implements System.Collections.IComparer
+
+        Private mdicOrder As New Dictionary(Of DataRow, Integer)
+
+        Friend Sub New(ByVal view As DataView)
+            For i As Integer = 0 To view.Count - 1
+                mdicOrder(view(i).Row) = i
+            Next
+        End Sub
+
+        Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
+            Return PositionOf(x) - PositionOf(y)
+        End Function
+
+        Private Function PositionOf(ByVal item As Object) As Integer
+            Dim pos As Integer = 0
+            If mdicOrder.TryGetValue(CType(CType(item, ListViewItem).Tag, DataRow), pos) Then
+                Return pos
+            End If
+            Return -1
         End Function
     End Class
 
