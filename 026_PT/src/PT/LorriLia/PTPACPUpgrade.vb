@@ -55,6 +55,7 @@ Namespace PT.LorriLia
             Set(ByVal Value As String)
                 Dim rs As Recordset
                 Dim strSQL As String
+                If mconPT IsNot Nothing AndAlso mconPT.State = ObjectStateEnum.adStateOpen Then mconPT.Close()
                 mconPT = New Connection
                 With mconPT
                     .Provider = "Microsoft.Jet.OLEDB.4.0"
@@ -278,6 +279,7 @@ ErrHandler:
                     MsgBox("The pre-defined PACP Materials list is not properly defined for this " _
                     & "database.  Contact Northbay Pipe Software for assistance.", _
                     MsgBoxStyle.Exclamation, "PACP Template Error")
+                    If rsPT.State = ObjectStateEnum.adStateOpen Then rsPT.Close()
                     Exit Sub
                 Case Else
                     MsgBox("Error " & Err.Number & ".  " & Err.Description & vbCrLf & "in " _
@@ -411,6 +413,7 @@ ErrHandler:
 172:            Call AdminFieldAdd()
             End If
 
+            If rsAdmin.State = ObjectStateEnum.adStateOpen Then rsAdmin.Close()
 173:        Call PT_NASSCOUpdate()
 
 174:        rsAdmin = Nothing
@@ -1354,7 +1357,7 @@ ErrHandler:
                     "[ConditionCode], [Description], [Used], [Color], [Connection], " & _
                         "[Manhole], [InspectionType], [ConditionCategory], " & _
                         "[ModifierRequired], [Structural]) " & _
-                        "VALUES ('FBESRU', 'Fitting Sweep Bend Right U', -1, 0, " & _
+                        "VALUES ('FBESRU', 'Fitting Sweep Bend Right Up', -1, 0, " & _
                             "0, 0, 4, " & _
                             "'Fitting', 0, -1)"
 586:            cmdUpgrade.Execute(, , CommandTypeEnum.adCmdText Or ExecuteOptionEnum.adExecuteNoRecords)
@@ -1581,7 +1584,7 @@ ErrHandler:
                         True, _
                         "TEXT", _
                         35, _
-                        "INVALID", _
+                        "'INVALID'", _
                         "ConnectionID", 0, cmdUpgrade)
 
                 'Update the LACP Version in the DB
@@ -1699,6 +1702,7 @@ ErrHandler:
                 rs.Fields("VariableValue").Value = strFieldName
             End If
             rs.Update()
+            rs.Close()
             Exit Sub
 
 ErrHandler:
