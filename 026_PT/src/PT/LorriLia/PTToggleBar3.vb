@@ -13,6 +13,8 @@ Partial Public Class PTToggleBar3
 
 
     Private mButtonWidth As Integer
+    Private ReadOnly mSelectedFont As New Font("Segoe UI Semibold", 10, FontStyle.Regular)
+    Private ReadOnly mNormalFont As New Font("Segoe UI", 9, FontStyle.Regular)
 
     ''' <summary>
     ''' Zero shares the client width among the visible buttons. Any other value fixes every button
@@ -257,9 +259,9 @@ Partial Public Class PTToggleBar3
 
         btnSelect.BackColor = Color.WhiteSmoke
         btnDemoted1.BackColor = SystemColors.Window
-        ' New fonts are created on each call.
-        btnSelect.Font = New Font("Segoe UI Semibold", 10, FontStyle.Regular)
-        btnDemoted1.Font = New Font("Segoe UI", 9, FontStyle.Regular)
+        ' The same two fonts are reused on each call.
+        btnSelect.Font = Me.mSelectedFont
+        btnDemoted1.Font = Me.mNormalFont
         btnSelect.ForeColor = Color.Black
         btnDemoted1.ForeColor = SystemColors.ControlText
         btnDemoted2.ForeColor = btnDemoted1.ForeColor
