@@ -275,6 +275,13 @@ Partial Public Class RalnoVo
                                     mobjPlayback = Nothing
                                 End If
                                 If mobjPanomorph Is Nothing = False Then
+                                    If picUnfolded.Visible = True AndAlso mobjPanomorph.UnfoldedView Is Nothing = False Then
+                                        My.Settings.LocalUnfoldedOrientation = mobjPanomorph.UnfoldedView.ViewOrientation
+                                    End If
+                                    If mobjPanomorph.LargeUnfoldedView Is Nothing = False Then
+                                        My.Settings.LargeUnfoldedOrientation = mobjPanomorph.LargeUnfoldedView.ViewOrientation
+                                    End If
+                                    mobjPanomorph.UnloadPipe()
                                     mobjPanomorph.Dispose()
                                     mobjPanomorph = Nothing
                                 End If
