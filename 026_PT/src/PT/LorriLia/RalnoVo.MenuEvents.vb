@@ -122,6 +122,9 @@ Partial Public Class RalnoVo
             RegulateUI()
             Exit Sub
         Catch ex As Exception
+            slblSnapshotIndicator.Image = My.Resources.error16
+            slblSnapshotIndicator.Text = "Error in creating DigiSewer snapshot"
+            MessageBox.Show("Error in creating DigiSewer snapshot:" & Chr(13) & Chr(10) & ex.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
