@@ -175,7 +175,7 @@ Partial Public Class RalnoVo
                                 strReturn = objData.Rows(0).Item("Position_To").ToString & " o'clock"
                             End If
                         Else
-                            strReturn = strReturn & " o'clock"
+                            If strReturn.Length > 0 Then strReturn = strReturn & " o'clock"
                         End If
                         strPattern = strPattern.Replace("{" & strColumn & "}", strReturn)
                     ElseIf strColumn = "Frame" Then
@@ -221,7 +221,7 @@ Partial Public Class RalnoVo
         ' an exception from it.
         Try
             If My.Application.SplashScreen.InvokeRequired Then
-                Dim mi As System.Reflection.MethodInfo = GetType(Form).GetMethod("Show")
+                Dim mi As System.Reflection.MethodInfo = GetType(Form).GetMethod("Show", System.Type.EmptyTypes)
                 ' A null target with an instance method gives an open delegate, so the splash form
                 ' itself is passed as the first argument to BeginInvoke.
                 Dim MethodDelegate As System.Action(Of Form) = DirectCast([Delegate].CreateDelegate(GetType(System.Action(Of Form)), Nothing, mi), Action(Of Form))
