@@ -292,6 +292,8 @@ Partial Public Class RalnoVo
 
                     If intDetailID > 0 Then
                         strQuery &= " AND DetailID = ?"
+                    Else
+                        strQuery &= " AND DetailID = 0 AND Filename = ?"
                     End If
 
                     Using mdaAttachments As New OleDbDataAdapter(strQuery, mcnData)
@@ -301,6 +303,8 @@ Partial Public Class RalnoVo
                         mdaAttachments.SelectCommand.Parameters.AddWithValue("@RunID", ctlHeaderInfo.Runs.RunID)
                         If intDetailID > 0 Then
                             mdaAttachments.SelectCommand.Parameters.AddWithValue("@DetailID", intDetailID)
+                        Else
+                            mdaAttachments.SelectCommand.Parameters.AddWithValue("@Filename", Path.GetFileName(strFilename))
                         End If
 
                         mdaAttachments.AcceptChangesDuringUpdate = True
@@ -556,11 +560,11 @@ Partial Public Class RalnoVo
 
             ElseIf My.Settings.LicensedProduct = My.Settings.Products.Aries Then
 
-                'Make sure we update the large window owner to reflect a native window.
-                mobjPanomorph.LargeUnfoldedDisplayHandle = mfrmUnfoldedView.picPanomorph.Handle
-
                 'Map the tick mark preferences.
                 If mobjPanomorph Is Nothing = False Then
+
+                    'Make sure we update the large window owner to reflect a native window.
+                    mobjPanomorph.LargeUnfoldedDisplayHandle = mfrmUnfoldedView.picPanomorph.Handle
 
                     If Not mobjPanomorph.LargeUnfoldedView Is Nothing Then
                         mobjPanomorph.LargeUnfoldedView.ShowTickMarks = My.Settings.ShowTickMarks()
