@@ -29,6 +29,9 @@ Partial Public Class RalnoVo
             ' data never stays on screen.
             lvwInletOutlets.DataSource = Nothing
             lvwInletOutlets.ClearFields()
+            ctlInletOutletPosition.Clear()
+            ctlInletOutletPosition.DataLineClear()
+            ctlInletOutletPosition.Refresh()
             If ctlHeaderInfo.ConnData Is Nothing Then Exit Sub
             If ctlHeaderInfo.Runs Is Nothing Then Exit Sub
             If ctlHeaderInfo.Runs.RunID <= 0 Then Exit Sub
@@ -510,7 +513,9 @@ Partial Public Class RalnoVo
 
     <DebuggerStepThrough()> _
     Private Sub RalnoVo_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-        e.Graphics.DrawLine(New Pen(SystemColors.ControlDark), New Point(0, tspMain.Top), New Point(Me.ClientRectangle.Width, tspMain.Top))
+        Using penLine As New Pen(SystemColors.ControlDark)
+            e.Graphics.DrawLine(penLine, New Point(0, tspMain.Top), New Point(Me.ClientRectangle.Width, tspMain.Top))
+        End Using
     End Sub
 
 #Region " Inlet/Outlet Lists "
