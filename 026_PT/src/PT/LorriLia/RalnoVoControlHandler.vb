@@ -99,6 +99,7 @@ Partial Public Class RalnoVo
     Finally
       ' Logged even when loading failed part way, so each start entry has a matching end entry.
       Log.LogEvent(Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "LogEvents.log"), "Getting Templates complete " & Now.ToString & vbCrLf, False)
+      If SoftwareVariables IsNot Nothing AndAlso SoftwareVariables IsNot Registry.LocalMachine Then SoftwareVariables.Close()
       SoftwareVariables = Nothing
     End Try
 
