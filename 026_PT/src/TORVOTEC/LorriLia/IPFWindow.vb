@@ -23,6 +23,9 @@ Public Class IPFWindow
             Dim Window As New StringBuilder(255)
             GetClassName(hwnd, Window, Window.Capacity)
             If (Window.ToString() = ClassName) Then
+                If (Not Me.Handle.Equals(IntPtr.Zero)) Then
+                    Me.ReleaseHandle()
+                End If
                 Me.AssignHandle(hwnd)
             End If
         End If
