@@ -146,7 +146,9 @@ Partial Module NASSCOv6Pipe
                 Else
                     C1PDF.DrawLine(previousSectionPen, p1, p2)
                 End If
-                C1PDF.FillEllipse(New SolidBrush(mTopViewPipeProperties.Color), mESection)
+                Using pointBrush As New SolidBrush(mTopViewPipeProperties.Color)
+                    C1PDF.FillEllipse(pointBrush, mESection)
+                End Using
 
             Else
                 C1PDF.DrawString("off scale", fontChart, Drawing.Brushes.Red, mESection.Location)
@@ -208,6 +210,10 @@ Partial Module NASSCOv6Pipe
             C1PDF.DrawString(PointLabel(CInt(previousDistance), CInt(cumulativeDistance)), fontChart, Drawing.Brushes.Black, p)
         End If
 
+        sectionPen.Dispose()
+        previousSectionPen.Dispose()
+        fontChart.Dispose()
+
     End Sub
 
 #End Region
@@ -252,7 +258,7 @@ Partial Module NASSCOv6Pipe
 
         Try
             ' The frame is drawn before the pipe and lists so that they are drawn over it. Any
-            ' exception ends the page silently, leaving whatever was already drawn.
+            ' exception ends the page, leaving whatever was already drawn, and is shown to the user.
             FrameDrawPDF(label, mPrintArea)
 
             ' position the area for print lists
@@ -271,7 +277,10 @@ Partial Module NASSCOv6Pipe
             DetailCycle(False)
 
         Catch ex As Exception
-
+            MessageBox.Show($"Error in [{System.Reflection.MethodBase.GetCurrentMethod().Name}]:{vbNewLine}{ex.ToString()}",
+                            "Error",
+                            MessageBoxButtons.OK,
+                            MessageBoxIcon.Error)
         End Try
 
     End Sub
