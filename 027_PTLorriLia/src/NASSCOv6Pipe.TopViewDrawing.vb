@@ -103,9 +103,13 @@ Module NASSCOv6Pipe
 
                     rectStruct.Y = MHTop(CInt(y))
 
-                    C1PDF.FillEllipse(New SolidBrush(LineFillColor), rectStruct)
+                    Using brStruct As New SolidBrush(LineFillColor)
+                        C1PDF.FillEllipse(brStruct, rectStruct)
+                    End Using
 
-                    C1PDF.DrawEllipse(New Pen(LineBorderColor), rectStruct)
+                    Using pStruct As New Pen(LineBorderColor)
+                        C1PDF.DrawEllipse(pStruct, rectStruct)
+                    End Using
                 End If
                 If IsLateral(sCode) Then
                     ' Centres the lateral vertically on the observation's Y; a LateralDiameter of
@@ -117,7 +121,7 @@ Module NASSCOv6Pipe
                         bCheckClock = True
                     Else
                         bCheckClock = False
-                        If CBool(drgrid.Cells("U").Value) Then
+                        If Not bReverse Then
                             ' Clock positions 7 to 11 put the lateral on the right of the pipe and
                             ' 1 to 5 on the left when U is true; the sides swap when U is false.
                             ' Any other position (12, 6, out of range) leaves bCheckClock True and
@@ -663,7 +667,7 @@ Module NASSCOv6Pipe
 
             ' The name is the video file's name without extension, so "MainSt.mpg" gives "MainSt";
             ' a null value or NOVIDEO in any case falls back to the database file's name.
-            If IsDBNull(mInspectionRow.Item(videoPathField)) Then
+            If videoPathField = "" OrElse IsDBNull(mInspectionRow.Item(videoPathField)) Then
                 mInspectionName = System.IO.Path.GetFileNameWithoutExtension(mDBPath)
             Else
                 mInspectionName = System.IO.Path.GetFileNameWithoutExtension(mInspectionRow.Item(videoPathField).ToString())
