@@ -107,11 +107,14 @@ Partial Module NASSCOv6Pipe
                     Next
 
                     If ImageFormat.Jpeg.Equals(Img.RawFormat) Then
+                        sTitle = Nothing
+                        propDesc = Nothing
                         Try
 
                             Dim imageFile As ExifLibrary.ImageFile = ExifLibrary.ImageFile.FromFile(sDesc)
-                            imageFile.Properties.TryGetValue(ExifTag.ImageDescription, propDesc)
-                            sTitle = propDesc.Value.ToString
+                            If imageFile.Properties.TryGetValue(ExifTag.ImageDescription, propDesc) Then
+                                sTitle = propDesc.Value.ToString
+                            End If
 
                             imageFile.Properties.TryGetValue(ExifTag.ImageUniqueID, propDesc)
                             Dim ni As Guid = Guid.Parse(CStr(propDesc.Value))
@@ -128,6 +131,8 @@ Partial Module NASSCOv6Pipe
                     Else
                         sTitle = DescFromFile(sDesc)
                     End If
+
+                    Img.Dispose()
 
                     If Not String.IsNullOrEmpty(sTitle) Then
                         C1PDF.DrawString(sTitle, fontCaption, Brushes.Black, rectDesc)
@@ -176,7 +181,7 @@ Partial Module NASSCOv6Pipe
 
         Else
             rectContent.Y = mCurrentY
-            rectContent.Height = mPrintRect.Height - mFooterHeight - mCurrentY
+            rectContent.Height = mPrintRect.Bottom - mFooterHeight - mCurrentY
 
             mCurrentY = rectContent.Y + 12
         End If
@@ -566,7 +571,7 @@ Partial Module NASSCOv6Pipe
                 If Not bGrid Then
 
                     bIsUpstream = Not (CBool(dgvr.Cells("U").Value))
-                    PkPoint.Y = ObservationTopCalc(CInt(dgvr.Cells("DisplayDistance").Value), bIsUpstream)
+                    PkPoint.Y = ObservationTopCalc(CSng(dgvr.Cells("DisplayDistance").Value), bIsUpstream)
                     PDataCell.Y = PkPoint.Y
 
                     ' The row stays level with its point on the pipe only if it starts below the
@@ -575,7 +580,7 @@ Partial Module NASSCOv6Pipe
                     ' above the previous row. For example, a footer line at 700 with 100 still to
                     ' draw and a point at 650 gives 600. If the point lies above the previous row,
                     ' the row is pushed down to meet it.
-                    If PkPoint.Y - halfArrowHeight >= iLenTot And PkPoint.Y <= mPrintRect.Bottom - mFooterHeight - iMargin Then
+                    If PkPoint.Y - halfArrowHeight >= iLenTot And PkPoint.Y - halfArrowHeight <= mPrintRect.Bottom - mFooterHeight - iMargin Then
                         yForData = PkPoint.Y - halfArrowHeight
                         PDataCell.Y = PkPoint.Y
                     ElseIf PkPoint.Y - halfArrowHeight + iMargin > mPrintRect.Bottom - mFooterHeight Then
@@ -655,7 +660,7 @@ Partial Module NASSCOv6Pipe
                     cell.Width = mColWidth(3)
                     If ObsGrid.Columns.Contains("Quantifications") Then
                         dgvc = dgvr.Cells("Quantifications")
-                        DrawCell(dgvc.FormattedValue.ToString, cell, msfC, sRowType, cellColor2)
+                        DrawCell(dgvc.FormattedValue.ToString, cell, msfC, sRowType, Drawing.Color.Black)
                     Else
                         DrawCell("", cell, msfC, sRowType, cellColor2)
                     End If

@@ -192,7 +192,7 @@ Module NASSCOv6Pipe
     ''' PipeBottom 500 and PipeLengthInMM 20000, 5000 mm gives 200, or 400 when bReverse is set. A
     ''' zero or negative pipe length puts every point at the starting end.
     ''' </summary>
-    Private Function ObservationTopCalc(DistanceInMM As Integer, bReverse As Boolean) As Single
+    Private Function ObservationTopCalc(DistanceInMM As Single, bReverse As Boolean) As Single
         Dim pct As Single
         Dim PipeHT As Single
 
