@@ -29,7 +29,7 @@ Partial Friend Module NASSCOv6Pipe
             DrawCell(i(1), rct, msfR, style, Color.Black)
             rct.Width = mColWidth(2)
             DrawCell("Code", rct, msfC, style, Color.Black)
-
+            rct.Width = mColWidth(3)
             DrawCell("Clock", rct, msfC, style, Color.Black)
 
             rct.Width = mColWidth(4)
@@ -119,6 +119,9 @@ Partial Friend Module NASSCOv6Pipe
             ' part of the page.
             C1PDF.DrawString(s, bigfont, Brushes.OrangeRed, mPrintRect, strFormat)
         End If
+        fnt.Dispose()
+        f.Dispose()
+        bigfont.Dispose()
     End Sub
 
     Private Function CommonAppDataM(Optional ByVal filename As String = "", Optional ByVal getLatest As Boolean = False) As String
@@ -228,11 +231,14 @@ Partial Friend Module NASSCOv6Pipe
                 fs.Read(fb, 0, CInt(fs.Length))
                 B = New System.IO.MemoryStream()
                 B.Write(fb, 0, fb.Length)
+                B.Position = 0
                 fs.Close()
             End Using
 
             imBlock1 = Image.FromStream(B)
             C1PDF.DrawImage(imBlock1, r, ContentAlignment.TopLeft, ImageSizeModeEnum.Scale)
+            imBlock1.Dispose()
+            B.Dispose()
             imBlock1 = Nothing
         End If
         If block2isImage And System.IO.File.Exists(s(1)) Then
@@ -241,11 +247,14 @@ Partial Friend Module NASSCOv6Pipe
                 fs.Read(fb, 0, CInt(fs.Length))
                 B = New System.IO.MemoryStream()
                 B.Write(fb, 0, fb.Length)
+                B.Position = 0
                 fs.Close()
             End Using
 
             imBlock2 = Image.FromStream(B)
             C1PDF.DrawImage(imBlock2, rc2, ContentAlignment.TopLeft, ImageSizeModeEnum.Scale)
+            imBlock2.Dispose()
+            B.Dispose()
             imBlock2 = Nothing
         End If
 
@@ -325,8 +334,9 @@ Partial Friend Module NASSCOv6Pipe
             DrawGradingInfo(r)
 
         End If
-        ' Detail rows start 12 below the sketch.
+        ' Detail rows start 12 below the sketch, or 12 below the grading table when it is drawn.
         mCurrentY = rctTopSketch.Bottom + 12
+        If mbWSA Then mCurrentY += 75 + 12
 
         ' Observations are rendered here only when the inspection row has neither a
         ' Certificate_Number nor a Start_Node column.
