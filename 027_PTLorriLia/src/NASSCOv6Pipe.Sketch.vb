@@ -69,7 +69,7 @@ Partial Module NASSCOv6Pipe
                 If mInspectionRow("Measured_From").ToString.ToLower.Contains("service") Then
                     bFromService = True
                 Else
-                    bFromService = String.IsNullOrEmpty(CStr(mInspectionRow("Measured_From")))
+                    bFromService = String.IsNullOrEmpty(mInspectionRow("Measured_From").ToString)
                 End If
             ElseIf mInspectionRow.Table.Columns.Contains("Start_Manhole") Then
                 bFromService = String.IsNullOrEmpty(mInspectionRow("Start_Manhole").ToString)
@@ -178,9 +178,11 @@ Partial Module NASSCOv6Pipe
                 ' A null length makes CSng throw, which sets pct to 0. If neither column pair
                 ' exists, pct also stays 0, and the televised dimension is skipped.
                 If mInspectionRow.Table.Columns.Contains("Length_Surveyed") AndAlso mInspectionRow.Table.Columns.Contains("Total_Length") Then
+                    If Not CSng(mInspectionRow("Total_Length")) > 0 Then Exit Try
                     pct = CSng(mInspectionRow("Length_Surveyed")) / CSng(mInspectionRow("Total_Length"))
                     field_televised_length = "Length_Surveyed"
                 ElseIf mInspectionRow.Table.Columns.Contains("Televised_Length") AndAlso mInspectionRow.Table.Columns.Contains("Total_Length") Then
+                    If Not CSng(mInspectionRow("Total_Length")) > 0 Then Exit Try
                     pct = CSng(mInspectionRow("Televised_Length")) / CSng(mInspectionRow("Total_Length"))
                     field_televised_length = "Televised_Length"
                 End If
@@ -648,7 +650,7 @@ Partial Module NASSCOv6Pipe
         ptSegMain2.X = recBar.Right
         ptSegMain2.Y = ptSegMain1.Y
         If pctLength < 1 AndAlso pctLength > 0 Then 'if less than 100% televised
-            If mInspectionRow.Table.Columns.Contains("Length_Surveyed") Then
+            If mInspectionRow.Table.Columns.Contains("Length_Surveyed") AndAlso mInspectionRow.Table.Columns.Contains("Total_Length") Then
                 ' CInt rounds the surveyed length before it is rendered.
                 sSketchDistance = CStr(RenderMeasurement(CInt(mInspectionRow("Length_Surveyed")), mLinearDisplayUnitsBig)) & " televised"
             Else
