@@ -329,7 +329,7 @@ Partial Module NASSCOv6Pipe
         If mInspectionRow.Table.Columns.Contains("Distance") Then
             C1PDF.DrawString("Location:", mTableFont, Brushes.Black, recItem, sfLabel)
             C1PDF.DrawRectangle(mDataBoxPen, recMultiItem, szAddress)
-            strMetric = RenderMeasurement(CSng(mInspectionRow("Distance")), Units.millimeters, mLinearDisplayUnitsBig)
+            strMetric = If(IsDBNull(mInspectionRow("Distance")), "", RenderMeasurement(CSng(mInspectionRow("Distance")), Units.millimeters, mLinearDisplayUnitsBig))
             ' Measured_From text is used as written. Start_Manhole is only read when the table has
             ' no Measured_From column.
             If mInspectionRow.Table.Columns.Contains("Measured_From") Then
@@ -594,7 +594,7 @@ Partial Module NASSCOv6Pipe
             If mInspectionRow.Table.Columns.Contains("Pipe_Joint_Length") AndAlso
                Val(mInspectionRow("Pipe_Joint_Length").ToString) > 0 Then
                 strMetric = strMetric & " | " & _
-                            RenderMeasurement(CSng(mInspectionRow("Pipe_Joint_Length")), Units.millimeters, Units.feet) &
+                            RenderMeasurement(CSng(mInspectionRow("Pipe_Joint_Length")), Units.millimeters, If(mbMetric, Units.meters, Units.feet)) &
                             " joints"
             End If
             C1PDF.DrawString(strMetric, mTableFont, Brushes.Black, RectangleF.Inflate(recMultiItem, -2, 0), sfData)
@@ -629,6 +629,8 @@ Partial Module NASSCOv6Pipe
 
         ' recAsset is passed unchanged. The row positions computed above never change its size.
         FrameDrawPDF("Asset Information", recAsset)
+        fntPACPHeader.Dispose()
+        fntFieldHeader.Dispose()
 
     End Sub
 
