@@ -334,6 +334,8 @@ Partial Module NASSCOv6Pipe
         recProj.Height = recHeadX.Y - recProj.Top
 
         FrameDrawPDF("Project Information", recProj)
+        fntHead.Dispose()
+        fntHeadBold.Dispose()
 
     End Sub
 
@@ -588,11 +590,16 @@ Partial Module NASSCOv6Pipe
             C1PDF.DrawString("Date Cleaned:", mTableFont, Brushes.Black, recHeadX, sfLeft)
             C1PDF.DrawRectangle(mDataBoxPen, recDataX, sizData)
             If Not IsDBNull(mInspectionRow("Date_Cleaned")) Then
-                ' There is no fallback parse here, unlike Date. A DBNull value leaves the box
+                ' The same day-first fallback parse as Date is used here. A DBNull value leaves the box
                 ' empty, and strDate is overwritten after the inspection date has already been
                 ' drawn.
-                Dim CleanDate As Date = CDate(mInspectionRow("Date_Cleaned"))
-                strDate = CleanDate.ToString(mDateFormatPrint)
+                Dim CleanDate As Date
+                Try
+                    CleanDate = CDate(mInspectionRow("Date_Cleaned"))
+                Catch exc As Exception
+                    DateTime.TryParse(mInspectionRow("Date_Cleaned").ToString, cult, System.Globalization.DateTimeStyles.AssumeLocal, CleanDate)
+                End Try
+                strDate = If(CleanDate <> New DateTime(), CleanDate.ToString(mDateFormatPrint), "")
                 C1PDF.DrawString(strDate, mTableFont, Brushes.Black, RectangleF.Inflate(recDataX, -2, 0), sfLeftNear)
             End If
         End If
@@ -693,6 +700,8 @@ Partial Module NASSCOv6Pipe
         recInsp.Height = recHeadX.Y - recInsp.Top
 
         FrameDrawPDF("Inspection Information", recInsp)
+        fntHead.Dispose()
+        fntHeadBold.Dispose()
 
     End Sub
 
