@@ -391,9 +391,9 @@ Partial Module NASSCOv6Pipe
         End If
 
         Dim bSaved As Boolean
-        ' The loop ends only when bSaved is set. That happens on a successful save, or after a
-        ' viewer window titled for this report was asked to close, whether the second save then
-        ' worked or not.
+        ' The loop ends only when bSaved is set by a successful save, possibly after a viewer
+        ' window titled for this report was asked to close. If the save still fails, a message
+        ' is shown and the routine ends.
         Do Until bSaved
             Try
                 C1PDF.Save(sFullPath)
@@ -411,10 +411,15 @@ Partial Module NASSCOv6Pipe
                             C1PDF.Save(sFullPath)
                             bSaved = True
                         Catch
-                            bSaved = True
+                            bSaved = False
                         End Try
                     End If
                 Next
+                If Not bSaved Then
+                    MessageBox.Show(ex.Message, "Report Not Saved", MessageBoxButtons.OK, _
+                             MessageBoxIcon.Information)
+                    Exit Sub
+                End If
             End Try
         Loop
         If mShellOutput AndAlso File.Exists(sFullPath) Then
@@ -429,14 +434,19 @@ Partial Module NASSCOv6Pipe
                 Dim applicationProgram As String = ""
                 retval = FindExecutable(sFullPath, vbNullString, appPArent)
                 applicationProgram = appPArent.Trim
+                ' An empty result (up to the terminating null) means no program is registered for PDF
+                ' files.
+                If applicationProgram.Trim(ControlChars.NullChar).Length = 0 Then
+                    Throw New System.ComponentModel.Win32Exception(2)
+                End If
                 ' The report path is quoted so a path with spaces stays one argument.
                 sCommand = "/A zoom=100=OpenActions """ & sFullPath & """"
 
                 System.Diagnostics.Process.Start(applicationProgram, sCommand)
             Catch Win32Ex As System.ComponentModel.Win32Exception
                 Dim sMessage As String
-                Select Case Win32Ex.ErrorCode
-                    Case -2147467259
+                Select Case Win32Ex.NativeErrorCode
+                    Case 2
                         sMessage = "This report requires Adobe Acrobat Reader or a compatible PDF Viewer." & vbCrLf & _
                             "Download a free version at http://www.adobe.com/products/reader/."
                     Case Else
