@@ -38,7 +38,7 @@ Public Class PTDetailGrid
 
     Public ReadOnly Property CurrentDistance() As Single
         Get
-            Return mCurrentDistance
+            Return CSng(Replace(mCurrentDistance, "↑", ""))
         End Get
     End Property
 
@@ -498,6 +498,8 @@ ErrorHandler:
                 If bDisplayBig Then
                     If mDisplayUnitsBig = Units.meters Then
                         sResult = (dbValue * 0.3048).ToString(numberFormat)
+                    ElseIf mDisplayUnitsBig = Units.millimeters Then
+                        sResult = (dbValue * 304.8).ToString(numberFormat)
                     Else
                         sResult = dbValue.ToString(numberFormat)
                     End If
@@ -528,6 +530,8 @@ ErrorHandler:
                 If bDisplayBig Then
                     If mDisplayUnitsBig = Units.meters Then
                         sResult = (dbValue / 1000).ToString(numberFormat)
+                    ElseIf mDisplayUnitsBig = Units.millimeters Then
+                        sResult = dbValue.ToString(numberFormat)
                     Else
                         sResult = (dbValue / 1000 / 0.3048).ToString(numberFormat)
                     End If
@@ -873,6 +877,7 @@ ErrorHandler:
 
         mTotalAccessPoints = 0
         mSurveyAbandoned = False
+        mFarthestAP = 0
 
         Dim sngReverse As Single
         Dim sngGrout As Single
@@ -925,8 +930,8 @@ ErrorHandler:
                 lFrame = CLng(dr("VideoFrameNumber"))
             End If
 
-            ' The counts are rebuilt on every load. mFarthestAP only grows here.
-            If dr("ConditionCategory") = "Access Points" Then
+            ' The counts and mFarthestAP are rebuilt on every load.
+            If (tbl.Columns.Contains("ConditionCategory") AndAlso dr("ConditionCategory").ToString = "Access Points") OrElse (tbl.Columns.Contains("ConditionCodes.ConditionCategory") AndAlso dr("ConditionCodes.ConditionCategory").ToString = "Access Points") Then
                 mTotalAccessPoints = mTotalAccessPoints + 1
                 If sngDistance > mFarthestAP Then
                     mFarthestAP = sngDistance
@@ -1482,6 +1487,11 @@ ErrorHandler:
                         If Not IsDBNull(e.Value) Then
                             If sColName = "Dimension1" Or sColName = "Dimension2" Then
                                 Dim sDefnCode As String = dgvDetails.Rows(e.RowIndex).Cells("Code").Value.ToString
+                                If mDBUnits = UnitSystem.feet_and_inches Then
+                                    udSource = Units.inches
+                                Else
+                                    udSource = Units.millimeters
+                                End If
                                 e.Value = ConvertForDisplay(CType(e.Value, Double), udSource, mDisplayUnitsSmall, vu.ValueDecimals)
                             Else
                                 If sColName = "Percent" Then
@@ -1573,7 +1583,7 @@ ErrorHandler:
                         Return vu.Value1Metric
                     End If
                 Else
-                    If vu.Value2Metric = Units.millimeters Or vu.Value1Metric = Units.meters Then
+                    If vu.Value2Metric = Units.millimeters Or vu.Value2Metric = Units.meters Then
                         Return Units.millimeters
                     Else
                         If vu.Value2Imperial = Units.psi Or vu.Value2Metric = Units.kPa Then
@@ -1695,7 +1705,6 @@ ErrorHandler:
 
                     mCurrentDistance = sDispDistance
                 End If
-                mCurrentDistance = sDispDistance
             End If
 
             If dgvDetails.Columns.Contains("Frame") Then
@@ -1771,7 +1780,7 @@ ErrorHandler:
                 sCategory = CType(dr("Category"), String)
                 If sCategory = "Access Points" Then
                     mTotalAccessPoints = mTotalAccessPoints + 1
-                    sngTestDistance = dr("DisplayDistance")
+                    sngTestDistance = CSng(dr("DisplayDistance").ToString.Replace("↑", "").Trim)
                     If sngTestDistance > mFarthestAP Then
                         mFarthestAP = sngTestDistance
                     End If
