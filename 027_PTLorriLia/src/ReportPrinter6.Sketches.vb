@@ -70,6 +70,8 @@ Partial Public Class ReportPrinter6
             Dim s As System.IO.Stream = cAssembly.GetManifestResourceStream("PT.LorriLia.MACPLogo528.png")
             Dim logo As Image = Image.FromStream(s)
             gC1PDF.DrawImage(logo, rectMACP, ContentAlignment.TopRight, ImageSizeModeEnum.Scale)
+            logo.Dispose()
+            s.Dispose()
         End If
 
     End Sub
@@ -271,6 +273,7 @@ Partial Public Class ReportPrinter6
             DrawDirectionArrow(recBarrel, dAngle, bOutlet)
             oRS.MoveNext()
         Loop
+        oRS.Close()
 
         'Start Pipe Numbers
         Dim sf As New StringFormat
@@ -569,6 +572,8 @@ Partial Public Class ReportPrinter6
             pArrowPoints(1).Y = pArrowPoints(0).Y + 12
 
         End With
+        cover.Dispose()
+        s.Dispose()
 
     End Sub
 
