@@ -298,6 +298,10 @@ Partial Public Class ReportPrinter6
         Catch ex As Exception
             ' Rows drawn before the failure stay on the page.
             MessageBox.Show("Error Opening Incidents" & vbCrLf & sql & vbCrLf & ex.Message, "Data Access Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Finally
+            If (rs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                rs.Close()
+            End If
         End Try
     End Sub
 
