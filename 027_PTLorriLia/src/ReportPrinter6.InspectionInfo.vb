@@ -239,6 +239,13 @@ Partial Public Class ReportPrinter6
 
         gC1PDF.DrawString(strValue, mTableFont, Brushes.Black, RectangleF.Inflate(xrcLocDets, -2, 0), sfMultiCell)
         gC1PDF.DrawRectangle(Pens.SlateGray, xrcLocDets, xrcBorder)
+
+        fntCell.Dispose()
+        fntPur.Dispose()
+        sfLeftAlign.Dispose()
+        sfRightAlign.Dispose()
+        sfTopAlign.Dispose()
+        sfMultiCell.Dispose()
     End Sub
 
     ''' <summary>
