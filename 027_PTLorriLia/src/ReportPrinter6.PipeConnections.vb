@@ -130,7 +130,9 @@ Partial Public Class ReportPrinter6
 
         For X = 0 To Filenames.Length - 1
 
-            gC1PDF.DrawImage(New Bitmap(Filenames(X)), recImages)
+            Using bmpSnapshot As New Bitmap(Filenames(X))
+                gC1PDF.DrawImage(bmpSnapshot, recImages)
+            End Using
             gC1PDF.DrawString(System.IO.Path.GetFileNameWithoutExtension(Filenames(X)), fntBold, Brushes.Black, recCaptions, strfCaptions)
 
             ' An even index moves right by the width plus a 14.4 gap (46.8 + 266.4 = 313.2). An
@@ -428,6 +430,7 @@ Partial Public Class ReportPrinter6
             blnAlternateBackground = Not blnAlternateBackground
             rsPipeData.MoveNext()
         Loop
+        rsPipeData.Close()
 
 
     End Sub
