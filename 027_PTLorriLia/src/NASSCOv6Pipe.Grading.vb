@@ -398,6 +398,9 @@ Partial Module NASSCOv6Pipe
         midLine.Width = 0.5
         midLine.DashStyle = DashStyle.Dot
         C1PDF.DrawLine(midLine, midTop, midBottom)
+        fntText.Dispose()
+        fntLabel.Dispose()
+        fntMedium.Dispose()
 
     End Sub
 
