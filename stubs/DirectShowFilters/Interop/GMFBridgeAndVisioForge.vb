@@ -75,11 +75,11 @@ Namespace DirectShowFilters
             MyBase.New("VisioForge H264 Encoder", True, "libx264", "-pix_fmt", "yuv420p")
             Bitrate = 5000000
         End Sub
-        Public Sub get_Bitrate(ByRef plValue As Long) Implements IH264Encoder.get_Bitrate
+        Public Sub get_Bitrate(ByRef plValue As Integer) Implements IH264Encoder.get_Bitrate
             plValue = Bitrate \ 1000
         End Sub
         ''' <summary>Kbps, as the codec class passes it.</summary>
-        Public Sub put_Bitrate(lValue As Long) Implements IH264Encoder.put_Bitrate
+        Public Sub put_Bitrate(lValue As Integer) Implements IH264Encoder.put_Bitrate
             Bitrate = CInt(lValue * 1000)
         End Sub
         Public Sub get_RateControl(ByRef pValue As rate_control) Implements IH264Encoder.get_RateControl

@@ -121,8 +121,8 @@ Namespace PT.Media
         ''' PreserveSig on a Sub drops the native HRESULT, so a rejected value raises no exception
         ''' here or in the other methods.
         ''' </summary>
-        <PreserveSig()> Sub get_Bitrate(<Out()> ByRef plValue As Long) '5 Mbps by default for all types
-        <PreserveSig()> Sub put_Bitrate(<[In]()> ByVal lValue As Long) '5 Mbps by default for all types
+        <PreserveSig()> Sub get_Bitrate(<Out()> ByRef plValue As Integer) '5 Mbps by default for all types
+        <PreserveSig()> Sub put_Bitrate(<[In]()> ByVal lValue As Integer) '5 Mbps by default for all types
         <PreserveSig()> Sub get_RateControl(<Out()> ByRef pValue As rate_control)
         <PreserveSig()> Sub put_RateControl(<[In]()> ByVal pValue As rate_control)
         <PreserveSig()> Sub get_MbEncoding(<Out()> ByRef pValue As mb_encoding)
