@@ -91,6 +91,7 @@ Friend Class FisheyeSample
             Dim result As Single = 0
             ' Evaluating LastImage renders the current view through GETURL and GETIMAGE. LastImage
             ' never returns Nothing, so this branch is always taken.
+            SyncLock (Me)
             Dim bitmap As Bitmap = LastImage
             If bitmap IsNot Nothing Then
                 ' GETPANTILTZOOM index 2 is read as tilt, 3 as zoom and 1 as pan. An unparsable
@@ -99,6 +100,7 @@ Friend Class FisheyeSample
                     Return result
                 End If
             End If
+            End SyncLock
             Return 0
         End Get
     End Property
@@ -111,12 +113,14 @@ Friend Class FisheyeSample
     Public ReadOnly Property Zoom() As Single
         Get
             Dim result As Single = 0
+            SyncLock (Me)
             Dim bitmap As Bitmap = LastImage
             If bitmap IsNot Nothing Then
                 If Double.TryParse(mImagePanomorph.FunctionCall(FisheyeFunctionEnum.GETPANTILTZOOM, 3, 0, 0), result) Then
                     Return result
                 End If
             End If
+            End SyncLock
             Return 0
         End Get
     End Property
@@ -167,9 +171,12 @@ Friend Class FisheyeSample
                         ' is the shared mLastBuffer, reused across frames.
                         SyncLock (mBitmap)
                             Dim bmpData As System.Drawing.Imaging.BitmapData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), Drawing.Imaging.ImageLockMode.ReadOnly, Drawing.Imaging.PixelFormat.Format24bppRgb)
-                            System.Runtime.InteropServices.Marshal.Copy(bmpData.Scan0, buffer, 0, bmpData.Width * bmpData.Height * 3)
-                            Marshal.Copy(buffer, 0, pBuffer, BufferLen)
-                            mBitmap.UnlockBits(bmpData)
+                            Try
+                                System.Runtime.InteropServices.Marshal.Copy(bmpData.Scan0, buffer, 0, bmpData.Stride * bmpData.Height)
+                                Marshal.Copy(buffer, 0, pBuffer, BufferLen)
+                            Finally
+                                mBitmap.UnlockBits(bmpData)
+                            End Try
                             ' Returning here releases both locks.
                             Return 0
                         End SyncLock
@@ -289,6 +296,10 @@ Friend Class FisheyeSample
                 mImagePanomorph.Dispose()
             End If
             mImagePanomorph = Nothing
+            If mLastBuffer IsNot Nothing Then
+                mLastBuffer.Dispose()
+            End If
+            mLastBuffer = Nothing
         End If
     End Sub
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
