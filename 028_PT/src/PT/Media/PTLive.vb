@@ -694,6 +694,10 @@ Public Class PTLive
             If String.IsNullOrEmpty(TargetPath) Then
                 Return False
             End If
+            Image = MakeSnapshot(WithOverlay, PreviewOverlay)
+            If Image Is Nothing Then
+                Return False
+            End If
             ' An existing file is never replaced unless Overwrite is set.
             If File.Exists(TargetPath) Then
                 If Overwrite Then
@@ -707,10 +711,6 @@ Public Class PTLive
                 Return False
             End If
 
-            Image = MakeSnapshot(WithOverlay, PreviewOverlay)
-            If Image Is Nothing Then
-                Return False
-            End If
             Image.Save(TargetPath, FriendFunctions.ImageFormatObject(Type))
             ' Disposed and cleared here so that Finally does not dispose it a second time.
             Image.Dispose()
@@ -1928,7 +1928,7 @@ Public Class PTLive
                 Select Case miacAudioCodec.GetType.Name
                     Case GetType(WavAudio).Name
                         If (Not mivcVideoCodec Is Nothing) And (Not mibfVideoEncodingSink Is Nothing) Then
-                            If TypeOf mivcVideoCodec Is MJPEG Then
+                            If TypeOf mivcVideoCodec Is MJPEGVideo Then
                                 If Not mibfMuxer Is Nothing Then
                                     CType(miacAudioCodec, ICodecInternal).BaseFilter = mibfMuxer
                                 Else
@@ -1936,7 +1936,7 @@ Public Class PTLive
                                     mibfMuxer = CType(miacAudioCodec, ICodecInternal).BaseFilter
                                 End If
 
-                                If Not mifsWriter Is Nothing Then
+                                If mifsWriter Is Nothing Then
                                     mifsWriter = CType(New FileWriter, IFileSinkFilter)
                                 End If
                             Else
@@ -2107,7 +2107,7 @@ Public Class PTLive
                     IPinSink = DsFindPin.ByDirection(mibfMuxer, PinDirection.Input, 0)
                 End If
 
-                If (mfgCapture.Connect(IPinSource, IPinSink) < 0) Then
+                If (Not IPinSource Is Nothing) AndAlso (mfgCapture.Connect(IPinSource, IPinSink) < 0) Then
                     Throw New PriroDorException("Unable to connect muxer", PriroDorException.ExceptionType.DirectShow)
                 End If
 
@@ -3039,6 +3039,10 @@ Public Class PTLive
             DestroySource()
             Throw
         Finally
+            If Not IFCGB Is Nothing Then
+                Marshal.ReleaseComObject(IFCGB)
+            End If
+            IFCGB = Nothing
             If Not IAMSCVideo Is Nothing Then
                 Marshal.ReleaseComObject(IAMSCVideo)
             End If
