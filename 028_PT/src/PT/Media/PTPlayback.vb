@@ -781,6 +781,8 @@ Public Class PTPlayback
 
                 InitializeFilterGraph()
 
+                If migb IsNot Nothing Then DirectCast(migb, IMediaSeeking).SetRate(Double.Parse(value))
+
                 CurrentFrame = currentPosition
                 If playState = IPTPlayback.State.Running Then Play()
                 If playState = IPTPlayback.State.Paused Then Pause()
@@ -1054,10 +1056,10 @@ Public Class PTPlayback
 
             End If
 
-            ' Stride is bytes per pixel × width: 24 bpp at 640 wide gives 1920 bytes.
+            ' Stride is bytes per pixel × width, rounded up to a multiple of 4: 24 bpp at 640 wide gives 1920 bytes.
             bmpSnapShot = New System.Drawing.Bitmap(videoInfo.BmiHeader.Width, _
                                                     videoInfo.BmiHeader.Height, _
-                                                    (videoInfo.BmiHeader.BitCount / 8) * videoInfo.BmiHeader.Width, _
+                                                    ((videoInfo.BmiHeader.BitCount * videoInfo.BmiHeader.Width + 31) \ 32) * 4, _
                                                     pxfFormat, _
                                                     intptrImage _
                                                     )
@@ -1562,12 +1564,12 @@ Public Class PTPlayback
             End If
             pinPin = Nothing
 
-            ' With the ASF reader, the second output pin is rendered as well.
+            ' With the ASF reader, the second output pin, when present, is rendered as well.
             If mbolUseASFReader Then
 
                 'ASF Reader rendering
                 pinPin = DsFindPin.ByDirection(mifsSource, PinDirection.Output, 1)
-                hrResult = migb.Render(pinPin)
+                If pinPin IsNot Nothing Then hrResult = migb.Render(pinPin)
                 If hrResult < 0 Then
 
                     FreeResources(False)
@@ -1701,6 +1703,7 @@ Public Class PTPlayback
 
 
             'connection check
+            If pinVMROne IsNot Nothing Then Marshal.ReleaseComObject(pinVMROne)
             pinVMROne = DsFindPin.ByConnectionStatus(mvmrRenderer, PinConnectedStatus.Connected, 0)
             ' The VMR input is connected, so break that link. pinPin receives the upstream output
             ' pin, and the sample grabber, plus a YUV-to-RGB converter if needed, is then inserted
@@ -1922,11 +1925,12 @@ Public Class PTPlayback
                 End If
             Else
 
-                ' No video reached the renderer, as with an audio-only source. Snapshot and
-                ' overlay are turned off, and these flags stay False for later graphs until they
-                ' are set again.
+                ' No video reached the renderer, as with an audio-only source. Snapshot, overlay
+                ' and panomorph handling are turned off, and these flags stay False for later
+                ' graphs until they are set again.
                 mbolUseSampleGrabber = False
                 mbolUseOverlayFilter = False
+                _PanomorphVideo = False
 
                 'remove the renderer if no video is connected to it
                 If mvmrRenderer IsNot Nothing Then
