@@ -33,7 +33,7 @@ Namespace PT.Media
         Dim mstrDestinationPath As String = ""
         ''' <summary>
         ''' This becomes True once ProgressThread has raised Complete for the current run.
-        ''' StartTranscode resets it and CompleteTranscode reads it.
+        ''' StartTranscode resets it and CompleteTranscode and CancelTranscode read it.
         ''' </summary>
         Dim mbolSentCompleted As Boolean = False
 
@@ -219,9 +219,9 @@ Namespace PT.Media
 
                         FreeResources(False)
 
-                        ' This is raised on the caller's thread after cleanup, so a handler
-                        ' already sees State as Idle and may start a new transcode.
-                        RaiseEvent Complete(False)
+                        ' Unless ProgressThread already raised it, this is raised on the caller's
+                        ' thread after cleanup, so a handler already sees State as Idle and may start a new transcode.
+                        If Not mbolSentCompleted Then RaiseEvent Complete(False)
 
                         Return True
                     Case Else
@@ -256,9 +256,9 @@ Namespace PT.Media
 
                         FreeResources(False)
 
-                        ' This reports True only if ProgressThread had already seen the graph stop
-                        ' or stall. Stopping a graph that was still advancing reports False.
-                        RaiseEvent Complete(mbolSentCompleted)
+                        ' If ProgressThread had already seen the graph stop or stall, Complete was
+                        ' raised then. Stopping a graph that was still advancing reports False.
+                        If Not mbolSentCompleted Then RaiseEvent Complete(False)
 
                         Return True
                     Case Else
@@ -486,14 +486,14 @@ Namespace PT.Media
                         End Try
                     Case GetType(WavAudio).Name
                         If Not (mivcVideoCodec Is Nothing) Then
-                            If TypeOf mivcVideoCodec Is MJPEG Then
+                            If TypeOf mivcVideoCodec Is MJPEGVideo Then
                                 If Not (mibfMuxer Is Nothing) Then
                                     DirectCast(miacAudioCodec, ICodecInternal).BaseFilter = mibfMuxer
                                 Else
                                     DirectCast(miacAudioCodec, ICodecInternal).BaseFilter = New AviDest
                                     mibfMuxer = DirectCast(miacAudioCodec, ICodecInternal).BaseFilter
                                 End If
-                                If Not (mifsWriter Is Nothing) Then
+                                If mifsWriter Is Nothing Then
                                     mifsWriter = New FileWriter
                                 End If
                             Else
@@ -972,7 +972,7 @@ Namespace PT.Media
 
                     ' A graph that reads Stopped, or whose state query fails, is taken as
                     ' finished. mbolSentCompleted is set before raising, so CompleteTranscode
-                    ' reports the same result.
+                    ' and CancelTranscode do not raise it again.
                     Select Case State
                         Case IPTTranscode.TranscodingState.Idle
                             mbolSentCompleted = True
@@ -1017,7 +1017,7 @@ Namespace PT.Media
             End Try
         End Sub
         ''' <summary>
-        ''' Set the abort flag and call Thread.Abort repeatedly until the thread ends, giving up
+        ''' Unless it is the calling thread, set the abort flag and call Thread.Abort repeatedly until the thread ends, giving up
         ''' after 100 tries about 1 ms apart. The ByRef reference is cleared even if the thread is
         ''' still alive, and errors are swallowed.
         ''' </summary>
@@ -1025,7 +1025,7 @@ Namespace PT.Media
             Try
                 Dim i As Integer = 0
                 If Not (thdRelease Is Nothing) Then
-                    While thdRelease.IsAlive
+                    While thdRelease.IsAlive AndAlso thdRelease IsNot Thread.CurrentThread
                         Abort = True
                         thdRelease.Abort()
                         i += 1
@@ -1176,7 +1176,7 @@ Namespace PT.Media
                     End Try
 
                 End If
-                mibfMuxer = Nothing
+                mifsWriter = Nothing
 
                 If Not (mifsSource Is Nothing) Then
                     Try
