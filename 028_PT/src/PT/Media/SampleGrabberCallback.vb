@@ -27,14 +27,16 @@ Friend Class SampleGrabberCallback
         Set(ByVal value As Bitmap)
             ' Width and height are cached so BufferCB can size its frame bitmap without reading
             ' the shared overlay bitmap.
-            mbmpOverlayImage = value
-            If Not mbmpOverlayImage Is Nothing Then
-                mintOverlayImageWidth = mbmpOverlayImage.Width
-                mintOverlayImageHeight = mbmpOverlayImage.Height
-            Else
-                mintOverlayImageWidth = 0
-                mintOverlayImageHeight = 0
-            End If
+            SyncLock Me
+                mbmpOverlayImage = value
+                If Not mbmpOverlayImage Is Nothing Then
+                    mintOverlayImageWidth = mbmpOverlayImage.Width
+                    mintOverlayImageHeight = mbmpOverlayImage.Height
+                Else
+                    mintOverlayImageWidth = 0
+                    mintOverlayImageHeight = 0
+                End If
+            End SyncLock
         End Set
     End Property
     ''' <summary>
@@ -129,6 +131,7 @@ Friend Class SampleGrabberCallback
                 Marshal.Copy(mLastOverlayedImage, 0, pBuffer, BufferLen)
 
                 bmpTemp.UnlockBits(d)
+                bmpTemp.Dispose()
                 bmpTemp = Nothing
             End SyncLock
         Catch ex As Exception
