@@ -215,7 +215,7 @@ Public Class WindowsMediaVideo
             'Get current Profile
             Try
                 'Triggers if no profile is set, thus not triggering an error.
-                CType(BaseFilter, WindowsMediaLib.IConfigAsfWriter).GetCurrentProfileGuid(imgpr)
+                CType(BaseFilter, WindowsMediaLib.IConfigAsfWriter).GetCurrentProfile(imgpr)
                 'of PTProfile? If not, wipe it. (Removes any streams)
                 Dim strProfileName As System.Text.StringBuilder
                 Dim nameLength As Integer
