@@ -362,7 +362,7 @@ Namespace PT.Media
             ' Registry.SetValue creates the key if it is missing. Any failure is swallowed, and
             ' the values after the failing write are then skipped.
             Try
-                Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "Bitrate", mabrBitrate)
+                Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "Bitrate", CInt(mabrBitrate))
                 ' These values are rewritten with the same constants on every change.
                 Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "Variable", 0)
                 Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "CRC", 0)
@@ -376,7 +376,7 @@ Namespace PT.Media
                     Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "Stereo Mode", 0)
                 End If
 
-                Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "Sample Rate", mafqFrequency)
+                Microsoft.Win32.Registry.SetValue(mcstrLAMERegistry, "Sample Rate", CInt(mafqFrequency))
             Catch ex As Exception
             End Try
         End Sub
