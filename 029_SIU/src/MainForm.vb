@@ -264,6 +264,11 @@ Public Class MainForm
                 lblOverlayStatus.Text = "Port not open"
                 stsProgress.Text = "Port not open"
                 Label3.Text = "Info: "
+                If Not IsNothing(mobjPort) Then
+                    mobjPort.Close()
+                    mobjPort.Dispose()
+                    mobjPort = Nothing
+                End If
             End If
         Catch ex As Exception
             MsgBox(ex.ToString)
@@ -345,6 +350,7 @@ Public Class MainForm
 
                         Catch ex As Exception
                             Debug.WriteLine(ex.ToString())
+                            Return False
                         End Try
                     End SyncLock
                     ' The read happens outside the SyncLock. The single 100 ms pause is the only
@@ -671,10 +677,14 @@ Public Class MainForm
         'if editable
         If txtComp.ReadOnly = False Then
             Try
-                If Single.Parse(txtComp.Text) <> TestCompensation() Then
+                Dim strEdited As String = txtComp.Text
+                If Single.Parse(strEdited) <> TestCompensation() Then
                     If MsgBox("Would you like to set the compensation?", MsgBoxStyle.YesNo, "Set Compensation") = MsgBoxResult.Yes Then
                         'set the compensation
+                        txtComp.Text = strEdited
                         txtComp_Leave(sender, e)
+                        txtComp.SelectionLength = 0
+                        Exit Sub
                     End If
                 End If
             Catch ex As Exception
@@ -716,7 +726,9 @@ Public Class MainForm
         If FindFile.ShowDialog = DialogResult.OK Then
             Try
                 'Verfy if we can open the file
-                Debug.WriteLine(FindFile.OpenFile.ToString)
+                Using objStream As IO.Stream = FindFile.OpenFile()
+                    Debug.WriteLine(objStream.ToString)
+                End Using
                 If FindFile.FileName.ToString IsNot Nothing Then
 
                     Dim myProcess As New Process()
