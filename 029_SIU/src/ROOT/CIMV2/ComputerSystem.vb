@@ -2250,7 +2250,7 @@ Namespace ROOT.CIMV2
                 ' and ComputerSystem, which in practice means Object().
                 privColObj.CopyTo(array, index)
                 Dim nCtr As Integer
-                For nCtr = 0 To array.Length - 1
+                For nCtr = index To index + privColObj.Count - 1
                     array.SetValue(New ComputerSystem(CType(array.GetValue(nCtr), System.Management.ManagementObject)), nCtr)
                 Next nCtr
             End Sub
