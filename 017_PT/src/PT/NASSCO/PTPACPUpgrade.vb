@@ -66,8 +66,8 @@ Public Class PTPACPUpgrade
             Dim strCommand As String
             Dim rstData As ADODB.Recordset
 
-            ' A fresh connection is created on every assignment, so setting the path again
-            ' replaces the earlier connection object.
+            ' A fresh connection is created on every assignment; an open earlier one is closed first.
+            If mconPT IsNot Nothing AndAlso mconPT.State = ADODB.ObjectStateEnum.adStateOpen Then mconPT.Close()
             mconPT = New ADODB.Connection
 
             'First try to set up for Jet; if error number given use Access/ACE connection statement
@@ -357,6 +357,7 @@ ErrHandler:
             ' list is then left unchanged.
             Case 3021
                 MsgBox("The pre-defined PACP Materials list is not properly defined for this database.  Contact Contoso Software for assistance.", MsgBoxStyle.Exclamation, "PACP Template Error")
+                If rstTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rstTemp.Close()
                 Exit Sub
             Case Else
                 MsgBox("Error " & CStr(Err.Number) & ".  " & Err.Description & vbCrLf & "in PACPExportGrade.clsPTPACPUpgrade.PT_NASSSCOUpdateFieldValues at line " & CStr(Erl()), MsgBoxStyle.OkOnly)
@@ -520,6 +521,7 @@ ErrHandler:
 
         End If 'PTPACP And PTPACPVersion < 4
 
+        If rstTemp.State = ADODB.ObjectStateEnum.adStateOpen Then rstTemp.Close()
 172:    Call PT_NASSCOUpdate()
 
 173:    rstTemp = Nothing
@@ -1061,7 +1063,7 @@ ErrHandler:
 595:        cmdAccess.CommandText = "INSERT INTO ConditionCodes ([ConditionCode], [Description], [Used], [Color], [Connection], [Manhole], [InspectionType], [ConditionCategory], [ModifierRequired], [Structural]) VALUES ('FBESRD', 'Fitting Sweep Bend Right Down', -1, 0, 0, 0, 4, 'Fitting', 0, -1)"
 596:        cmdAccess.Execute()
 
-597:        cmdAccess.CommandText = "INSERT INTO ConditionCodes ([ConditionCode], [Description], [Used], [Color], [Connection], [Manhole], [InspectionType], [ConditionCategory], [ModifierRequired], [Structural]) VALUES ('FBESRU', 'Fitting Sweep Bend Right U', -1, 0, 0, 0, 4, 'Fitting', 0, -1)"
+597:        cmdAccess.CommandText = "INSERT INTO ConditionCodes ([ConditionCode], [Description], [Used], [Color], [Connection], [Manhole], [InspectionType], [ConditionCategory], [ModifierRequired], [Structural]) VALUES ('FBESRU', 'Fitting Sweep Bend Right Up', -1, 0, 0, 0, 4, 'Fitting', 0, -1)"
 598:        cmdAccess.Execute()
 
 599:        cmdAccess.CommandText = "INSERT INTO ConditionCodes ([ConditionCode], [Description], [Used], [Color], [Connection], [Manhole], [InspectionType], [ConditionCategory], [ModifierRequired], [Structural]) VALUES ('FBESU', 'Fitting Sweep Bend Up', -1, 0, 0, 0, 4, 'Fitting', 0, -1)"
