@@ -570,7 +570,7 @@ Partial Module NASSCOv6Pipe
 
                 If Not bGrid Then
 
-                    bIsUpstream = Not (CBool(dgvr.Cells("U").Value))
+                    bIsUpstream = ObsGrid.Columns.Contains("U") AndAlso Not (CBool(dgvr.Cells("U").Value))
                     PkPoint.Y = ObservationTopCalc(CSng(dgvr.Cells("DisplayDistance").Value), bIsUpstream)
                     PDataCell.Y = PkPoint.Y
 
