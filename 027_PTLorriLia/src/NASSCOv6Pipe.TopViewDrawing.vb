@@ -151,13 +151,17 @@ Module NASSCOv6Pipe
                         End If
                     End If
                     If bCheckClock = False Then
-                        C1PDF.FillRectangle(New SolidBrush(LineFillColor), rect)
+                        Using brStruct As New SolidBrush(LineFillColor)
+                            C1PDF.FillRectangle(brStruct, rect)
+                        End Using
 
 
                         ' Only the top and bottom edges are stroked so the lateral stub stays open
                         ' where it meets the pipe wall.
-                        C1PDF.DrawLine(New Pen(LineBorderColor), rect.Location, New PointF(rect.Right, rect.Top))
-                        C1PDF.DrawLine(New Pen(LineBorderColor), New PointF(rect.Left, rect.Bottom), New PointF(rect.Right, rect.Bottom))
+                        Using pStruct As New Pen(LineBorderColor)
+                            C1PDF.DrawLine(pStruct, rect.Location, New PointF(rect.Right, rect.Top))
+                            C1PDF.DrawLine(pStruct, New PointF(rect.Left, rect.Bottom), New PointF(rect.Right, rect.Bottom))
+                        End Using
                     End If
 
                 End If
