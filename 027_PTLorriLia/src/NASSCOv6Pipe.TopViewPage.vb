@@ -192,7 +192,7 @@ Partial Module NASSCOv6Pipe
             mESection.X = NewDistance - (mESection.Width / 2)
             mESection.Y = NewIncAngle - (mESection.Height / 2)
 
-            C1PDF.FillEllipse(New SolidBrush(Drawing.Color.Gray), mESection)
+            C1PDF.FillEllipse(Drawing.Brushes.Gray, mESection)
             Dim p2 As New PointF With {
                 .X = mESection.X + (mESection.Width / 2),
                 .Y = mESection.Y + (mESection.Height / 2)
