@@ -206,4 +206,33 @@ Public Class ReportTests
         Assert.Null(rp.RemoveInvalidCharacters(Nothing))
     End Sub
 
+    ''' <summary>The pipeline report of the sample's mainline inspection in db, as text.</summary>
+    Private Shared Function PipeReportText(ByVal db As String) As String
+        Dim grid As New PT.LorriLia.PTControls.PTDetailGrid
+        grid.InspectionGUID = SampleData.MainlineGUID
+        grid.DefineUnits(PT.LorriLia.PTControls.PTDetailGrid.UnitSystem.millimeters_only, PT.LorriLia.PTControls.PTDetailGrid.UnitSystem.feet_and_inches)
+        grid.DataSource = SampleData.ObservationTable(db, SampleData.MainlineGUID)
+        Dim rp As New ReportPrinter6
+        rp.DBPath = db
+        rp.InspectionType = ReportPrinter6.InspectionTypes.itMainline
+        rp.InspectionID = SampleData.MainlineGUID.ToString
+        rp.InspectionRow = SampleData.InspectionRow(db)
+        rp.DetailGrid = grid.Controls.OfType(Of DataGridView)().First()
+        ' The report module keeps the first report's file name for later ones; each report here
+        ' (and the other pipeline test) is named after its own folder.
+        Dim name As Reflection.FieldInfo = GetType(ReportPrinter6).Assembly.GetType("PT.LorriLia.NASSCOv6Pipe").GetField("mReportName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        name.SetValue(Nothing, Nothing)
+        rp.ReportStart()
+        name.SetValue(Nothing, Nothing)
+        Dim folder As String = Path.GetDirectoryName(db)
+        Return PdfText(Path.Combine(folder, Path.GetFileName(folder) & ".pdf"))
+    End Function
+
+    <Fact>
+    Public Sub PipelineReport_PrintsAnInspectionWithoutLocation()
+        Dim db As String = SampleData.MakeDataFile(NewFolder(), True)
+        Sql(db, "UPDATE Inspections SET Distance = NULL")
+        Assert.Contains("Pipeline Inspection Report", PipeReportText(db))
+    End Sub
+
 End Class
