@@ -235,4 +235,13 @@ Public Class ReportTests
         Assert.Contains("Pipeline Inspection Report", PipeReportText(db))
     End Sub
 
+    <Fact>
+    Public Sub PipelineReport_UncaptionedSnapshotTakesNoOtherCaption()
+        Dim folder As String = NewFolder()
+        Dim db As String = SampleData.MakeDataFile(folder, True)
+        ' A plain JPEG sorted after the captioned snapshots.
+        SampleData.Snapshot(Path.Combine(folder, "Overview.jpg"), Color.Gray, Nothing, Nothing)
+        Assert.Single(System.Text.RegularExpressions.Regex.Matches(PipeReportText(db), "Roots Fine Joint at 070\.0 feet"))
+    End Sub
+
 End Class
