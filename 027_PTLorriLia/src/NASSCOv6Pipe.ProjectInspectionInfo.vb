@@ -634,8 +634,8 @@ Partial Module NASSCOv6Pipe
             C1PDF.DrawString("Length Surveyed:", mTableFont, Brushes.Black, recHeadX, sfLeft)
             C1PDF.DrawRectangle(mDataBoxPen, recDataX, sizData)
             If Not IsDBNull(mInspectionRow("Length_Surveyed")) Then
-                ' The stored value is passed as millimetres, with feet as the other unit.
-                strTextString = RenderMeasurement(CSng(mInspectionRow("Length_Surveyed")), Units.millimeters, Units.feet)
+                ' The stored value is passed as millimetres, shown in the report's display unit.
+                strTextString = RenderMeasurement(CSng(mInspectionRow("Length_Surveyed")), Units.millimeters, mLinearDisplayUnitsBig)
                 C1PDF.DrawString(strTextString, mTableFont, Brushes.Black, RectangleF.Inflate(recDataX, -2, 0), sfLeftNear)
             End If
         End If
