@@ -244,4 +244,13 @@ Public Class ReportTests
         Assert.Single(System.Text.RegularExpressions.Regex.Matches(PipeReportText(db), "Roots Fine Joint at 070\.0 feet"))
     End Sub
 
+    <Fact>
+    Public Sub PipelineReport_MetricLengthsAreInMeters()
+        Dim db As String = SampleData.MakeDataFile(NewFolder(), False)
+        Sql(db, "UPDATE Inspections SET Pipe_Joint_Length = 1219.2")
+        Dim text As String = PipeReportText(db)
+        Assert.Contains("30.5 m | 1.2 m joints", text)
+        Assert.DoesNotContain("ft.", text)
+    End Sub
+
 End Class
