@@ -243,9 +243,8 @@ Partial Module NASSCOv6Pipe
                         ptEndLateral.X = recIntersect.Left - iBorder
                     End If
                 End If
-                ' Distance is read as millimetres. A null value throws, and the outer Catch ends
-                ' the sketch.
-                sSketchDistance = RenderMeasurement(CSng(mInspectionRow("Distance")), Units.millimeters, mLinearDisplayUnitsBig)
+                ' Distance is read as millimetres. A null value leaves the dimension unlabelled.
+                sSketchDistance = If(IsDBNull(mInspectionRow("Distance")), "", RenderMeasurement(CSng(mInspectionRow("Distance")), Units.millimeters, mLinearDisplayUnitsBig))
                 DrawDimension(ptStartLateral, ptEndLateral, sSketchDistance, 24, bServiceOnLeft, True, fntSketchMeasurements)
             End If
 
