@@ -232,7 +232,11 @@ Public Class ReportTests
     Public Sub PipelineReport_PrintsAnInspectionWithoutLocation()
         Dim db As String = SampleData.MakeDataFile(NewFolder(), True)
         Sql(db, "UPDATE Inspections SET Distance = NULL")
-        Assert.Contains("Pipeline Inspection Report", PipeReportText(db))
+        Sql(db, "UPDATE LateralInspections SET Distance = NULL, Direction_of_Survey = 'Upstream'")
+        Dim text As String = PipeReportText(db)
+        Assert.Contains("Pipeline Inspection Report", text)
+        ' The inline lateral's sketch is drawn whole.
+        Assert.Contains("service", text)
     End Sub
 
     <Fact>
