@@ -515,6 +515,8 @@ ErrorHandler:
                 If bDisplayBig Then
                     If mDisplayUnitsBig = Units.feet Then
                         sResult = (dbValue / 0.3048).ToString(numberFormat)
+                    ElseIf mDisplayUnitsBig = Units.millimeters Then
+                        sResult = (dbValue * 1000).ToString(numberFormat)
                     Else
                         sResult = dbValue.ToString(numberFormat)
                     End If
