@@ -235,6 +235,7 @@ Partial Public Class ReportPrinter6
         Else
             VariableGet = ""
         End If
+        rsVar.Close()
     End Function
 
     ''' <summary>
@@ -502,6 +503,7 @@ Partial Public Class ReportPrinter6
                         End If
                 End Select
             Next
+            rsRow.Close()
 
             ' Handle Invalid File/Path Characters
             If strMask.IndexOf("{Report Name}") >= 0 Then strMask = strMask.Replace("{Report Name}", "") ' Find and Remove Any Invalid Tags
