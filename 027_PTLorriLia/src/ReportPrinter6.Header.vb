@@ -196,6 +196,7 @@ on_Error:
             If mReportInfo.MHLabels Then mReportDetailsY = mReportDetailsY + 16
         End If
         gHeaderIsPrinting = False
+        rsReportHeaderRows.Close()
         rsReportHeaderRows = Nothing
         Exit Sub
 
