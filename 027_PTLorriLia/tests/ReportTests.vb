@@ -78,6 +78,32 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub DetailGrid_AccessPointStatsFollowDeletesAndReloads()
+        Dim folder As String = NewFolder()
+        Dim db As String = SampleData.MakeDataFile(folder, False)
+        Sql(db, "INSERT INTO ConditionCategories (ConditionCategory) VALUES ('Access Points')")
+        Sql(db, "UPDATE ConditionCodes SET ConditionCategory = 'Access Points' WHERE ConditionCode = 'AMH'")
+        ' The end manhole measured in reverse: its distance is held as "↑ 30480.0".
+        Sql(db, "UPDATE Observations SET Measured_From_Up = 0 WHERE Distance = 30480")
+        Dim grid As New PT.LorriLia.PTControls.PTDetailGrid
+        grid.InspectionGUID = SampleData.MainlineGUID
+        grid.DataSource = SampleData.ObservationTable(db, SampleData.MainlineGUID)
+        Dim dgv As DataGridView = grid.Controls.OfType(Of DataGridView)().First()
+
+        ' Deleting the crack recounts the access points.
+        dgv.Rows(1).Selected = True
+        dgv.ContextMenuStrip.Items("mnuPopupDelete").PerformClick()
+        Assert.Equal(2, grid.TotalAccessPoints)
+        Assert.Equal(30480.0F, grid.FarthestAP)
+
+        ' A reload without the end manhole: the farthest access point is the start, at 0.
+        Sql(db, "DELETE FROM Observations WHERE Distance = 30480")
+        grid.DataSource = SampleData.ObservationTable(db, SampleData.MainlineGUID)
+        Assert.Equal(1, grid.TotalAccessPoints)
+        Assert.Equal(0.0F, grid.FarthestAP)
+    End Sub
+
+    <Fact>
     Public Sub ManholeReport_UnitsFollowTheInspectionAndTheReceiver()
         Dim folder As String = NewFolder()
         Dim db As String = SampleData.MakeDataFile(folder, True)
