@@ -93,6 +93,7 @@ Public Class ReportTests
         ' Deleting the crack recounts the access points.
         dgv.Rows(1).Selected = True
         dgv.ContextMenuStrip.Items("mnuPopupDelete").PerformClick()
+        Assert.Equal({"AMH", "TF", "RFJ", "AMH"}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("Code").Value)).ToArray())
         Assert.Equal(2, grid.TotalAccessPoints)
         Assert.Equal(30480.0F, grid.FarthestAP)
 

@@ -1807,7 +1807,7 @@ ErrorHandler:
             Dim DetailGUID As Guid
             DetailGUID = mCurrentDetailGUID
 
-            dgvDetails.Rows.RemoveAt(dgvDetails.SelectedRows(0).Index)
+            CType(dgvDetails.SelectedRows(0).DataBoundItem, DataRowView).Delete()
             ' Listeners of RowDeleted still see the old access point count and abandonment state.
             ' Both are refreshed only after the event.
             RaiseEvent RowDeleted(DetailGUID)
