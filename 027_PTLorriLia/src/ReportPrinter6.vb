@@ -614,6 +614,8 @@ Partial Public Class ReportPrinter6
         ' page once more than two pages exist.
         If gC1PDF.Pages.Count > 2 Then gC1PDF.NewPage()
         gC1PDF.DrawImage(ILogoK, rectFHeader, ContentAlignment.TopLeft, ImageSizeModeEnum.Scale)
+        ILogoK.Dispose()
+        streamK.Dispose()
         DrawMACPLogo()
 
         tmpRectF.Location = mPrintRect.Location
