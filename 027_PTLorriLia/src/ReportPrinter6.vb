@@ -672,6 +672,7 @@ Partial Public Class ReportPrinter6
         DrawTopView(footerRectF)
         DrawSideView(footerRectF)
         FooterDraw(1)
+        sf.Dispose()
 
     End Sub
 
@@ -696,6 +697,7 @@ Partial Public Class ReportPrinter6
         gC1PDF.FillRectangle(Brushes.White, cRect)
         Dim cBrush As New SolidBrush(mcolPTRed)
         gC1PDF.DrawString(Caption, mFrameFont, cBrush, cRect, sf2)
+        sf2.Dispose()
     End Sub
 
 End Class
