@@ -73,6 +73,9 @@ Partial Public Class ReportPrinter6
             logo.Dispose()
             s.Dispose()
         End If
+        fontMACP.Dispose()
+        fontCertified.Dispose()
+        formatString.Dispose()
 
     End Sub
 
@@ -165,6 +168,8 @@ Partial Public Class ReportPrinter6
         gC1PDF.DrawArc(Pens.Black, recOutlet, 0, 360)
 
         DrawConnections(recOutlet)
+        sfRight.Dispose()
+        sfCenter.Dispose()
 
 
     End Sub
@@ -304,6 +309,8 @@ Partial Public Class ReportPrinter6
             End If
 
         Next
+        sfCenter.Dispose()
+        sf.Dispose()
 
 
     End Sub
@@ -574,6 +581,8 @@ Partial Public Class ReportPrinter6
         End With
         cover.Dispose()
         s.Dispose()
+        formatString.Dispose()
+        fontTiny.Dispose()
 
     End Sub
 
