@@ -303,6 +303,13 @@ Partial Public Class ReportPrinter6
                 rs.Close()
             End If
         End Try
+        fntHeader.Dispose()
+        fnt.Dispose()
+        sFormatCenter.Dispose()
+        sFormatLeft.Dispose()
+        sFormatRight.Dispose()
+        sFormatTrunk.Dispose()
+        sFormatComment.Dispose()
     End Sub
 
 
@@ -337,6 +344,7 @@ Partial Public Class ReportPrinter6
         FrameDrawPDF("Incidents", rec2)
         DrawInfoIncidents(rec2)
         FooterDraw(3)
+        sFormat.Dispose()
     End Sub
 
     ''' <summary>
@@ -477,6 +485,8 @@ Partial Public Class ReportPrinter6
         safeName = mUniqueName.Replace("˸˸˸˸˸：", ":")
         sFormat.Alignment = StringAlignment.Near
         gC1PDF.DrawString("MACP Inspection: " & safeName, fnt, Brushes.Black, recFooter, sFormat)
+        fnt.Dispose()
+        sFormat.Dispose()
 
     End Sub
 
@@ -503,6 +513,8 @@ Partial Public Class ReportPrinter6
             gC1PDF.CurrentPage = I - 1
             gC1PDF.DrawString("Page " & I & " of " & gC1PDF.Pages.Count, fnt, Brushes.Black, recFooter, sFormat)
         Next
+        fnt.Dispose()
+        sFormat.Dispose()
 
     End Sub
 
@@ -543,6 +555,9 @@ Partial Public Class ReportPrinter6
         sText = "The NASSCO-designed MACP INSPECTION FORM is available for "
         sText &= "inspections coded manually with pen and paper."
         gC1PDF.DrawString(sText, fnt08, Brushes.Black, recText, sFormat)
+        sFormat.Dispose()
+        fnt12.Dispose()
+        fnt08.Dispose()
 
     End Sub
 
