@@ -149,6 +149,8 @@ Partial Public Class ReportPrinter6
             End If
 
         Next
+        strfCaptions.Dispose()
+        fntBold.Dispose()
 
     End Sub
     ''' <summary>
@@ -431,6 +433,13 @@ Partial Public Class ReportPrinter6
             rsPipeData.MoveNext()
         Loop
         rsPipeData.Close()
+        fntTitle.Dispose()
+        fntData.Dispose()
+        strfHeading.Dispose()
+        strfHeadingLeft.Dispose()
+        strfAlignLeft.Dispose()
+        strfAlignCenter.Dispose()
+        strfAlignRight.Dispose()
 
 
     End Sub
