@@ -320,6 +320,9 @@ Partial Public Class ReportPrinter6
                 gC1PDF.DrawString(strTemp, mTableFont, Brushes.Black, RectangleF.Inflate(recData, -2, 0), str2Left)
             End If
         End If
+        str2Center.Dispose()
+        str2Left.Dispose()
+        fntBold.Dispose()
 
 
     End Sub  ' DrawAssetInfo
@@ -395,6 +398,12 @@ Partial Public Class ReportPrinter6
         Catch ex As Exception
 
         End Try
+        str2Left.Dispose()
+        str2Center.Dispose()
+        str2LeftCenter.Dispose()
+        str2CenterCenter.Dispose()
+        fntBold.Dispose()
+        fntData.Dispose()
 
     End Sub
 
@@ -512,6 +521,12 @@ Partial Public Class ReportPrinter6
         gC1PDF.DrawRectangle(Pens.LightSlateGray, rectHeadRT, szMarker)
         ' draw values
         gC1PDF.DrawString(mrsInspection.Fields("Additional_Info").Value.ToString(), mTableFont, Brushes.Black, RectangleF.Inflate(rectHeadRT, -2, 0), str2CenterCenter)
+        str2Left.Dispose()
+        str2Center.Dispose()
+        str2LeftCenter.Dispose()
+        str2CenterCenter.Dispose()
+        fntBold.Dispose()
+        fntData.Dispose()
 
 
     End Sub
