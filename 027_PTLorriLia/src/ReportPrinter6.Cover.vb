@@ -394,6 +394,8 @@ Partial Public Class ReportPrinter6
 
         GlobalReport.gC1PDF.DrawString(sText, mTableFont, Brushes.Black, RectangleF.Inflate(recData, -2, 0), sFormatLeft)
         GlobalReport.gC1PDF.DrawRectangle(Pens.SlateGray, recData, cSpace)
+        sFormatRight.Dispose()
+        sFormatLeft.Dispose()
 
     End Sub
 
@@ -474,6 +476,7 @@ Partial Public Class ReportPrinter6
 
         GlobalReport.gC1PDF.DrawRectangle(Pens.Black, recCheckBox, New SizeF(1, 1))
         GlobalReport.gC1PDF.DrawString(Caption, mTableFont, Brushes.Black, recText)
+        sFormatLeft.Dispose()
 
     End Sub
 
