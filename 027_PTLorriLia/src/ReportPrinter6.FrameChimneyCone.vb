@@ -232,6 +232,8 @@ Partial Public Class ReportPrinter6
             gC1PDF.DrawString(sValue, mTableFont, Brushes.Black, RectangleF.Inflate(recValueBorder, -2, 0), stringFormat)
             gC1PDF.DrawRectangle(Pens.SlateGray, recValueBorder, sizBorder)
         End If
+        stringFormatRight.Dispose()
+        stringFormat.Dispose()
 
     End Sub
 
@@ -396,6 +398,8 @@ Partial Public Class ReportPrinter6
         gC1PDF.DrawString("Exterior:", mTableFont, Brushes.Black, recName, stringFormatRight)
         gC1PDF.DrawString(mrsInspection.Fields("Cone_Lining_Exterior").Value.ToString, mTableFont, Brushes.Black, RectangleF.Inflate(recValueBorder, -2, 0), stringFormat)
         gC1PDF.DrawRectangle(Pens.SlateGray, recValueBorder, sizBorder)
+        stringFormatRight.Dispose()
+        stringFormat.Dispose()
 
     End Sub
 
