@@ -176,5 +176,7 @@ Partial Public Class ReportPrinter6
         GlobalReport.gC1PDF.DrawString("Channel Exposure:", mTableFont, Brushes.Black, recRight, formatFieldAt)
         GlobalReport.gC1PDF.DrawString(mrsInspection.Fields("Channel_Exposure").Value.ToString, mTableFont, Brushes.Black, RectangleF.Inflate(rBox3, -mSizeMargin.Width, 0), formatFieldBefore)
         GlobalReport.gC1PDF.DrawRectangle(Pens.SlateGray, rBox3, mSizeMargin)
+        formatFieldAt.Dispose()
+        formatFieldBefore.Dispose()
     End Sub
 End Class
