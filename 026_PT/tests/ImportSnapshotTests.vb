@@ -265,6 +265,23 @@ Public Class ImportSnapshotTests
     End Sub
 
     <Fact>
+    Public Sub a_second_snapshot_without_a_detail_keeps_the_first()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.DigiSewer
+        Dim project = TextFile("scan.ini", "DISTANCE_START=0", "DISTANCE_END=50000")
+        Using w = Inspection(False)
+            Invoke(w, "CreateDigiSewerObjects", True)
+            Assert.True(CBool(Member(Of Object)(w, "mobjDigiSewer").LoadProject(project)))
+            Invoke(w, "RegulateUI")
+            For Each item In {w.mnuDigiSewerSnapshotPhoto1, w.mnuDigiSewerSnapshotPhoto2}
+                WithDialogs(Sub(f) f.Close(), Sub() Invoke(w, "DigiSewerSnapshot_Click", item, EventArgs.Empty))
+            Next
+            Dim names = Attachments(w).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Filename"))).ToList()
+            Assert.Equal(2, names.Count)
+            Assert.All(names, Sub(n) Assert.True(IO.File.Exists(Path.Combine(Dir, n)), n))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub component_snapshot_of_a_playing_video_is_attached_to_the_manhole()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.Aries
         Dim video = Path.Combine(Dir, "component.avi")
