@@ -119,6 +119,24 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
+    Public Sub a_mainline_after_a_manhole_shows_no_inlets_on_the_clock()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaClock")
+        Try
+            Using w = MainWindow(show:=True)
+                NewInspection(w, file, "Manhole")
+                w.ctlInletOutletHeader.Runs.Fields("Clock_Position").Data = "3"
+                w.tsbSaveInletOutlet.PerformClick()
+                Assert.Equal(1, w.ctlInletOutletPosition.DataLineCount())
+                WithDialogs(Sub(f) Answer(f, If(f.Text = "Save Data", "No", "Yes")), Sub() Invoke(w, "StartNewInspection", file, Kind(w, "Mainline"), ""))
+                Assert.Equal(0, w.ctlInletOutletPosition.DataLineCount())
+            End Using
+        Finally
+            DropLibrary("PrismaClock")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub open_from_the_command_line_and_abandon_a_new_inspection()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.AutoSave = True
