@@ -78,6 +78,7 @@ Partial Public Class Settings
                                 End If
                         End Select
                     Next
+                    key.Close()
                 End If
 
                 ' Adding items raises no Resize event, so the columns are sized once here after
