@@ -14,6 +14,8 @@ Friend Class DialogDriver
     Private mbolAnswering As Boolean
     Private ReadOnly mSeen As New List(Of Form)
     Public ReadOnly Messages As New List(Of String)
+    ''' <summary>The answer given to each message box (OK unless a test needs e.g. Yes).</summary>
+    Public MessageResult As DialogResult = DialogResult.OK
 
     Public Sub New(Optional ByVal answer As Func(Of Form, Boolean) = Nothing)
         mAnswer = answer
@@ -38,7 +40,7 @@ Friend Class DialogDriver
             If text IsNot Nothing Then
                 mSeen.Add(frm)
                 Messages.Add(CStr(text))
-                frm.DialogResult = DialogResult.OK
+                frm.DialogResult = MessageResult
                 frm.Close()
             ElseIf mAnswer IsNot Nothing AndAlso Not mbolAnswering Then
                 ' Answered from the message loop, not inside this tick: Mono raises no tick while one

@@ -123,6 +123,24 @@ Public Class MainFormTests
         Assert.Equal("Compensation value has not changed", frm.stsProgress.Text)
     End Sub
 
+    ' Edited in the box, then a second double-click answered Yes writes the edited value and locks the box.
+    <Fact>
+    Public Sub CompensationEditedAndConfirmedByDoubleClickIsWritten()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Dim frm = StartWithSentinel(Sub(s) s.MainCompensation = 0.75F)
+        Dim dblClick = GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+        dblClick.Invoke(frm.txtComp, {EventArgs.Empty})
+        frm.txtComp.Text = "1.0625"
+        Using driver As New DialogDriver() With {.MessageResult = DialogResult.Yes}
+            dblClick.Invoke(frm.txtComp, {EventArgs.Empty})
+            Assert.Equal("Would you like to set the compensation?", driver.Messages.Single())
+        End Using
+
+        Assert.Equal(1.0625F, mobjSentinel.MainCompensation)
+        Assert.True(frm.txtComp.ReadOnly)
+        Assert.False(frm.Button1.Visible)
+    End Sub
+
     ' Compensation wizard
     <Fact>
     Public Sub WizardScalesTheCompensationByMeasuredOverShown()
