@@ -248,6 +248,20 @@ Public Class MainFormTests
         Assert.Equal("", frm.txtComp.Text)
     End Sub
 
+    ' A device that does not answer "{S" is sent nothing more.
+    <Fact>
+    Public Sub OtherDeviceOnTheLineGetsNoFurtherCommands()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        UseFolder()
+        mobjLine = SerialLine.Open("COM0")
+        Dim received As New Concurrent.ConcurrentQueue(Of String)
+        mobjLine.Start(Sub(data) received.Enqueue(SerialLine.Ansi.GetString(data)))
+        ShowForm()
+        Thread.Sleep(500)
+
+        Assert.Equal("", String.Concat(received).Replace("{S", ""))
+    End Sub
+
     ' A malformed version reply (no "|" fields) is reported and leaves the functions off.
     <Fact>
     Public Sub MalformedVersionReplyIsReportedAndLeavesFunctionsOff()
