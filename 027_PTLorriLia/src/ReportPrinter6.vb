@@ -388,7 +388,7 @@ Partial Public Class ReportPrinter6
         End If
         ' On an IOException, if the first Adobe Reader process shows this file, its window is
         ' closed and the save retried once. A successful retry loops back and saves again. Any
-        ' other failure ends the loop without a file.
+        ' other failure is shown and ends the routine, so an older file is not opened.
         noError = False
         Do While Not noError
             Try
@@ -404,12 +404,12 @@ Partial Public Class ReportPrinter6
                     Try
                         gC1PDF.Save(saveFilePath)
                     Catch
-                        noError = True
-                        Application.DoEvents()
-                        GC.Collect()
+                        MessageBox.Show(ex.Message, "Report Not Saved", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Sub
                     End Try
                 Else
-                    noError = True
+                    MessageBox.Show(ex.Message, "Report Not Saved", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Sub
                 End If
             End Try
         Loop
@@ -426,11 +426,13 @@ Partial Public Class ReportPrinter6
                 pPDFPath = ""
                 FoundExe = FindExecutable(saveFilePath, Nothing, pPDFExe)
                 pPDFPath = pPDFExe.Trim()
+                ' An empty result (up to the terminating null) means no program is registered for PDF files.
+                If pPDFPath.Trim(ControlChars.NullChar).Length = 0 Then Throw New System.ComponentModel.Win32Exception(2)
                 ' The path is quoted so folders with spaces reach the viewer as one argument.
                 Dim arg As String = "/A zoom=100=OpenActions """ & saveFilePath & """"
                 System.Diagnostics.Process.Start(pPDFPath, arg)
             Catch ex As System.ComponentModel.Win32Exception
-                If ex.ErrorCode = -2147467259 Then
+                If ex.NativeErrorCode = 2 Then
                     Response = "This report requires Adobe Acrobat Reader or a compatible PDF Viewer." & vbNewLine &
                     "Download a free version at http://www.adobe.com/products/reader/."
                 Else
