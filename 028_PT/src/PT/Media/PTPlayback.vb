@@ -1118,6 +1118,13 @@ Public Class PTPlayback
                 Return False
             End If
 
+            bmpSnapShot = MakeSnapshot(WithOverlay)
+
+            If bmpSnapShot Is Nothing Then
+
+                Return False
+            End If
+
             ' An existing file is refused unless Overwrite is True. The second check below also
             ' refuses if the file is still there after the delete.
             If File.Exists(TargetPath) Then
@@ -1133,13 +1140,6 @@ Public Class PTPlayback
             End If
 
             If File.Exists(TargetPath) Then
-
-                Return False
-            End If
-
-            bmpSnapShot = MakeSnapshot(WithOverlay)
-
-            If bmpSnapShot Is Nothing Then
 
                 Return False
             End If
