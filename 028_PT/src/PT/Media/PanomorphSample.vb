@@ -139,11 +139,14 @@ Friend Class PanomorphSample
                         OverlayImageCallback.OverlayImageCB(mBitmap)
                     End If
                     Dim bmpData As System.Drawing.Imaging.BitmapData = mBitmap.LockBits(New Rectangle(0, 0, mBitmap.Width, mBitmap.Height), Drawing.Imaging.ImageLockMode.ReadOnly, Drawing.Imaging.PixelFormat.Format24bppRgb)
-                    ' Copies Width * Height * 3 bytes as 24-bit RGB. For example, 640 x 480 gives
-                    ' 921,600 bytes, and that must fit within BufferLen.
-                    System.Runtime.InteropServices.Marshal.Copy(bmpData.Scan0, buffer, 0, bmpData.Width * bmpData.Height * 3)
-                    Marshal.Copy(buffer, 0, pBuffer, BufferLen)
-                    mBitmap.UnlockBits(bmpData)
+                    ' Copies Stride * Height bytes as 24-bit RGB, rows padded to 4 bytes as in the sample. For
+                    ' example, 640 x 480 gives 921,600 bytes, and that must fit within BufferLen.
+                    Try
+                        System.Runtime.InteropServices.Marshal.Copy(bmpData.Scan0, buffer, 0, bmpData.Stride * bmpData.Height)
+                        Marshal.Copy(buffer, 0, pBuffer, BufferLen)
+                    Finally
+                        mBitmap.UnlockBits(bmpData)
+                    End Try
                     mBitmap = Nothing
                 End SyncLock
             Catch ex As Exception
