@@ -39,6 +39,48 @@ Public Class MediaTests
         Assert.Contains("mjpeg", codecs)
     End Sub
 
+    ' A Complete handler, run on the progress thread, may finish the transcode itself.
+    <Fact>
+    Public Sub Transcode_CompleteHandlerMayFinishIt()
+        Dim finished As New ManualResetEvent(False)
+        Using tc As New PTTranscode
+            AddHandler tc.Complete, Sub(ok)
+                                        If tc.CompleteTranscode() Then finished.Set()
+                                    End Sub
+            tc.SourcePath = TestVideo()
+            tc.DestinationPath = Path.Combine(Path.GetTempPath(), "ptmedia_test_handler.avi")
+            tc.VideoCodec = New MJPEGVideo
+            Assert.True(tc.StartTranscode())
+            Assert.True(finished.WaitOne(TimeSpan.FromSeconds(30)))
+            Assert.Equal(IPTTranscode.TranscodingState.Idle, tc.State)
+        End Using
+    End Sub
+
+    ' With PanomorphVideo set, as the 3-D viewer sets it, a file with sound only still plays.
+    <Fact>
+    Public Sub Playback_AudioOnlyWithPanomorphVideoPlays()
+        Dim p As String = Path.Combine(Path.GetTempPath(), "ptmedia_test_audio.wav")
+        Process.Start(New ProcessStartInfo("ffmpeg", "-v error -y -f lavfi -i sine -t 2 " & p) With {.UseShellExecute = False}).WaitForExit()
+        Dim played As Boolean = False
+        Using pb As New PTPlayback With {.PanomorphVideo = True, .MediaFilePath = p}
+            Dim t As New Thread(Sub() played = pb.Play()) With {.IsBackground = True}
+            t.Start()
+            Assert.True(t.Join(TimeSpan.FromSeconds(30)))
+        End Using
+        Assert.True(played)
+    End Sub
+
+    ' A snapshot with no frame to take leaves an existing file in place, Overwrite or not.
+    <Fact>
+    Public Sub Playback_SnapshotWithoutAFrameKeepsTheFile()
+        Dim target As String = Path.Combine(Path.GetTempPath(), "ptmedia_test_keep.png")
+        File.WriteAllText(target, "old")
+        Using pb As New PTPlayback
+            Assert.False(pb.MakeSnapshot(target, IPTPlayback.ImageFormat.PNG, True))
+        End Using
+        Assert.True(File.Exists(target))
+    End Sub
+
     <Fact>
     Public Sub Transcode_MissingSourceFails()
         Using tc As New PTTranscode
