@@ -12,7 +12,7 @@ using System.Threading;
 
 namespace DirectShowLib.Engine
 {
-    /// <summary>One video frame (bottom-up BGR24, as DirectShow's RGB24) or one block of 16-bit PCM.</summary>
+    /// <summary>One video frame (bottom-up BGR24, rows padded to 4 bytes, as DirectShow's RGB24) or one block of 16-bit PCM.</summary>
     public class Frame
     {
         public bool Video;
@@ -27,6 +27,8 @@ namespace DirectShowLib.Engine
         public int Width = 640, Height = 480;
         public double Fps = 25;
         public int Rate = 44100, Channels = 2;
+        /// <summary>Bytes a row of a 24-bit frame takes: padded to a multiple of 4, as in a DIB.</summary>
+        public int Stride { get { return (Width * 3 + 3) & ~3; } }
         public StreamFormat Clone() { return (StreamFormat)MemberwiseClone(); }
 
         public AMMediaType ToMediaType()
@@ -37,7 +39,7 @@ namespace DirectShowLib.Engine
                 var vih = new VideoInfoHeader();
                 vih.AvgTimePerFrame = Fps > 0 ? (long)Math.Round(10000000.0 / Fps) : 400000;
                 vih.BmiHeader.Size = 40; vih.BmiHeader.Width = Width; vih.BmiHeader.Height = Height;
-                vih.BmiHeader.Planes = 1; vih.BmiHeader.BitCount = 24; vih.BmiHeader.ImageSize = Width * Height * 3;
+                vih.BmiHeader.Planes = 1; vih.BmiHeader.BitCount = 24; vih.BmiHeader.ImageSize = Stride * Height;
                 vih.BitRate = (int)Math.Min(int.MaxValue, vih.BmiHeader.ImageSize * 8.0 * Fps);
                 mt.majorType = MediaType.Video; mt.subType = MediaSubType.RGB24; mt.formatType = FormatType.VideoInfo;
                 mt.fixedSizeSamples = true; mt.sampleSize = vih.BmiHeader.ImageSize;
@@ -335,7 +337,14 @@ namespace DirectShowLib.Engine
         public byte[] Next()
         {
             var buf = new byte[size];
-            if (fmt.Video) return Ffmpeg.ReadFully(output, buf) ? buf : null;
+            if (fmt.Video)
+            {
+                if (!Ffmpeg.ReadFully(output, buf)) return null;
+                if (fmt.Stride == fmt.Width * 3) return buf;
+                var padded = new byte[fmt.Stride * fmt.Height];
+                for (int y = 0; y < fmt.Height; y++) Buffer.BlockCopy(buf, y * fmt.Width * 3, padded, y * fmt.Stride, fmt.Width * 3);
+                return padded;
+            }
             int got = 0; while (got < size) { int n = output.Read(buf, got, size - got); if (n <= 0) break; got += n; }
             if (got == 0) return null;
             if (got < size) Array.Resize(ref buf, got);

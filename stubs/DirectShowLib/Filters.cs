@@ -105,7 +105,7 @@ namespace DirectShowLib
             var bmp = new Bitmap(fmt.Width, fmt.Height, PixelFormat.Format24bppRgb);
             var d = bmp.LockBits(new Rectangle(0, 0, fmt.Width, fmt.Height), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb);
             int row = fmt.Width * 3;
-            for (int y = 0; y < fmt.Height; y++) Marshal.Copy(f.Data, (fmt.Height - 1 - y) * row, d.Scan0 + y * d.Stride, row);
+            for (int y = 0; y < fmt.Height; y++) Marshal.Copy(f.Data, (fmt.Height - 1 - y) * fmt.Stride, d.Scan0 + y * d.Stride, row);
             bmp.UnlockBits(d);
             Bitmap old; lock (imgLock) { old = last; last = bmp; }
             if (old != null) old.Dispose();
@@ -315,7 +315,8 @@ namespace DirectShowLib
                             proc = Ffmpeg.Start(Ffmpeg.Exe, a, true, false); pipe = proc.StandardInput.BaseStream;
                         }
                         if (f.Video && (f.Format.Width != vfmt.Width || f.Format.Height != vfmt.Height)) return;
-                        pipe.Write(f.Data, 0, f.Data.Length);
+                        if (!f.Video || f.Format.Stride == f.Format.Width * 3) pipe.Write(f.Data, 0, f.Data.Length);
+                        else for (int y = 0; y < f.Format.Height; y++) pipe.Write(f.Data, y * f.Format.Stride, f.Format.Width * 3);
                     }
                     else
                     {
@@ -559,11 +560,12 @@ namespace DirectShowLib.DES
         /// <summary>Gives a BITMAPINFOHEADER followed by the bottom-up 24-bit pixels of the frame at StreamTime.</summary>
         public int GetBitmapBits(double t, out int size, IntPtr buf, int w, int h)
         {
-            size = 40 + w * h * 3; if (buf == IntPtr.Zero) return 0; if (info == null) return Hr.E_FAIL;
+            int stride = (w * 3 + 3) & ~3;
+            size = 40 + stride * h; if (buf == IntPtr.Zero) return 0; if (info == null) return Hr.E_FAIL;
             byte[] px;
             using (var r = new FrameReader(new[] { "-ss", t.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture), "-i", file, "-frames:v", "1" }, new StreamFormat { Width = w, Height = h })) px = r.Next();
             if (px == null) return Hr.E_FAIL;
-            var bih = new BitmapInfoHeader { Size = 40, Width = w, Height = h, Planes = 1, BitCount = 24, ImageSize = w * h * 3 };
+            var bih = new BitmapInfoHeader { Size = 40, Width = w, Height = h, Planes = 1, BitCount = 24, ImageSize = stride * h };
             Marshal.StructureToPtr(bih, buf, false);
             Marshal.Copy(px, 0, buf + 40, px.Length); return 0;
         }
