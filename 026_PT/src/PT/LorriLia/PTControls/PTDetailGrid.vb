@@ -887,6 +887,8 @@ bye:
                     If mDisplayUnitsBig = Units.meters Then
                         ' Example: 100 ft with mask "000.0" gives "030.5".
                         result = (dbValue * 0.3048).ToString(numberFormat)
+                    ElseIf mDisplayUnitsBig = Units.millimeters Then
+                        result = (dbValue * 304.8).ToString(numberFormat)
                     Else
                         result = dbValue.ToString(numberFormat)
                     End If
@@ -905,6 +907,8 @@ bye:
                     If mDisplayUnitsBig = Units.feet Then
                         ' Example: 10 m in feet gives "32.8" with mask "0.0".
                         result = (dbValue / 0.3048).ToString(numberFormat)
+                    ElseIf mDisplayUnitsBig = Units.millimeters Then
+                        result = (dbValue * 1000).ToString(numberFormat)
                     Else
                         result = dbValue.ToString(numberFormat)
                     End If
@@ -923,6 +927,8 @@ bye:
                         ' The database holds millimetres here. Example: 2500 mm gives "002.5" as
                         ' metres or "008.2" as feet.
                         result = (dbValue / 1000 * 1).ToString(numberFormat)
+                    ElseIf mDisplayUnitsBig = Units.millimeters Then
+                        result = dbValue.ToString(numberFormat)
                     Else
                         result = (dbValue / 1000 / 0.3048).ToString(numberFormat)
                     End If
