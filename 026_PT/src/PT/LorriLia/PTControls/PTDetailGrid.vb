@@ -1617,6 +1617,7 @@ bye:
 
         mTotalAccessPoints = 0
         mSurveyAbandoned = False
+        mFarthestAP = 0
 
         For Each dr In d.Rows
 
