@@ -3009,7 +3009,7 @@ bye:
                     If cat = "Access Points" Then
                         mTotalAccessPoints += 1
                         ' DisplayDistance is in database units here.
-                        val = CSng(dr("DisplayDistance"))
+                        val = CSng(dr("DisplayDistance").ToString.Replace("↑", "").Trim)
                         If val > mFarthestAP Then mFarthestAP = val
                     End If
 
