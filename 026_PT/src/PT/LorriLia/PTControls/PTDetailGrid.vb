@@ -2915,8 +2915,6 @@ bye:
                         mCurrentDistance = sDistance
                     End If
 
-                    mCurrentDistance = sDistance
-
                 End If
 
                 ' Frames are read only when a DisplayDistance column exists, so connection tables
