@@ -2605,11 +2605,16 @@ bye:
                             End If
                         End If
                     Else
-                        ' Without a dictionary, dbunits and unitsValue are still default. The
-                        ' source is therefore millimetres and the decimals are zero.
+                        ' Without a dictionary, unitsValue is still default, so the decimals are
+                        ' zero. The source is inches in an imperial database, else millimetres.
                         If Not IsDBNull(e.Value) Then
                             If colName = "Dimension1" Or colName = "Dimension2" Then
                                 sval = dgvDetails.Rows(e.RowIndex).Cells("Code").Value.ToString
+                                If mDBUnits = UnitSystem.feet_and_inches Then
+                                    dbunits = Units.inches
+                                Else
+                                    dbunits = Units.millimeters
+                                End If
                                 If mIsMetric Then
                                     e.Value = ConvertForDisplay_Decimals(CDbl(e.Value), dbunits, mDisplayUnitsSmall, unitsValue.ValueDecimalsMetric)
                                 Else
