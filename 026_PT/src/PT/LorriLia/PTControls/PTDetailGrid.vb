@@ -2549,10 +2549,12 @@ bye:
                     End If
                 Case "Size"
                     If Not IsDBNull(e.Value) Then
+                        If mDBUnits = UnitSystem.feet_and_inches Then
+                            dbunits = Units.inches
+                        Else
+                            dbunits = Units.millimeters
+                        End If
                         If mIsMetric Then
-                            ' dbunits has not been assigned on this path, so it is
-                            ' Units.millimeters (0). Size is therefore converted as if stored in
-                            ' millimetres.
                             e.Value = ConvertForDisplay_Decimals(CDbl(e.Value), dbunits, mDisplayUnitsSmall, 0)
                         Else
                             e.Value = ConvertForDisplay_Decimals(CDbl(e.Value), dbunits, mDisplayUnitsSmall, 0)
