@@ -3036,9 +3036,10 @@ bye:
 
             If mRowItems = RowItems.riDetails Then
 
-                ' The GUID is captured before removal, because removing the row changes the
-                ' selection and SelectionChanged then overwrites the current IDs.
+                ' The GUID and ID are captured before removal, because removing the row changes
+                ' the selection and SelectionChanged then overwrites the current IDs.
                 gDeleted = mCurrentDetailGUID
+                Dim lDeleted As Long = mCurrentDetailID
                 dgvDetails.Rows.RemoveAt(dgvDetails.SelectedRows(0).Index)
 
 
@@ -3047,7 +3048,7 @@ bye:
 
                     RaiseEvent DetailDeleted(gDeleted)
                 Else
-                    RaiseEvent ConditionDeleted(mCurrentDetailID)
+                    RaiseEvent ConditionDeleted(lDeleted)
                 End If
 
                 'REFRESH STATS!
