@@ -89,6 +89,33 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
+    Public Sub the_list_shows_value_1_in_inches_and_deletes_the_chosen_observation()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        Dim file = NewLibrary("PrismaList")
+        Try
+            Using w = MainWindow(show:=True)
+                Dim db = NewInspection(w, file, "Mainline")
+                For i = 1 To 3
+                    Invoke(w, "TagObservation")
+                    w.ctlDetail.iCode = "CL"
+                    w.ctlDetail.Save()
+                Next
+                Scalar(db, "UPDATE Details SET Footage = DetailID * 5, Dimension1 = 6")
+                Invoke(w, "SetIncidentList")
+                Dim dgv = w.lvwDetails.dgvDetails
+                Assert.Equal("6 in", dgv.Rows(0).Cells("Dimension1").FormattedValue)
+                ' Delete Item on the first observation (5 ft) deletes that one.
+                dgv.Rows(0).Selected = True
+                dgv.ContextMenuStrip.Items("mnuPopupDelete").PerformClick()
+                Assert.Equal(10.0, CDbl(Scalar(db, "SELECT MIN(Footage) FROM Details")))
+                Assert.Equal(2, dgv.Rows.Count)
+            End Using
+        Finally
+            DropLibrary("PrismaList")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub new_manhole_is_MACP_and_its_inlets_are_drawn_on_the_clock()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Dim file = NewLibrary("PrismaManhole")
