@@ -395,7 +395,7 @@ namespace DirectShowLib
         public int ConfigureFilterUsingProfileId(int id) { return Hr.E_NOTIMPL; }
         public int GetCurrentProfileId(out int id) { id = 0; return Hr.E_NOTIMPL; }
         public int ConfigureFilterUsingProfileGuid(Guid g) { return Hr.E_NOTIMPL; }
-        public int GetCurrentProfileGuid(out WindowsMediaLib.IWMProfile p) { p = profile; if (profile == null) throw new COMException("no profile set", Hr.E_FAIL); return 0; }
+        public int GetCurrentProfileGuid(out Guid g) { g = Guid.Empty; return Hr.E_NOTIMPL; }
         public int ConfigureFilterUsingProfile(WindowsMediaLib.IWMProfile p) { profile = p; return 0; }
         public int GetCurrentProfile(out WindowsMediaLib.IWMProfile p) { p = profile; return profile == null ? Hr.E_FAIL : 0; }
         public int SetIndexMode(bool b) { return 0; }

@@ -86,7 +86,7 @@ namespace WindowsMediaLib
         [PreserveSig] int ConfigureFilterUsingProfileId(int dwProfileId);
         [PreserveSig] int GetCurrentProfileId(out int pdwProfileId);
         [PreserveSig] int ConfigureFilterUsingProfileGuid(Guid guidProfile);
-        [PreserveSig] int GetCurrentProfileGuid(out IWMProfile ppProfile);
+        [PreserveSig] int GetCurrentProfileGuid(out Guid pProfileGuid);
         [PreserveSig] int ConfigureFilterUsingProfile(IWMProfile pProfile);
         [PreserveSig] int GetCurrentProfile(out IWMProfile ppProfile);
         [PreserveSig] int SetIndexMode(bool bIndexFile);
