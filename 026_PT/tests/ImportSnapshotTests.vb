@@ -261,20 +261,8 @@ Public Class ImportSnapshotTests
             Using img = Drawing.Image.FromFile(file)
                 Assert.Equal(640, img.Width)
             End Using
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub a_second_snapshot_without_a_detail_keeps_the_first()
-        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.DigiSewer
-        Dim project = TextFile("scan.ini", "DISTANCE_START=0", "DISTANCE_END=50000")
-        Using w = Inspection(False)
-            Invoke(w, "CreateDigiSewerObjects", True)
-            Assert.True(CBool(Member(Of Object)(w, "mobjDigiSewer").LoadProject(project)))
-            Invoke(w, "RegulateUI")
-            For Each item In {w.mnuDigiSewerSnapshotPhoto1, w.mnuDigiSewerSnapshotPhoto2}
-                WithDialogs(Sub(f) f.Close(), Sub() Invoke(w, "DigiSewerSnapshot_Click", item, EventArgs.Empty))
-            Next
+            ' A second snapshot, again with no detail selected, keeps the first one and its file.
+            WithDialogs(Sub(f) f.Close(), Sub() Invoke(w, "DigiSewerSnapshot_Click", w.mnuDigiSewerSnapshotPhoto2, EventArgs.Empty))
             Dim names = Attachments(w).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Filename"))).ToList()
             Assert.Equal(2, names.Count)
             Assert.All(names, Sub(n) Assert.True(IO.File.Exists(Path.Combine(Dir, n)), n))

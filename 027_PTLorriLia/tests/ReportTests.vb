@@ -146,19 +146,7 @@ Public Class ReportTests
         ' Another inspection in the file: the report picks the one named by InspectionID.
         Sql(db, "INSERT INTO Inspections (InspectionGUID, Upstream_MH, Downstream_MH, Total_Length, Distance) VALUES (@p0, 'MH-900', 'MH-901', 1000, 0)", Guid.NewGuid())
 
-        Dim grid As New PT.LorriLia.PTControls.PTDetailGrid
-        grid.InspectionGUID = SampleData.MainlineGUID
-        grid.DefineUnits(PT.LorriLia.PTControls.PTDetailGrid.UnitSystem.millimeters_only, PT.LorriLia.PTControls.PTDetailGrid.UnitSystem.feet_and_inches)
-        grid.DataSource = SampleData.ObservationTable(db, SampleData.MainlineGUID)
-        Dim rp As New ReportPrinter6
-        rp.DBPath = db
-        rp.InspectionType = ReportPrinter6.InspectionTypes.itMainline
-        rp.InspectionID = SampleData.MainlineGUID.ToString
-        rp.InspectionRow = SampleData.InspectionRow(db)
-        rp.DetailGrid = grid.Controls.OfType(Of DataGridView)().First()
-        rp.ReportStart()
-
-        Dim pdf As String = Path.Combine(folder, Path.GetFileName(folder) & ".pdf")
+        Dim pdf As String = PipeReport(db)
         Assert.True(File.Exists(pdf))
         Dim text As String = PdfText(pdf)
         Assert.Contains("Pipeline Inspection Report", text)
@@ -233,8 +221,8 @@ Public Class ReportTests
         Assert.Null(rp.RemoveInvalidCharacters(Nothing))
     End Sub
 
-    ''' <summary>The pipeline report of the sample's mainline inspection in db, as text.</summary>
-    Private Shared Function PipeReportText(ByVal db As String) As String
+    ''' <summary>Prints the pipeline report of the sample's mainline inspection in db; gives the PDF's path.</summary>
+    Private Shared Function PipeReport(ByVal db As String) As String
         Dim grid As New PT.LorriLia.PTControls.PTDetailGrid
         grid.InspectionGUID = SampleData.MainlineGUID
         grid.DefineUnits(PT.LorriLia.PTControls.PTDetailGrid.UnitSystem.millimeters_only, PT.LorriLia.PTControls.PTDetailGrid.UnitSystem.feet_and_inches)
@@ -246,13 +234,12 @@ Public Class ReportTests
         rp.InspectionRow = SampleData.InspectionRow(db)
         rp.DetailGrid = grid.Controls.OfType(Of DataGridView)().First()
         ' The report module keeps the first report's file name for later ones; each report here
-        ' (and the other pipeline test) is named after its own folder.
+        ' is named after its own folder.
         Dim name As Reflection.FieldInfo = GetType(ReportPrinter6).Assembly.GetType("PT.LorriLia.NASSCOv6Pipe").GetField("mReportName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
         name.SetValue(Nothing, Nothing)
         rp.ReportStart()
-        name.SetValue(Nothing, Nothing)
         Dim folder As String = Path.GetDirectoryName(db)
-        Return PdfText(Path.Combine(folder, Path.GetFileName(folder) & ".pdf"))
+        Return Path.Combine(folder, Path.GetFileName(folder) & ".pdf")
     End Function
 
     <Fact>
@@ -260,7 +247,7 @@ Public Class ReportTests
         Dim db As String = SampleData.MakeDataFile(NewFolder(), True)
         Sql(db, "UPDATE Inspections SET Distance = NULL")
         Sql(db, "UPDATE LateralInspections SET Distance = NULL, Direction_of_Survey = 'Upstream'")
-        Dim text As String = PipeReportText(db)
+        Dim text As String = PdfText(PipeReport(db))
         Assert.Contains("Pipeline Inspection Report", text)
         ' The inline lateral's sketch is drawn whole.
         Assert.Contains("service", text)
@@ -272,14 +259,14 @@ Public Class ReportTests
         Dim db As String = SampleData.MakeDataFile(folder, True)
         ' A plain JPEG sorted after the captioned snapshots.
         SampleData.Snapshot(Path.Combine(folder, "Overview.jpg"), Color.Gray, Nothing, Nothing)
-        Assert.Single(System.Text.RegularExpressions.Regex.Matches(PipeReportText(db), "Roots Fine Joint at 070\.0 feet"))
+        Assert.Single(System.Text.RegularExpressions.Regex.Matches(PdfText(PipeReport(db)), "Roots Fine Joint at 070\.0 feet"))
     End Sub
 
     <Fact>
     Public Sub PipelineReport_MetricLengthsAreInMeters()
         Dim db As String = SampleData.MakeDataFile(NewFolder(), False)
         Sql(db, "UPDATE Inspections SET Pipe_Joint_Length = 1219.2")
-        Dim text As String = PipeReportText(db)
+        Dim text As String = PdfText(PipeReport(db))
         Assert.Contains("30.5 m | 1.2 m joints", text)
         Assert.DoesNotContain("ft.", text)
     End Sub

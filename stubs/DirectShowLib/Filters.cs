@@ -392,14 +392,8 @@ namespace DirectShowLib
             if (p != null) { var s = p.StreamOf(video); if (s != null && s.Bitrate > 0) bitrate = s.Bitrate; }
             return video ? new[] { "-c:v", "wmv2", "-pix_fmt", "yuv420p", "-b:v", bitrate.ToString() } : new[] { "-c:a", "wmav2", "-b:a", bitrate.ToString() };
         }
-        public int ConfigureFilterUsingProfileId(int id) { return Hr.E_NOTIMPL; }
-        public int GetCurrentProfileId(out int id) { id = 0; return Hr.E_NOTIMPL; }
-        public int ConfigureFilterUsingProfileGuid(Guid g) { return Hr.E_NOTIMPL; }
-        public int GetCurrentProfileGuid(out Guid g) { g = Guid.Empty; return Hr.E_NOTIMPL; }
         public int ConfigureFilterUsingProfile(WindowsMediaLib.IWMProfile p) { profile = p; return 0; }
         public int GetCurrentProfile(out WindowsMediaLib.IWMProfile p) { p = profile; return profile == null ? Hr.E_FAIL : 0; }
-        public int SetIndexMode(bool b) { return 0; }
-        public int GetIndexMode(out bool b) { b = true; return 0; }
     }
 
     /// <summary>The capture devices of this machine: a test camera and a test microphone fed by ffmpeg's test sources.</summary>

@@ -83,14 +83,8 @@ namespace WindowsMediaLib
     }
     [System.Runtime.InteropServices.Guid("84c8ba70-2e63-57cc-8949-8c863218e8ef")] public interface IConfigAsfWriter
     {
-        [PreserveSig] int ConfigureFilterUsingProfileId(int dwProfileId);
-        [PreserveSig] int GetCurrentProfileId(out int pdwProfileId);
-        [PreserveSig] int ConfigureFilterUsingProfileGuid(Guid guidProfile);
-        [PreserveSig] int GetCurrentProfileGuid(out Guid pProfileGuid);
         [PreserveSig] int ConfigureFilterUsingProfile(IWMProfile pProfile);
         [PreserveSig] int GetCurrentProfile(out IWMProfile ppProfile);
-        [PreserveSig] int SetIndexMode(bool bIndexFile);
-        [PreserveSig] int GetIndexMode(out bool pbIndexFile);
     }
 
     public static class WMUtils
