@@ -156,8 +156,8 @@ Partial Public Class ReportPrinter6
             sTempCondition = sTempCondition & "; Corroded/Pitted/Worn"
         End If
         '*****************************************
-        'PTNB-689 changes to internationalize the habbd structure
-        'PTNB-675 OASES changes to retire the NASSCO fields
+        'Changes to internationalize the habbd structure
+        'OASES changes to retire the NASSCO fields
         If (mrsInspection.Fields("Frame_Condition_Coated").Value) Then
             sTempCondition = sTempCondition & "; Bolts Missing"
         End If
@@ -192,7 +192,7 @@ Partial Public Class ReportPrinter6
             sTempSeal = sTempSeal & "; Offset"
         End If
 
-        'PTNB-675 changes to backward compatibility (OASES)
+        'Changes to backward compatibility (OASES)
         Try
             If mrsInspection.Fields("Seal_Condition_Missing").Value Then
                 sTempSeal = sTempSeal & "; Missing"
