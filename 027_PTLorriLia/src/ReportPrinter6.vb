@@ -462,7 +462,7 @@ Partial Public Class ReportPrinter6
         Dim fld As ADODB.Field
 
         Try
-            If mconLorriLiaMACP Is Nothing OrElse (mconLorriLiaMACP.State <> 1) Then
+            If mconLorriLiaMACP Is Nothing OrElse (mconLorriLiaMACP.State <> ADODB.ObjectStateEnum.adStateOpen) Then
                 Return ""
             End If
             rsTableConfig = New ADODB.Recordset
@@ -602,7 +602,7 @@ Partial Public Class ReportPrinter6
         Dim sf As New StringFormat()
         Dim rectFHeader As New RectangleF
         Dim tmpRectF As RectangleF ' A temporary RectangleF
-        Dim leftRectF As Rectangle
+        Dim lowerRightRectF As Rectangle
         Dim rightRectF As Rectangle
         Dim footerRectF As Rectangle
         sf.Alignment = StringAlignment.Center
@@ -646,13 +646,13 @@ Partial Public Class ReportPrinter6
         rightRectF.X = rect.Right + 12
         rightRectF.Y = rect.Y
 
-        leftRectF = New Rectangle
-        leftRectF.Width = rect.Width
+        lowerRightRectF = New Rectangle
+        lowerRightRectF.Width = rect.Width
         ' Sits in the same column as rightRectF, directly below it. Height 424 - (122 + 12) = 290,
         ' starting at Y 100 + 122 + 12 = 234.
-        leftRectF.Height = rect.Height - (rightRectF.Height + 12)
-        leftRectF.X = rightRectF.X
-        leftRectF.Y = rightRectF.Bottom + 12
+        lowerRightRectF.Height = rect.Height - (rightRectF.Height + 12)
+        lowerRightRectF.X = rightRectF.X
+        lowerRightRectF.Y = rightRectF.Bottom + 12
 
         footerRectF = New Rectangle
         footerRectF.Width = mPrintRect.Width
@@ -667,8 +667,8 @@ Partial Public Class ReportPrinter6
         FrameDrawPDF("Project Information", rightRectF)
         DrawProjectInfo(rightRectF)
 
-        FrameDrawPDF("Inspection Information", leftRectF)
-        DrawInspectionInfo(leftRectF)
+        FrameDrawPDF("Inspection Information", lowerRightRectF)
+        DrawInspectionInfo(lowerRightRectF)
 
         FrameDrawPDF("Sketch", footerRectF)
         DrawTopView(footerRectF)
