@@ -438,8 +438,8 @@ Partial Module NASSCOv6Pipe
 
         Dim iLenTot As Single
 
-        Dim cellLateral As RectangleF
-        Dim cellMainline As RectangleF
+        Dim cellComment As RectangleF
+        Dim cellDescription As RectangleF
 
         Dim bIsUpstream As Boolean
         Dim sDescription As String
@@ -462,7 +462,7 @@ Partial Module NASSCOv6Pipe
 
         Dim iArrowSide As Integer = 12 'The width of the arrow
 
-        Dim pnInvisble As New Pen(Brushes.Red, 0)
+        Dim pnLeader As New Pen(Brushes.Red, 0)
         Dim pnTakeoff As New Pen(Brushes.SlateGray, 0.5) With {
             .DashStyle = DashStyle.Dot,
             .LineJoin = LineJoin.Round
@@ -478,7 +478,7 @@ Partial Module NASSCOv6Pipe
         PkPoint.X = mTopViewPipeProperties.PipeX
 
         ' Starts at -1 so the first row always shows its distance.
-        Dim fWmmFirst As Single = -1
+        Dim fPreviousDistance As Single = -1
 
         Dim yForData As Single
 
@@ -504,13 +504,13 @@ Partial Module NASSCOv6Pipe
         For Each dgvr As DataGridViewRow In ObsGrid.Rows
             Try
                 sComment = CType(dgvr.Cells("Comment").FormattedValue, String)
-                cellLateral.Size = C1PDF.MeasureString(sComment, mFontDetailTable, mColWidthComment)
+                cellComment.Size = C1PDF.MeasureString(sComment, mFontDetailTable, mColWidthComment)
                 ' Row height is the taller of the wrapped comment and the wrapped description.
-                cell.Height = cellLateral.Height
+                cell.Height = cellComment.Height
 
                 sDescription = CType(dgvr.Cells("Description").FormattedValue, String)
-                cellMainline.Size = C1PDF.MeasureString(sDescription, mFontDetailTable, mColWidthDesc)
-                If cellMainline.Height > cell.Height Then cell.Height = cellMainline.Height
+                cellDescription.Size = C1PDF.MeasureString(sDescription, mFontDetailTable, mColWidthDesc)
+                If cellDescription.Height > cell.Height Then cell.Height = cellDescription.Height
 
                 Dim dgvc As DataGridViewCell = dgvr.Cells("DisplayDistance")
                 Try
@@ -642,9 +642,9 @@ Partial Module NASSCOv6Pipe
                 End If
 
                 dgvc = dgvr.Cells("DisplayDistance")
-                ' fWmmFirst holds the previous row's distance. A row at the same distance leaves
+                ' fPreviousDistance holds the previous row's distance. A row at the same distance leaves
                 ' its distance cell blank and, in the top view, draws no leader or dot.
-                If fWmmFirst <> CType(dgvc.Value, Single) Then
+                If fPreviousDistance <> CType(dgvc.Value, Single) Then
                     DrawCell(dgvc.FormattedValue.ToString, cell, msfR, sRowType, dgvc.Style.ForeColor)
                 Else
                     DrawCell("", cell, msfC, sRowType, cellColor2)
@@ -744,8 +744,8 @@ Partial Module NASSCOv6Pipe
                     cell.Y = cell.Y + cell.Height
                 Else
 
-                    If fWmmFirst <> CSng(dgvr.Cells("DisplayDistance").Value) Then
-                        C1PDF.DrawLine(pnInvisble, PkPoint, PDataCell)
+                    If fPreviousDistance <> CSng(dgvr.Cells("DisplayDistance").Value) Then
+                        C1PDF.DrawLine(pnLeader, PkPoint, PDataCell)
                         'Check to see if there is a length
                         If ObsGrid.Columns.Contains("Length") AndAlso
                                 Not IsDBNull(dgvr.Cells("Length").Value) AndAlso
@@ -780,14 +780,14 @@ Partial Module NASSCOv6Pipe
                         Rec.Y = PDataCell.Y - (Rec.Height / 2)
                         C1PDF.FillEllipse(ellipseBrush, Rec)
 
-                        C1PDF.DrawEllipse(pnInvisble, Rec)
+                        C1PDF.DrawEllipse(pnLeader, Rec)
 
                     End If
                     iLenTot = cell.Y + cell.Height
 
                 End If
 
-                fWmmFirst = dgvr.Cells("DisplayDistance").Value
+                fPreviousDistance = dgvr.Cells("DisplayDistance").Value
 
                 ' DrawCell has advanced X across the row, so it is reset for the next one.
                 cell.X = dataCellX
