@@ -147,7 +147,7 @@ on_Error:
         If gC1PDF Is Nothing Then gC1PDF = New C1PdfDocument
         If mPrintRect.IsEmpty Then mPrintRect = RectangleF.FromLTRB(36, 22, gC1PDF.PageRectangle.Right - 36, gC1PDF.PageRectangle.Bottom - 36)
         Dim lngY As Long
-        Dim lngSpaceAfterTwips As Long
+        Dim lngSpaceAfter As Long
         Dim rsReportHeaderRows As ADODB.Recordset
         Dim strSQL As String
         rsReportHeaderRows = New ADODB.Recordset
@@ -173,12 +173,12 @@ on_Error:
                 lngY = (rsReportHeaderRows.Fields("Y").Value + rsReportHeaderRows.Fields("SpaceBefore").Value) * 72
 
             End If
-            lngSpaceAfterTwips = rsReportHeaderRows.Fields("SpaceAfter").Value * 72
+            lngSpaceAfter = rsReportHeaderRows.Fields("SpaceAfter").Value * 72
             bolWrap = Global.My.Settings.WrapOverride
             ' The first call passes True as the measure flag, so captions are only measured. The
             ' second call draws them. Both calls use the same Y.
-            HeaderRowDraw(True, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfterTwips, False)
-            HeaderRowDraw(False, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfterTwips, False)
+            HeaderRowDraw(True, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfter, False)
+            HeaderRowDraw(False, Not bolWrap, CLng(rsReportHeaderRows.Fields("HeaderRow").Value), lngY, lngSpaceAfter, False)
             mHeaderProperties.NextRowY = mCurrentPos.Y
 
             ' The abort flag is checked only after both calls, so the current row always finishes.
@@ -275,13 +275,13 @@ handler:
         ' A row with no fields returns before any position is updated.
         If rsReportHeaderFields.RecordCount = 0 Then Exit Sub
 
-        Dim sglCellWidthTwips As Long
+        Dim lngCellWidth As Long
 
         ' Columns share the width left after the first field's CaptionX offset and the gaps
         ' between fields. DataWidth and CaptionWidth are fractions of that width. For example, a
         ' 540 point print width with CaptionX 0.5 (36) and four fields at 8 spacing (24) leaves
         ' 480, so a CaptionWidth of 0.2 gives 96.
-        sglCellWidthTwips = CLng(mPrintRect.Width - (rsReportHeaderFields.Fields("CaptionX").Value * 72) - (mReportColumnSpacing * (rsReportHeaderFields.RecordCount - 1)))
+        lngCellWidth = CLng(mPrintRect.Width - (rsReportHeaderFields.Fields("CaptionX").Value * 72) - (mReportColumnSpacing * (rsReportHeaderFields.RecordCount - 1)))
 
         Dim sglCaptionHeightTwips As Single
         Dim sglDataHeightTwips As Single
@@ -307,8 +307,8 @@ handler:
             strCaption = ""
             strValue = ""
             'Caption 
-            tDataRectangle.Width = CSng(sglCellWidthTwips * rsReportHeaderFields.Fields("DataWidth").Value)
-            tCaptionRectangle.Width = CSng(sglCellWidthTwips * rsReportHeaderFields.Fields("CaptionWidth").Value)
+            tDataRectangle.Width = CSng(lngCellWidth * rsReportHeaderFields.Fields("DataWidth").Value)
+            tCaptionRectangle.Width = CSng(lngCellWidth * rsReportHeaderFields.Fields("CaptionWidth").Value)
 
             'Below Properties on Page 1 of properties
             fntCaption = FontFromRS(rsReportHeaderFields, "Caption")
