@@ -29,7 +29,7 @@ Public Class MainForm
     Private ETX As Char = Chr(&H3)
 
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
         'Close the port when we close the GUI
         If Not IsNothing(mobjPort) Then
@@ -43,7 +43,7 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         'search for and detect the sentinel box
         TestForOverlay()
@@ -682,7 +682,7 @@ Public Class MainForm
                     If MsgBox("Would you like to set the compensation?", MsgBoxStyle.YesNo, "Set Compensation") = MsgBoxResult.Yes Then
                         'set the compensation
                         txtComp.Text = strEdited
-                        txtComp_Leave(sender, e)
+                        Button1_Click(sender, e)
                         txtComp.SelectionLength = 0
                         Exit Sub
                     End If
@@ -702,9 +702,9 @@ Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this runs only on Button1.Click and writes only when the text is numeric.
+    ''' This runs only on Button1.Click and writes only when the text is numeric.
     ''' </summary>
-    Private Sub txtComp_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button1.Click
         'value has changed so update the sentinel
         If IsNumeric(txtComp.Text) Then
             SetCompensation()
