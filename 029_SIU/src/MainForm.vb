@@ -375,25 +375,25 @@ Public Class MainForm
 
     Private Function GetCommData(Optional ByRef RawData As String = "", Optional ByVal bolDelay As Boolean = True) As String
         Dim strReading As String = ""
-        Dim intTimeout As Integer = 0
+        Dim intBytesRead As Integer = 0
 
         Try
             If Not IsNothing(mobjPort) Then
                 If mobjPort.IsOpen Then
 
                     'Accumulate characters until the limit is reached
-                    intTimeout = 0
+                    intBytesRead = 0
                     ' Only bytes that have already arrived are read, with no waiting. Callers
                     ' sleep before calling.
                     Do While mobjPort.BytesToRead > 0
                         ' Each byte becomes one character on its own, bypassing the port encoding.
                         strReading = strReading & Chr(mobjPort.ReadByte())
-                        intTimeout += 1
+                        intBytesRead += 1
 
                         ' mintBufferTime caps the bytes read, not a time. With 50, the
                         ' 40-character limit trips first, so one call returns at most 41
                         ' characters. Anything left is drained by the next send.
-                        If intTimeout > mintBufferTime Or strReading.Length > 40 Then Exit Do
+                        If intBytesRead > mintBufferTime Or strReading.Length > 40 Then Exit Do
                     Loop
 
                     ' RawData keeps null characters; only the return value has them removed.
@@ -441,12 +441,12 @@ Public Class MainForm
 
     End Sub
 
-    Private Function fncFormatNumber(ByVal strFormat As String) As String
+    Private Function fncFormatNumber(ByVal strNumber As String) As String
 
         ' The string is compared numerically, so "7" becomes "07" while "2024" is unchanged.
-        If strFormat < 10 Then strFormat = "0" & strFormat
+        If strNumber < 10 Then strNumber = "0" & strNumber
 
-        Return strFormat
+        Return strNumber
     End Function
 
     Private Sub btnProgram_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProgram.Click
