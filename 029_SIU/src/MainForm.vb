@@ -537,7 +537,6 @@ Public Class MainForm
 
     Friend Function TestCompensation() As Single
         Dim strResponse As String
-        Dim strCompensation As String
         Dim bytValue() As Byte
         Dim sngValue As Single = 0
 
@@ -551,8 +550,7 @@ Public Class MainForm
                 End If
 
                 strResponse = ""
-                strCompensation = "{cg}"
-                SendCommData(strCompensation, True, strResponse)
+                SendCommData("{cg}", True, strResponse)
 
                 If strResponse.Contains("{c") And strResponse.Contains("}") Then
                     ' The four characters after "{c" are the raw bytes of a big-endian Single.
@@ -611,11 +609,10 @@ Public Class MainForm
 
     Private Sub btnZeroPressure_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnZeroPressure.Click
 
-        Dim strZeroCmp As String = "{pz}"
         Dim strResponse As String = ""
         Dim intCounter As Integer = 0
 
-        SendCommData(strZeroCmp)
+        SendCommData("{pz}")
 
         strResponse = ""
         ' Five polls of 100 ms, so this waits at most about 0.5 s.
@@ -798,7 +795,7 @@ Public Class MainForm
         SendCommData(strTX, True, strResponse)
 
         'check the response for validity
-        ParseDataFrame(New String(strResponse.ToCharArray()))
+        ParseDataFrame(strResponse)
 
         Return 0
     End Function
@@ -903,21 +900,21 @@ Public Class MainForm
                 ' The first character is a bit field. For 0x15, the low nibble 5 gives a buffer of
                 ' 32, 0x10 set means EXT video on, 0x20 clear means overlay mode, and 0x40 clear
                 ' means NTSC.
-                Label5.Text = "Buffer Size: " & (2 ^ (Int(Asc(strResponse)) And Int(&HF))).ToString
+                Label5.Text = "Buffer Size: " & (2 ^ (Asc(strResponse) And &HF)).ToString
 
-                If (Int(Asc(strResponse)) And &H10) <> 0 Then
+                If (Asc(strResponse) And &H10) <> 0 Then
                     Label5.Text &= vbCrLf & "EXT Video On"
                 Else
                     Label5.Text &= vbCrLf & "EXT Video Off"
                 End If
 
-                If (Int(Asc(strResponse)) And &H20) <> 0 Then
+                If (Asc(strResponse) And &H20) <> 0 Then
                     Label5.Text &= vbCrLf & "Local Video"
                 Else
                     Label5.Text &= vbCrLf & "Overlay Mode"
                 End If
 
-                If (Int(Asc(strResponse)) And &H40) <> 0 Then
+                If (Asc(strResponse) And &H40) <> 0 Then
                     Label5.Text &= vbCrLf & "PAL Standard"
                 Else
                     Label5.Text &= vbCrLf & "NTSC Standard"
