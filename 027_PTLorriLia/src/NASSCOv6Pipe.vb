@@ -425,15 +425,15 @@ Partial Module NASSCOv6Pipe
         If mShellOutput AndAlso File.Exists(sFullPath) Then
             Try
 
-                Dim appPArent As String
+                Dim exeBuffer As String
                 Dim retval As Long, sCommand As String
                 ' Preallocated to FLN_MAX characters because FindExecutable writes the executable
                 ' path into this buffer.
-                appPArent = New String(" "c, FLN_MAX)
+                exeBuffer = New String(" "c, FLN_MAX)
 
                 Dim applicationProgram As String = ""
-                retval = FindExecutable(sFullPath, vbNullString, appPArent)
-                applicationProgram = appPArent.Trim
+                retval = FindExecutable(sFullPath, vbNullString, exeBuffer)
+                applicationProgram = exeBuffer.Trim
                 ' An empty result (up to the terminating null) means no program is registered for PDF
                 ' files.
                 If applicationProgram.Trim(ControlChars.NullChar).Length = 0 Then
