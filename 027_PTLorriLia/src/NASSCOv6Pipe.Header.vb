@@ -88,10 +88,8 @@ Partial Friend Module NASSCOv6Pipe
         strFormat.LineAlignment = StringAlignment.Center
         fnt = New Font(fname, 22)
         Dim s As String
-        Dim h As Single
-        h = C1PDF.MeasureString("X", fnt).Height
 
-        rct.Height = h
+        rct.Height = C1PDF.MeasureString("X", fnt).Height
         rct.Y = mPrintRect.Y + 12
         rct.X = mPrintRect.X
         rct.Width = mPrintRect.Width

@@ -455,7 +455,7 @@ Partial Public Class ReportPrinter6
         Dim rsTableConfig As ADODB.Recordset
         Dim strSQL As String
         Dim strVariable As String
-        Dim strFlexPoint As String
+        Dim strToken As String
         Dim strFieldValue As String
         Dim strMask As String
 
@@ -492,15 +492,15 @@ Partial Public Class ReportPrinter6
                     Case "RUNID", "DISCNAME", "DESIGNSLOPE", "MPEGPATH",
                         "ENDFRAME", "GRADING", "VIDEO_FILE", "MHID", "CONNECTIONID"
                     Case Else
-                        strFlexPoint = "{" & fld.Name.Trim & "}"
-                        If strMask.IndexOf(strFlexPoint) >= 0 Then
+                        strToken = "{" & fld.Name.Trim & "}"
+                        If strMask.IndexOf(strToken) >= 0 Then
                             ' An empty value removes its token. For example, pattern
                             ' "{Manhole}-({Street})" with an empty Street gives "A12-()", which
                             ' the "-()" step below turns into "A12".
                             If strFieldValue.Length > 0 Then
-                                strMask = strMask.Replace(strFlexPoint, strFieldValue)
+                                strMask = strMask.Replace(strToken, strFieldValue)
                             Else
-                                strMask = strMask.Replace(strFlexPoint, "")
+                                strMask = strMask.Replace(strToken, "")
                             End If
                         End If
                 End Select
@@ -534,12 +534,9 @@ Partial Public Class ReportPrinter6
     ''' </summary>
     Public Function RemoveInvalidCharacters(ByVal strFilename As String) As String
 
-        Dim strResult As String 'Result String
-        strResult = strFilename
-
         If String.IsNullOrEmpty(strFilename) = True Then Return strFilename
 
-        Return strResult.Replace("\", " ").Replace("/", " ").Replace(":", " ").Replace("""", " ").Replace("?", " ").Replace("*", " ").Replace("<", " ").Replace(">", " ").Replace("|", " ")
+        Return strFilename.Replace("\", " ").Replace("/", " ").Replace(":", " ").Replace("""", " ").Replace("?", " ").Replace("*", " ").Replace("<", " ").Replace(">", " ").Replace("|", " ")
 
     End Function
 
