@@ -861,11 +861,11 @@ Public Class MainForm
         Dim sint16Checksum As UInt16 = 0
         Dim bytChecksum() As Byte
 
-        For Each bytValue As Char In strData
+        For Each chrValue As Char In strData
             Try
                 ' The sum is widened to Integer and narrowed back into UInt16. A total past 65535
                 ' throws, and the catch then leaves that character out of the sum.
-                sint16Checksum = sint16Checksum + Asc(bytValue)
+                sint16Checksum = sint16Checksum + Asc(chrValue)
             Catch ex As Exception
 
             End Try
