@@ -118,7 +118,7 @@ namespace ImagePanomorph
         private int mHeight = 480;
         private float mPan;
         private float mTilt;
-        private float mZoom = 158.8f;
+        private float mZoom = DefaultZoom;
 
         public ImagePanomorph(byte[] FirstImage, int Width, int Height, float panValue, float tiltValue, float zoomValue)
         {
