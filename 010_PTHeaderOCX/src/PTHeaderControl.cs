@@ -245,7 +245,7 @@ namespace PTHeaderOCX
 					source.Open("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + fieldValuesDB);
 				}
 				if (source == null) return;
-				int bit = inspectionType == enuInspectionType.Mainline || inspectionType == enuInspectionType.Grout ? 2 : (int)inspectionType;
+				int bit = inspectionType == enuInspectionType.Mainline || inspectionType == enuInspectionType.Grout ? (int)enuInspectionType.Mainline : (int)inspectionType;
 				ADODB.Recordset rs = Select(source, "SELECT FieldName, FieldValue, Typed_Value, InspectionType FROM FieldValues");
 				while (!rs.EOF)
 				{
