@@ -11,7 +11,7 @@ namespace TORLATIX.ScanExplorer.PostProcess {
         private Rectangle m_searchresult;
         private Point m_translationvector;
         /// <summary>
-        /// Public field, set directly by callers; IsOutlier compares it with the configured
+        /// Public field, set directly by callers; IsCorrectMatch compares it with the configured
         /// probability limit.
         /// </summary>
         public float m_probability;
@@ -44,12 +44,12 @@ namespace TORLATIX.ScanExplorer.PostProcess {
         /// comparisons are strict, so a value equal to a limit fails. Only X positions are
         /// compared, and both neighbours must be non-null.
         /// </summary>
-        public bool IsOutlier(int median, cPPMatching left, cPPMatching reight)
+        public bool IsCorrectMatch(int median, cPPMatching left, cPPMatching right)
         {
             if (m_probability > m_config.probability && //matchings must have a probability
                 Math.Abs(m_searchresult.X - median) < m_config.deviationglobal &&
                  (Math.Abs(left.searchresult.X - m_searchresult.X) < m_config.deviationlocal || //the location deviation to the top and the bottom matching must be small
-                  Math.Abs(m_searchresult.X - reight.searchresult.X) < m_config.deviationlocal))
+                  Math.Abs(m_searchresult.X - right.searchresult.X) < m_config.deviationlocal))
                 return true;
             else
                 return false;

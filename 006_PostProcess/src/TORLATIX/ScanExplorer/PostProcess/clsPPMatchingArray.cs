@@ -183,7 +183,7 @@ namespace TORLATIX.ScanExplorer.PostProcess
         private tvec[] VerifyMatching(int brightnesswidth)
         {
             int median = CalcMedian();
-            int outlier = 0;
+            int correctMatches = 0;
             for (int i = 0; i < m_config.numberofTemplates; i++)
             {
                 Rectangle temp = m_match[i].template;
@@ -198,26 +198,26 @@ namespace TORLATIX.ScanExplorer.PostProcess
                 // The neighbours wrap around. The first template is compared with the last, and
                 // the last with the first, matching the cyclic treatment of rows elsewhere.
                 if (i == 0)
-                    if (m_match[i].IsOutlier(median, m_match[m_config.numberofTemplates - 1], m_match[i + 1]))
-                        outlier++;
+                    if (m_match[i].IsCorrectMatch(median, m_match[m_config.numberofTemplates - 1], m_match[i + 1]))
+                        correctMatches++;
                     else
                         m_match[i].m_probability = 0;
                 else if (i == m_config.numberofTemplates - 1)
-                    if (m_match[i].IsOutlier(median, m_match[m_config.numberofTemplates - 2], m_match[0]))
-                        outlier++;
+                    if (m_match[i].IsCorrectMatch(median, m_match[m_config.numberofTemplates - 2], m_match[0]))
+                        correctMatches++;
                     else
                         m_match[i].m_probability = 0;
                 else
-                    if (m_match[i].IsOutlier(median, m_match[i - 1], m_match[i + 1]))
-                        outlier++;
+                    if (m_match[i].IsCorrectMatch(median, m_match[i - 1], m_match[i + 1]))
+                        correctMatches++;
                     else
                         m_match[i].m_probability = 0;
             }
 
-            // The array is sized by the count of IsOutlier results that were true. The fill loop
+            // The array is sized by the count of IsCorrectMatch results that were true. The fill loop
             // below instead selects by probability > m_config.probability, so the two counts must
             // agree or the index k overruns.
-            tvec[] tvector = new tvec[outlier];
+            tvec[] tvector = new tvec[correctMatches];
             int k=0;
             for (int i = 0; i < m_config.numberofTemplates; i++)
             {
@@ -232,8 +232,8 @@ namespace TORLATIX.ScanExplorer.PostProcess
                 }
             }
 
-            m_config.correctMatching += outlier;
-            m_config.WriteToLogfile(outlier.ToString() + ";");            
+            m_config.correctMatching += correctMatches;
+            m_config.WriteToLogfile(correctMatches.ToString() + ";");            
 
             return tvector;
         }
