@@ -221,8 +221,7 @@ public class clsPostProcess
             m_config.WriteToLogfile("Quality [%];" + (m_config.correctMatching * 100 / (m_count * m_config.numberofTemplates)).ToString());
             m_config.logfile.Close();
             // Finished returns whether the front-view copies and strip renames should be made.
-            bool copyEm = Finished();
-            if (copyEm)
+            if (Finished())
             {
                 #region Rename Output Files
                 foreach (FileInfo file in di2.GetFiles("FV*.jpg"))
