@@ -227,7 +227,7 @@ Public Class Common
                 ' At info level 1 the buffer begins with a single pointer, and the universal name
                 ' it points to is stored right after it. That is why the string is read at BufPtr
                 ' plus IntPtr.Size.
-                Dim de As String = Marshal.PtrToStringAnsi(uname)
+                Dim UniversalName As String = Marshal.PtrToStringAnsi(uname)
 
                 'Free the buffer
                 Marshal.FreeCoTaskMem(BufPtr)
@@ -236,7 +236,7 @@ Public Class Common
                 BufPtr = IntPtr.Zero
 
                 'Send it to the calling routine
-                ReturnPath = de
+                ReturnPath = UniversalName
                 Exit Try
             End If
 
@@ -447,7 +447,7 @@ Public Class Common
         Dim RegKey As Microsoft.Win32.RegistryKey = Nothing
         Dim RegSec As RegistrySecurity = Nothing
         Dim usr As SecurityIdentifier = Nothing
-        Dim fileRule As RegistryAccessRule = Nothing
+        Dim regRule As RegistryAccessRule = Nothing
         Try
             Select Case Root
                 Case RegistryRoots.HKCU
@@ -479,8 +479,8 @@ Public Class Common
                 End If
             Next
             ' ContainerInherit makes the new full-control rule apply to all subkeys as well.
-            fileRule = New RegistryAccessRule(usr, RegistryRights.FullControl, InheritanceFlags.ContainerInherit, PropagationFlags.None, AccessControlType.Allow)
-            RegSec.AddAccessRule(fileRule)
+            regRule = New RegistryAccessRule(usr, RegistryRights.FullControl, InheritanceFlags.ContainerInherit, PropagationFlags.None, AccessControlType.Allow)
+            RegSec.AddAccessRule(regRule)
             RegKey.SetAccessControl(RegSec)
 
             Return True
@@ -490,7 +490,7 @@ Public Class Common
             ' all end here as False.
             Return False
         Finally
-            fileRule = Nothing
+            regRule = Nothing
             usr = Nothing
             RegSec = Nothing
             If RegKey IsNot Nothing Then RegKey.Close()
