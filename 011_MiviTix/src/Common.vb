@@ -364,10 +364,8 @@ Public Class Common
         relativePaths.CopyTo(relativeArray, 0)
 
         ' Join these together.
-        Dim rpath As String = String.Join(
+        Return String.Join(
             System.IO.Path.DirectorySeparatorChar.ToString(), relativeArray)
-
-        Return rpath
     End Function
     Public Shared Function GetRegValue(ByVal strValueName As String, Optional ByVal DefaultValue As Object = "", Optional ByVal ReturnType As ReturnTypes = ReturnTypes.String) As Object
 
@@ -687,8 +685,7 @@ Public Class Common
             Next obj
             Return shares.ToArray
         Catch ex As Exception
-            Dim tshare As New List(Of LocalShares)
-            Return tshare.ToArray
+            Return New List(Of LocalShares)().ToArray
         Finally
             oneShare = Nothing
             shares = Nothing
