@@ -152,11 +152,11 @@ Public Class FrameID
             Dim Schema As DataTable = Nothing
             ' KeyInfo makes the schema table report which columns form the primary key. The reader
             ' is closed before the adapter uses the same connection and transaction.
-            Dim SOSystemTypes As New OleDbCommand(String.Format("SELECT TOP 1 * FROM {0}", TableName), Trans.Connection)
-            SOSystemTypes.Transaction = Trans
-            Dim Reader As OleDb.OleDbDataReader = SOSystemTypes.ExecuteReader(CommandBehavior.KeyInfo)
+            Dim SchemaCommand As New OleDbCommand(String.Format("SELECT TOP 1 * FROM {0}", TableName), Trans.Connection)
+            SchemaCommand.Transaction = Trans
+            Dim Reader As OleDb.OleDbDataReader = SchemaCommand.ExecuteReader(CommandBehavior.KeyInfo)
             Schema = Reader.GetSchemaTable
-            SOSystemTypes.Dispose()
+            SchemaCommand.Dispose()
             Reader.Close()
             Reader = Nothing
 
@@ -365,11 +365,11 @@ Public Class FrameID
             End If
 
             Dim Schema As DataTable = Nothing
-            Dim SOSystemTypes As New OleDbCommand(String.Format("SELECT TOP 1 * FROM {0}", TableName), Trans.Connection)
-            SOSystemTypes.Transaction = Trans
-            Dim Reader As OleDb.OleDbDataReader = SOSystemTypes.ExecuteReader(CommandBehavior.KeyInfo)
+            Dim SchemaCommand As New OleDbCommand(String.Format("SELECT TOP 1 * FROM {0}", TableName), Trans.Connection)
+            SchemaCommand.Transaction = Trans
+            Dim Reader As OleDb.OleDbDataReader = SchemaCommand.ExecuteReader(CommandBehavior.KeyInfo)
             Schema = Reader.GetSchemaTable
-            SOSystemTypes.Dispose()
+            SchemaCommand.Dispose()
             Reader.Close()
             Reader = Nothing
 
@@ -861,11 +861,11 @@ Public Class FrameID
             End If
 
             Dim Schema As DataTable = Nothing
-            Dim SOSystemTypes As New OleDbCommand(String.Format("SELECT TOP 1 * FROM {0}", TableName), Trans.Connection)
-            SOSystemTypes.Transaction = Trans
-            Dim Reader As OleDb.OleDbDataReader = SOSystemTypes.ExecuteReader(CommandBehavior.KeyInfo)
+            Dim SchemaCommand As New OleDbCommand(String.Format("SELECT TOP 1 * FROM {0}", TableName), Trans.Connection)
+            SchemaCommand.Transaction = Trans
+            Dim Reader As OleDb.OleDbDataReader = SchemaCommand.ExecuteReader(CommandBehavior.KeyInfo)
             Schema = Reader.GetSchemaTable
-            SOSystemTypes.Dispose()
+            SchemaCommand.Dispose()
             Reader.Close()
             Reader = Nothing
 
