@@ -90,7 +90,6 @@ GET_FREE_CACHE_POS:
     Public Function GetSSImage(ByVal index As Integer) As System.Drawing.Image
         Dim oBinReader As System.IO.BinaryReader
         Dim bData() As Byte
-        Dim oImg As System.Drawing.Image
         Dim oImgStream As IO.MemoryStream
         ' Position is shared by every read from m_oStreamSS, so reads must not interleave.
         If m_oStreamSS IsNot Nothing Then
@@ -102,8 +101,7 @@ GET_FREE_CACHE_POS:
             bData = oBinReader.ReadBytes(m_oarrSS(index).iStreamLen)
             oImgStream = New IO.MemoryStream(bData)
             ' GDI+ needs the source stream for the image's whole life, so oImgStream stays open.
-            oImg = System.Drawing.Image.FromStream(oImgStream)
-            Return oImg
+            Return System.Drawing.Image.FromStream(oImgStream)
         ElseIf m_eScanApp = enmScanApp.IPF Then
             If Not Me.m_oIPF Is Nothing Then
                 Return DirectCast(Me.m_oIPF, TORLATIX.Tech.Multimedia.ScanExplorer.clsAVI).GetStreamImage(2, index)
@@ -112,9 +110,7 @@ GET_FREE_CACHE_POS:
                 Return Nothing
             End If
         Else
-            Dim oBmp As System.Drawing.Bitmap
-            oBmp = clsBMP.LoadBitmapFromFile(Me.m_oarrSS(index).oImgSSFile.FullName)
-            Return oBmp
+            Return clsBMP.LoadBitmapFromFile(Me.m_oarrSS(index).oImgSSFile.FullName)
         End If
     End Function
 
