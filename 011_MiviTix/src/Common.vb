@@ -369,7 +369,6 @@ Public Class Common
     End Function
     Public Shared Function GetRegValue(ByVal strValueName As String, Optional ByVal DefaultValue As Object = "", Optional ByVal ReturnType As ReturnTypes = ReturnTypes.String) As Object
 
-        Dim result As String = ""
         Dim objSubkey As Microsoft.Win32.RegistryKey = Nothing
         Try
             ' The key is built from the company and title in the assembly info under HKLM and is
@@ -404,8 +403,7 @@ Public Class Common
                     End Try
                 Case Else
                     Try
-                        result = CStr(objSubkey.GetValue(strValueName, DefaultValue))
-                        Return result
+                        Return CStr(objSubkey.GetValue(strValueName, DefaultValue))
                     Catch e As Exception
                         Return DefaultValue
                     End Try
