@@ -80,7 +80,7 @@ Public Class PTSock
 
                 stream.Read(objSend, 0, objSend.Length)
                 ' Padding NULs from the unused part of the buffer are removed before trimming.
-                Response = System.Text.Encoding.ASCII.GetString(objSend).Replace(Chr(0), "").Trim()
+                Response = System.Text.Encoding.ASCII.GetString(objSend).Replace(vbNullChar, "").Trim()
             End If
             stream = Nothing
             Return True
