@@ -106,9 +106,9 @@ Partial Public Class NASSCOExchange
         End If
 
         mrsPTMHInspections.Close()
-        ' State 1 is adStateOpen. Closing only open recordsets avoids error 3704.
-        If mrsMACPInspections.State = 1 Then mrsMACPInspections.Close()
-        If mrsPTMHInspections.State = 1 And Not mbolInvalidHeader Then mrsPTMHInspections.Close()
+        ' Closing only open recordsets avoids error 3704.
+        If mrsMACPInspections.State = ADOR.ObjectStateEnum.adStateOpen Then mrsMACPInspections.Close()
+        If mrsPTMHInspections.State = ADOR.ObjectStateEnum.adStateOpen And Not mbolInvalidHeader Then mrsPTMHInspections.Close()
 
         mrsPTMHInspections = Nothing
         mrsMACPInspections = Nothing
@@ -169,22 +169,22 @@ errProcExit:
 
         'Dispose of the Recordset objects
         If mrsPTMHInspections IsNot Nothing Then
-            If mrsPTMHInspections.State = 1 Then mrsPTMHInspections.Close()
+            If mrsPTMHInspections.State = ADOR.ObjectStateEnum.adStateOpen Then mrsPTMHInspections.Close()
             mrsPTMHInspections = Nothing
         End If
 
         If mrsMACPInspections IsNot Nothing Then
-            If mrsMACPInspections.State = 1 Then mrsMACPInspections.Close()
+            If mrsMACPInspections.State = ADOR.ObjectStateEnum.adStateOpen Then mrsMACPInspections.Close()
             mrsMACPInspections = Nothing
         End If
 
         If mconPT IsNot Nothing Then
-            If mconPT.State = 1 Then mconPT.Close()
+            If mconPT.State = ADODB.ObjectStateEnum.adStateOpen Then mconPT.Close()
             mconPT = Nothing
         End If
 
         If mconMACP IsNot Nothing Then
-            If mconMACP.State = 1 Then mconMACP.Close()
+            If mconMACP.State = ADODB.ObjectStateEnum.adStateOpen Then mconMACP.Close()
             mconMACP = Nothing
         End If
 

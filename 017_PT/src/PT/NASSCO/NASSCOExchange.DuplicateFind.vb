@@ -101,7 +101,7 @@ Partial Public Class NASSCOExchange
             NASSCODuplicateLateralFind = 0
         Finally
             If Not rs Is Nothing Then
-                If rs.State = 1 Then rs.Close()
+                If rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
                 rs = Nothing
             End If
         End Try
@@ -194,7 +194,7 @@ Partial Public Class NASSCOExchange
             NASSCODuplicatePipeInspectionFind = 0
         Finally
             If Not rs Is Nothing Then
-                If rs.State = 1 Then rs.Close()
+                If rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
                 rs = Nothing
             End If
         End Try
@@ -277,9 +277,8 @@ Partial Public Class NASSCOExchange
             NASSCODuplicateMHFind = 0
         Finally
             If Not rs Is Nothing Then
-                ' State 1 is adStateOpen; closing a recordset that never opened would raise again
-                ' inside Finally.
-                If rs.State = 1 Then rs.Close()
+                ' Closing a recordset that never opened would raise again inside Finally.
+                If rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
                 rs = Nothing
             End If
         End Try
@@ -685,13 +684,13 @@ ErrorRoutine:
                 Select Case MessageBox.Show(strErrorMessage, "Intercepted Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Error)
                     Case Windows.Forms.DialogResult.Abort
                         If Not rs Is Nothing Then
-                            If rs.State = 1 Then
-                                If rs.EditMode <> 0 Then rs.CancelUpdate()
+                            If rs.State = ADOR.ObjectStateEnum.adStateOpen Then
+                                If rs.EditMode <> ADOR.EditModeEnum.adEditNone Then rs.CancelUpdate()
                                 rs.Close()
                             End If
                         End If
                         If Not rsConditions Is Nothing Then
-                            If rsConditions.State = 1 Then rsConditions.Close()
+                            If rsConditions.State = ADOR.ObjectStateEnum.adStateOpen Then rsConditions.Close()
                         End If
                         Exit Sub
                     Case Windows.Forms.DialogResult.Ignore

@@ -445,8 +445,8 @@ ErrorHandler:
         ' the failing statement. Ignore skips it, and the result then depends only on UserAbort.
         Select Case MessageBox.Show(strError, "Intercepted Error", MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Error)
             Case System.Windows.Forms.DialogResult.Abort
-                If Not rsPTDetails Is Nothing AndAlso rsPTDetails.State <> 0 Then rsPTDetails.Close()
-                If Not rs Is Nothing AndAlso rs.State <> 0 Then rs.Close()
+                If Not rsPTDetails Is Nothing AndAlso rsPTDetails.State <> ADOR.ObjectStateEnum.adStateClosed Then rsPTDetails.Close()
+                If Not rs Is Nothing AndAlso rs.State <> ADOR.ObjectStateEnum.adStateClosed Then rs.Close()
                 Exit Function
             Case System.Windows.Forms.DialogResult.Retry
                 Resume
@@ -776,7 +776,7 @@ ErrorHandler:
 
             Catch ex As System.Runtime.InteropServices.COMException
 
-                If rsInspections.EditMode <> 0 Then rsInspections.CancelUpdate()
+                If rsInspections.EditMode <> ADOR.EditModeEnum.adEditNone Then rsInspections.CancelUpdate()
                 MessageBox.Show(ex.Message, "Error Clearing Inspection Data", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
 

@@ -399,7 +399,7 @@ VBErrorHandler:
                 End Select
 
                 ' State 1 means open; the lateral case below 4.4 never opens rs.
-                If rs.State = 1 Then rs.Close()
+                If rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
                 rs = Nothing
             End If
 

@@ -439,7 +439,7 @@ Err_Handler:
 
                 ' The field is read only while the details recordset is open (state 1).
                 ' strFieldName is set before each copy so this message can name the source field.
-                If RSPT.State = 1 Then
+                If RSPT.State = ADOR.ObjectStateEnum.adStateOpen Then
                     If IsDBNull(RSPT.Fields(strFieldName).Value) Then
                         strErrorTitle = strErrorTitle & strFieldName & " is [Null]"
                     Else

@@ -667,7 +667,7 @@ ErrorHandler:
                 s = "The Segment [" & mstrSegmentName & "] contains an incident with invalid PACP data: "
                 ' The field is read only once the details recordset is open, since the error can
                 ' also occur before it is opened.
-                If rsInspection IsNot Nothing AndAlso rsInspection.State = 1 Then
+                If rsInspection IsNot Nothing AndAlso rsInspection.State = ADOR.ObjectStateEnum.adStateOpen Then
                     If IsDBNull(rsInspection.Fields(strFieldName).Value) Then
                         s = s & strFieldName & " is [Null]"
                     Else

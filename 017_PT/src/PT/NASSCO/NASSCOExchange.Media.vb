@@ -617,8 +617,8 @@ Partial Public Class NASSCOExchange
     End Function
 
     Private Sub CloseRecordset(ByVal rs As ADOR.Recordset)
-        If rs Is Nothing OrElse rs.State = 0 Then Exit Sub
-        If rs.EditMode <> 0 Then rs.CancelUpdate()
+        If rs Is Nothing OrElse rs.State = ADOR.ObjectStateEnum.adStateClosed Then Exit Sub
+        If rs.EditMode <> ADOR.EditModeEnum.adEditNone Then rs.CancelUpdate()
         rs.Close()
     End Sub
     ''' <summary>

@@ -805,10 +805,10 @@ Partial Public Class NASSCOExchange
                             ExportLateralSegments(-1, -1)
                         End If
                         Try
-                            ' State 1 is ADO's open state. The LACP recordset is only opened for
-                            ' targets above 4.2, so it may still be closed here, and closing a
-                            ' recordset that is not open raises an error.
-                            If mrsLACPInspections.State = 1 Then mrsLACPInspections.Close() 'CHECK TO SEE IF IT'S OPEN FIRST
+                            ' The LACP recordset is only opened for targets above 4.2, so it may
+                            ' still be closed here, and closing a recordset that is not open raises
+                            ' an error.
+                            If mrsLACPInspections.State = ADOR.ObjectStateEnum.adStateOpen Then mrsLACPInspections.Close() 'CHECK TO SEE IF IT'S OPEN FIRST
                         Catch ex As Exception
 
                         End Try

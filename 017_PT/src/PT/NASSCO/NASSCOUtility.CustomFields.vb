@@ -148,7 +148,7 @@ Partial Public Class NASSCOUtility
             End Try
 
             Try
-            If rsLabels.State = 1 Then
+            If rsLabels.State = ADOR.ObjectStateEnum.adStateOpen Then
                 While Not rsLabels.EOF
                     sFieldName = rsLabels.Fields.Item("Field_Name").Value.ToString
                     rsFields = New ADOR.Recordset
@@ -164,7 +164,7 @@ Partial Public Class NASSCOUtility
                         sSQL = "SELECT [" & sFieldName.Replace("]", "") & "] FROM Custom_Fields"
                         rsFields.Open(sSQL, conn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
                     End If
-                    If rsFields.State = 1 Then
+                    If rsFields.State = ADOR.ObjectStateEnum.adStateOpen Then
                         bEmpty = False
                         ' The scan stops at the first non-blank value. bEmpty is True when a value
                         ' was found.

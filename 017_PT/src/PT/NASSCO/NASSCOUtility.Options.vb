@@ -533,8 +533,7 @@ Partial Public Class NASSCOUtility
 
             End If
 
-            ' 1 is adStateOpen.
-            If rs.State = 1 Then
+            If rs.State = ADOR.ObjectStateEnum.adStateOpen Then
                 rs.Close()
 
             End If
@@ -547,7 +546,7 @@ Partial Public Class NASSCOUtility
             Return dVersion
 
         Catch ex As Exception
-            If conn IsNot Nothing AndAlso conn.State = 1 Then
+            If conn IsNot Nothing AndAlso conn.State = ADODB.ObjectStateEnum.adStateOpen Then
                 conn.Close()
             End If
             Return 0

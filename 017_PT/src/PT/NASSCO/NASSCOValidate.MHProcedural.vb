@@ -85,9 +85,9 @@ Partial Public Class NASSCOValidate
 
         Try
 
-            ' A State of 1 is adStateOpen. If the query did not open, no manhole is checked, but
-            ' the warning check and events below still run.
-            If rsInspections.State = 1 Then
+            ' If the query did not open, no manhole is checked, but the warning check and events
+            ' below still run.
+            If rsInspections.State = ADOR.ObjectStateEnum.adStateOpen Then
 
                 While Not rsInspections.EOF
 
@@ -442,7 +442,7 @@ Partial Public Class NASSCOValidate
 
                     ' mProgressTracker is a running tally kept apart from the per-call increments.
                     mProgressTracker = mProgressTracker + rsConnects.RecordCount
-                    If rsConnects.State = 1 Then rsConnects.Close()
+                    If rsConnects.State = ADOR.ObjectStateEnum.adStateOpen Then rsConnects.Close()
 
                     IncrementProgressProc()
 
@@ -458,14 +458,14 @@ Partial Public Class NASSCOValidate
                 End While
 
                 mProgressTracker = mProgressTracker + rsInspections.RecordCount
-                If rsInspections.State = 1 Then rsInspections.Close()
+                If rsInspections.State = ADOR.ObjectStateEnum.adStateOpen Then rsInspections.Close()
             End If
 
         Catch ex As Exception
             mstrValidationLogProc &= vbNewLine & ex.Message
         Finally
-            If rsConnects.State = 1 Then rsConnects.Close()
-            If rsInspections.State = 1 Then rsInspections.Close()
+            If rsConnects.State = ADOR.ObjectStateEnum.adStateOpen Then rsConnects.Close()
+            If rsInspections.State = ADOR.ObjectStateEnum.adStateOpen Then rsInspections.Close()
         End Try
 
         ' Both events may fire in the same run. They reflect the flags as they stand after

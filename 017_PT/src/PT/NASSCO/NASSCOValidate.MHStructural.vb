@@ -147,7 +147,7 @@ Partial Public Class NASSCOValidate
 
         ' A State of 1 means open. If either the source or the target inspection table failed to
         ' open, nothing is copied, but the compliance checks at the end still run.
-        If rsManhole.State = 1 And rsManhole2.State = 1 Then
+        If rsManhole.State = ADOR.ObjectStateEnum.adStateOpen And rsManhole2.State = ADOR.ObjectStateEnum.adStateOpen Then
             Try
                 Do While Not rsManhole.EOF
                     mCurrentInspectionTypeStruct = InspectionTypes.itManhole
@@ -1043,10 +1043,10 @@ Partial Public Class NASSCOValidate
             Catch ex5
                 LogDataProblem(mCurrentInspectionNameStruct, ex5.Message, DataProblem.dpStructural, True, InspectionTypes.itManhole, InspectionID)
                 Try
-                    If rsDetails.State = 1 Then rsDetails.Close()
-                    If rsLines.State = 1 Then rsLines.Close()
-                    If rsManhole.State = 1 Then rsManhole.Close()
-                    If mconDest.State = 1 Then mconDest.Close()
+                    If rsDetails.State = ADOR.ObjectStateEnum.adStateOpen Then rsDetails.Close()
+                    If rsLines.State = ADOR.ObjectStateEnum.adStateOpen Then rsLines.Close()
+                    If rsManhole.State = ADOR.ObjectStateEnum.adStateOpen Then rsManhole.Close()
+                    If mconDest.State = ADODB.ObjectStateEnum.adStateOpen Then mconDest.Close()
                 Catch ex
                 End Try
             End Try

@@ -284,13 +284,12 @@ Partial Public Class NASSCOValidate
 
                 End If
 
-                ' State 1 is adStateOpen. Closing is guarded because the LorriLia branch never
-                ' opens this recordset here.
-                If rsLACP_Inspections.State = 1 Then rsLACP_Inspections.Close()
+                ' Closing is guarded because the LorriLia branch never opens this recordset here.
+                If rsLACP_Inspections.State = ADOR.ObjectStateEnum.adStateOpen Then rsLACP_Inspections.Close()
 
                 rsLACP_Inspections = Nothing
             End If
-            If rsInspections.State = 1 Then rsInspections.Close()
+            If rsInspections.State = ADOR.ObjectStateEnum.adStateOpen Then rsInspections.Close()
             rsInspections = Nothing
 
             ' The invalid and non-compliant events depend on the flags read after
@@ -549,16 +548,14 @@ Partial Public Class NASSCOValidate
                 Call WarningLevelCheck()
             Catch ex1 As Exception
                 System.Windows.Forms.MessageBox.Show(ex1.Message, "Error during structural validation")
-                If rsSource IsNot Nothing AndAlso rsSource.State = 1 Then rsSource.Close()
-                If rsDest IsNot Nothing AndAlso rsDest.State = 1 Then
-                    ' EditMode 0 is adEditNone.
-                    If rsDest.EditMode <> 0 Then rsDest.CancelUpdate()
+                If rsSource IsNot Nothing AndAlso rsSource.State = ADOR.ObjectStateEnum.adStateOpen Then rsSource.Close()
+                If rsDest IsNot Nothing AndAlso rsDest.State = ADOR.ObjectStateEnum.adStateOpen Then
+                    If rsDest.EditMode <> ADOR.EditModeEnum.adEditNone Then rsDest.CancelUpdate()
                     rsDest.Close()
                 End If
             End Try
-            ' State 1 is adStateOpen. mconDest is cleared so the next run opens a fresh
-            ' connection.
-            If mconDest.State = 1 Then mconDest.Close()
+            ' mconDest is cleared so the next run opens a fresh connection.
+            If mconDest.State = ADODB.ObjectStateEnum.adStateOpen Then mconDest.Close()
             mconDest = Nothing
         End If
     End Sub

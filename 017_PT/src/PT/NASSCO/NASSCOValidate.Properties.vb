@@ -340,7 +340,7 @@ ErrorHandler:
             End If
             Try
                 ' 1 is the ADO open state. The recordset is closed only if it was actually opened.
-                If rsInfo.State = 1 Then
+                If rsInfo.State = ADOR.ObjectStateEnum.adStateOpen Then
                     rsInfo.Close()
                 End If
             Finally
@@ -354,7 +354,7 @@ ErrorHandler:
             Return sVersion
         Catch ex As Exception
             MessageBox.Show("Error getting NASSCO Exchange Version: " & ex.Message)
-            If connection IsNot Nothing AndAlso connection.State = 1 Then
+            If connection IsNot Nothing AndAlso connection.State = ADODB.ObjectStateEnum.adStateOpen Then
                 connection.Close()
             End If
             Return 0
@@ -412,7 +412,7 @@ ErrorHandler:
             End If
 
             Try
-                If rsInfo.State = 1 Then
+                If rsInfo.State = ADOR.ObjectStateEnum.adStateOpen Then
                     rsInfo.Close()
                 End If
             Finally
@@ -428,7 +428,7 @@ ErrorHandler:
 
         Catch ex As Exception
             MessageBox.Show("Error getting NASSCO Exchange Version: " & ex.Message)
-            If connection IsNot Nothing AndAlso connection.State = 1 Then
+            If connection IsNot Nothing AndAlso connection.State = ADODB.ObjectStateEnum.adStateOpen Then
                 connection.Close()
             End If
             Return 0

@@ -558,8 +558,8 @@ gradeError:
         Catch ex As Exception
             Throw
         Finally
-            If rsInspection IsNot Nothing AndAlso rsInspection.State <> 0 Then
-                If rsInspection.EditMode <> 0 Then rsInspection.CancelUpdate()
+            If rsInspection IsNot Nothing AndAlso rsInspection.State <> ADOR.ObjectStateEnum.adStateClosed Then
+                If rsInspection.EditMode <> ADOR.EditModeEnum.adEditNone Then rsInspection.CancelUpdate()
                 rsInspection.Close()
             End If
         End Try
