@@ -177,8 +177,8 @@ Partial Public Class NASSCOExchange
     Private mbolInvalidHeader As Boolean
     Private mstrInspectionName As String
     Private mstrUniqueInspectionName As String
-    Private mstrUniqueLateralInspectionName As String 'NCONL-163
-    Private mstrMHIDFilter As String 'NCOMH-20
+    Private mstrUniqueLateralInspectionName As String
+    Private mstrMHIDFilter As String
     Private mbInvalidPTData As Boolean
     Private mbolRaiseWarning As Boolean
     Private mbolCustomFieldWarning As Boolean
@@ -620,7 +620,6 @@ Partial Public Class NASSCOExchange
         End Try
     End Function
 
-    'ADVAV20-27
     Public Sub PLACPExport()
 
         ' The flag is cleared first so that an abort from an earlier run does not stop this

@@ -154,7 +154,7 @@ Partial Public Class NASSCOValidate
                     ' This name prefixes every problem logged for the manhole and its child rows.
                     mCurrentInspectionNameStruct = NASSCOInspectionName(rsManhole, mCurrentInspectionTypeStruct)
 
-                    'determine measurement type (SCR-7 fixes)
+                    'determine measurement type
                     If CBool(rsManhole.Fields.Item("IsImperial").Value) Then
                         mbIsMetric = False
                     Else
@@ -891,7 +891,6 @@ Partial Public Class NASSCOValidate
                                             vPipeCondition = DBNull.Value
                                         End If
                                         If Not NASSCOValueValidate("Valid_MH_Pipe_Seal_Conditions", vPipeCondition, rsLines2.Fields(fldCurrentLines.Name)) Then
-                                            'Special handling for SCR-7
                                             strText = mCurrentMHConNameStruct & ": Invalid Pipe Condition: '" & fldCurrentLines.Value.ToString & "'"
                                             strMsg = SubstituteValue("Pipe_Condition", fldCurrentLines.Value.ToString, msngValidationMajorVersion)
                                             If Not (fldCurrentLines.Value.ToString = strMsg) Then WriteLine = True : strText = strText & ".  Substitution: '" & strMsg & "'"
@@ -919,7 +918,6 @@ Partial Public Class NASSCOValidate
                                             vSealCondition = DBNull.Value
                                         End If
                                         If Not NASSCOValueValidate("Valid_MH_Pipe_Seal_Conditions", vSealCondition, rsLines2.Fields(fldCurrentLines.Name)) Then
-                                            'Special handling for SCR-7
                                             strText = mCurrentMHConNameStruct & ": Invalid Pipe Seal Condition: '" & fldCurrentLines.Value.ToString & "'"
                                             strMsg = SubstituteValue("Seal_Condition", fldCurrentLines.Value.ToString, msngValidationMajorVersion)
                                             If Not (fldCurrentLines.Value.ToString = strMsg) Then WriteLine = True : strText = strText & ".  Substitution: '" & strMsg & "'"

@@ -102,7 +102,7 @@ Partial Public Class NASSCOValidate
         ' 07/21/2011 - Added functionality to convert imperial height measurement to metric
         ' 11/20/2013 - Changed error message on metric value detect
         ' 02/19/2016 - Added Grade_to_Invert to the same metric to imperial
-        '                       conversion list in the code above. Incident #918.
+        '                       conversion list in the code above.
         '---------------------------------------------------------------------------------
         Dim sngDBTest As Double
         Dim strTestFieldName As String
