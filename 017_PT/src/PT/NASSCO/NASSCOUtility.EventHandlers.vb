@@ -396,9 +396,9 @@ Partial Public Class NASSCOUtility
                 End If
 
                 If Not mNX Is Nothing Then
-                    mNX.InspectionListSkip(1) = mNV.InvalidInspections(1)
-                    mNX.InspectionListSkip(2) = mNV.InvalidInspections(2)
-                    mNX.InspectionListSkip(4) = mNV.InvalidInspections(4)
+                    mNX.InspectionListSkip(NASSCOExchange.InspectionTypes.itManhole) = mNV.InvalidInspections(NASSCOExchange.InspectionTypes.itManhole)
+                    mNX.InspectionListSkip(NASSCOExchange.InspectionTypes.itMainline) = mNV.InvalidInspections(NASSCOExchange.InspectionTypes.itMainline)
+                    mNX.InspectionListSkip(NASSCOExchange.InspectionTypes.itLateral) = mNV.InvalidInspections(NASSCOExchange.InspectionTypes.itLateral)
                 End If
 
                 pgbValiateStruct.Visible = False
