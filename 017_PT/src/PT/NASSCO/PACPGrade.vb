@@ -283,7 +283,7 @@ Public Class PACPGrade
         Dim strValue1stDimensionFldName As String = "Value 1st Dimension"
         Dim strValue2ndDimensionFldName As String = "Value 2nd Dimension"
 
-        Dim strClockAtToFldName As String = "Clock At/From"
+        Dim strClockAtFromFldName As String = "Clock At/From"
         Dim strClockToFldName As String = "Clock To"
         Dim strMsg As String
 
@@ -342,9 +342,9 @@ Public Class PACPGrade
 
                     Else
                         strFootageFldName = "Distance"
-                        thisIncident.Code = CStr(.Fields(strCodeFldName).Value.ToString)
+                        thisIncident.Code = .Fields(strCodeFldName).Value.ToString
                         thisIncident.Percentage = CInt(.Fields(strValuePercentFldName).Value.ToString)
-                        thisIncident.PositionFrom = CInt(.Fields(strClockAtToFldName).Value.ToString)
+                        thisIncident.PositionFrom = CInt(.Fields(strClockAtFromFldName).Value.ToString)
                         thisIncident.PositionTo = CInt(.Fields(strClockToFldName).Value.ToString)
                         thisIncident.Dimension1 = CSng(.Fields(strValue1stDimensionFldName).Value.ToString)
 
@@ -501,7 +501,7 @@ gradeError:
                 strValuePercentFldName = "Value_Percent"
                 strValue1stDimensionFldName = "Value_1st_Dimension"
                 strValue2ndDimensionFldName = "Value_2nd_Dimension"
-                strClockAtToFldName = "Clock_At_From"
+                strClockAtFromFldName = "Clock_At_From"
                 strClockToFldName = "Clock_To"
                 Resume
             Case Else
