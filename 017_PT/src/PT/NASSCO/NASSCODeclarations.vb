@@ -79,10 +79,10 @@ Namespace PT.NASSCO
     ''' Waits for the end of a headless manhole export (/macpexport).
     ''' </summary>
     Public Class ManholeCloseHandler
-        Public mbln5Processed As Boolean
+        Public mblnProcessed As Boolean
 
         Public Sub HandleProcessComplete(ByVal dbPath As String, ByVal bAborted As Boolean)
-            mbln5Processed = True
+            mblnProcessed = True
         End Sub
     End Class
 

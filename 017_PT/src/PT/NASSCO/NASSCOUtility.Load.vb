@@ -376,8 +376,7 @@ Partial Public Class NASSCOUtility
                             Next
                             Try
                                 Using objNX As New NASSCOExchange
-                                    ' Manhole export uses its own handler type and waits on
-                                    ' mbln5Processed rather than mblnProcessed.
+                                    ' Manhole export uses its own handler type.
                                     Dim objHandler As New ManholeCloseHandler
                                     objNX.ExportVersionTarget = My.Settings.ExportVersionTarget
                                     objNX.LorriLiaDBPath = strPTFile
@@ -389,10 +388,10 @@ Partial Public Class NASSCOUtility
                                     objNX.RelativePaths = blnRelativePath
                                     ' Same order as the pipe export: reset the flag, attach the
                                     ' handler, then start the export.
-                                    objHandler.mbln5Processed = False
+                                    objHandler.mblnProcessed = False
                                     AddHandler objNX.InspectionsExchanged, AddressOf objHandler.HandleProcessComplete
                                     objNX.MACPExport()
-                                    Do Until objHandler.mbln5Processed OrElse objNX.mbolAbort
+                                    Do Until objHandler.mblnProcessed OrElse objNX.mbolAbort
                                         System.Threading.Thread.Sleep(1)
                                         Application.DoEvents()
                                     Loop
