@@ -169,10 +169,10 @@ Partial Public Class NASSCOValidate
                         If bMetric Then
                             ' Distances are shown to one decimal, so 12.34 becomes "12.3 meters"
                             ' in metric or "12.3′" otherwise.
-                            strUnitsText = Strings.Format((ValueSingle), "0.0") & " meters"
+                            strUnitsText = Strings.Format(ValueSingle, "0.0") & " meters"
                             strConstraint = "The code [" & CondCode & "] at " & strUnitsText & " "
                         Else
-                            strUnitsText = Strings.Format((ValueSingle), "0.0") & "′"
+                            strUnitsText = Strings.Format(ValueSingle, "0.0") & "′"
                             strConstraint = "The code [" & CondCode & "] at " & strUnitsText & " "
                         End If
 
