@@ -32,8 +32,7 @@ Module NETLog
     Private mlogCommonEvent_FilePath As String
     Private mlogCustom_FilePath As String
     ''' <summary>
-    ''' Slots 0 to 4 follow the enuCommonEvent values. WriteCommonEvents reads slots 1 to 4 by
-    ''' number, so reordering the enum breaks its labels.
+    ''' Slots 0 to 4 follow the enuCommonEvent values.
     ''' </summary>
     Private mlngEventCount(4) As Long
     Private mlstEventCount As List(Of Integer)
@@ -193,7 +192,7 @@ Module NETLog
 
 118:        mlogFlow.WriteLine(TabString() & strEvent)
 
-120:        If CE > 0 Then
+120:        If CE > enuCommonEvent.ceNA Then
 
                 ' tally the event
 122:            mlngEventCount(CE) = mlngEventCount(CE) + 1
@@ -536,10 +535,10 @@ errHandler:
     ''' </summary>
     Private Sub WriteCommonEvents()
         CreateLogFile(enuLogType.ltCommonEvent)
-        mlogCommonEvent.WriteLine(Format$(mlngEventCount(2), "0000") & " Primary Interface Resizes")
-        mlogCommonEvent.WriteLine(Format$(mlngEventCount(3), "0000") & " Read-Only File Property Checks")
-        mlogCommonEvent.WriteLine(Format$(mlngEventCount(1), "0000") & " Database Connections Established")
-        mlogCommonEvent.WriteLine(Format$(mlngEventCount(4), "0000") & " Toolbar Refreshes")
+        mlogCommonEvent.WriteLine(Format$(mlngEventCount(enuCommonEvent.ceInterfaceResize), "0000") & " Primary Interface Resizes")
+        mlogCommonEvent.WriteLine(Format$(mlngEventCount(enuCommonEvent.ceReadOnlyCheck), "0000") & " Read-Only File Property Checks")
+        mlogCommonEvent.WriteLine(Format$(mlngEventCount(enuCommonEvent.ceOpenConnection), "0000") & " Database Connections Established")
+        mlogCommonEvent.WriteLine(Format$(mlngEventCount(enuCommonEvent.ceToolBarRefresh), "0000") & " Toolbar Refreshes")
 
     End Sub
 
