@@ -18,9 +18,7 @@ Public Class PTAdminCode
     Public Property ToolCodes() As String()
 
         Get
-            Dim ary() As String
-            ary = txtToolCode.Text.Split(";"c)
-            Return ary
+            Return txtToolCode.Text.Split(";"c)
         End Get
 
         Set(ByVal Value As String())
