@@ -635,7 +635,7 @@ ErrorHandler:
                             Case Else 'Is the runno
                                 strSQL = "• Match Found:  An inspection " & mstrUniqueInspectionName & " already exists in the inspection collection; Imported inspection information will replace existing values."
                                 mImportLog.WriteLine(strSQL)
-                                ImportPACPSegment((lngResult))
+                                ImportPACPSegment(lngResult)
                         End Select
 
                         ' Raised for new, skipped and replaced inspections, but not for ones left
