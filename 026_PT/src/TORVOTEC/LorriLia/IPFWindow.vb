@@ -18,11 +18,11 @@ Public Class IPFWindow
     ''' Returning True never stops the enumeration, so every descendant is checked. The class name
     ''' must match exactly, case included.
     ''' </summary>
-    Private Function Blamo(ByVal hwnd As IntPtr, ByVal lparam As IntPtr) As Boolean
+    Private Function EnumChildProc(ByVal hwnd As IntPtr, ByVal lparam As IntPtr) As Boolean
         If (Not hwnd.Equals(IntPtr.Zero)) Then
-            Dim Window As New StringBuilder(255)
-            GetClassName(hwnd, Window, Window.Capacity)
-            If (Window.ToString() = ClassName) Then
+            Dim WindowClass As New StringBuilder(255)
+            GetClassName(hwnd, WindowClass, WindowClass.Capacity)
+            If (WindowClass.ToString() = ClassName) Then
                 If (Not Me.Handle.Equals(IntPtr.Zero)) Then
                     Me.ReleaseHandle()
                 End If
@@ -38,7 +38,7 @@ Public Class IPFWindow
     ''' </summary>
     Public Sub New(ByVal ParentHandle As IntPtr, ByVal ClassName As String)
         Me.ClassName = ClassName
-        Dim retFromEnum As Boolean = EnumChildWindows(ParentHandle, AddressOf Blamo, IntPtr.Zero)
+        EnumChildWindows(ParentHandle, AddressOf EnumChildProc, IntPtr.Zero)
     End Sub
 
     <System.Diagnostics.DebuggerStepThrough()> _
