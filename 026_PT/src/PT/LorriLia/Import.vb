@@ -434,11 +434,11 @@ Partial Friend Class Import
         Catch ex As Exception
 
         Finally
-            If rsData IsNot Nothing AndAlso rsData.State = 1 Then rsData.Close()
+            If rsData IsNot Nothing AndAlso rsData.State = ADODB.ObjectStateEnum.adStateOpen Then rsData.Close()
             rsData = Nothing
-            If rsFields IsNot Nothing AndAlso rsFields.State = 1 Then rsFields.Close()
+            If rsFields IsNot Nothing AndAlso rsFields.State = ADODB.ObjectStateEnum.adStateOpen Then rsFields.Close()
             rsFields = Nothing
-            If conLorriLia IsNot Nothing AndAlso conLorriLia.State = 1 Then conLorriLia.Close()
+            If conLorriLia IsNot Nothing AndAlso conLorriLia.State = ADODB.ObjectStateEnum.adStateOpen Then conLorriLia.Close()
             conLorriLia = Nothing
             GC.Collect()
         End Try
@@ -554,7 +554,7 @@ Partial Friend Class Import
                             menuImportSourceType = ImportSourceType.isNeztekDB
                         End If
 
-                        If rsSource.State = 1 Then rsSource.Close()
+                        If rsSource.State = ADODB.ObjectStateEnum.adStateOpen Then rsSource.Close()
                         conSystem.Close()
                     Case ".TXT", ".CSV"
                         menuImportSourceType = ImportSourceType.isDelimitedText
@@ -572,9 +572,9 @@ Partial Friend Class Import
         Catch ex As Exception
             menuImportSourceType = ImportSourceType.isUnknown
         Finally
-            If rsSource IsNot Nothing AndAlso rsSource.State = 1 Then rsSource.Close()
+            If rsSource IsNot Nothing AndAlso rsSource.State = ADODB.ObjectStateEnum.adStateOpen Then rsSource.Close()
             rsSource = Nothing
-            If conSystem IsNot Nothing AndAlso conSystem.State = 1 Then conSystem.Close()
+            If conSystem IsNot Nothing AndAlso conSystem.State = ADODB.ObjectStateEnum.adStateOpen Then conSystem.Close()
             conSystem = Nothing
         End Try
     End Sub
@@ -1114,7 +1114,7 @@ Partial Friend Class Import
             End If
             ' With intSetting at 0, the All fields item starts checked.
             Select Case intSetting
-                Case 0
+                Case mcPACPImportAll
                     mnuOptionsPACPImports(mcPACPImportAll).Checked = True
                     mnuOptionsPACPImports(mcPACPImportAsset).Checked = False
                 Case Else
