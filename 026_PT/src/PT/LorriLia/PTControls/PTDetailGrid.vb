@@ -2540,7 +2540,7 @@ bye:
                                 ' after the arrow, converted, and the arrow is put back, e.g. "↑
                                 ' 009.1".
                                 If sval.StartsWith("↑") Then
-                                    fValue = CSng(Val(CStr(e.Value.ToString.Replace("↑ ", ""))))
+                                    fValue = CSng(Val(e.Value.ToString.Replace("↑ ", "")))
                                     e.Value = "↑ " & ConvertForDisplay_Format(fValue, True, mask, False)
                                 End If
                             End If
