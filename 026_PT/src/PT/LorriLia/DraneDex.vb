@@ -122,8 +122,6 @@ Public NotInheritable Class DraneDex
     End Sub
 
     Private Sub ImageSizeWL(w As Single, h As Single, scale As Single)
-        Dim whRatio As Single = w / h
-
         If w <= 312 And h <= 90 Then
             ' Both branches give 120 scaled, e.g. scale 1.25 -> 150. The Single result is rounded
             ' into the Integer Height.

@@ -21,8 +21,7 @@ Friend Class GenFuncs
         Dim dirs As DirectoryInfo() = dir.GetDirectories()
         If Not dir.Exists Then Throw New DirectoryNotFoundException("Source directory does not exist or could not be found: " + sourceDirName)
         If Not Directory.Exists(destDirName) Then Directory.CreateDirectory(destDirName)
-        Dim Files As FileInfo() = dir.GetFiles()
-        For Each fileItem As FileInfo In Files
+        For Each fileItem As FileInfo In dir.GetFiles()
             Dim FilePath As String = Path.Combine(destDirName, fileItem.Name)
             ' Overwrite is off, so a file already present at the destination throws and the copy
             ' stops part way, leaving the files copied so far.

@@ -412,7 +412,7 @@ Partial Public Class RalnoVo
                             dtb.Rows.Add(row)
                         End If
 
-                        Dim intResult As Integer = mdaAttachments.Update(dtb)
+                        mdaAttachments.Update(dtb)
 
                     End Using
 
