@@ -172,7 +172,7 @@ Public Class InspectionJobTests
             Using w = MainWindow(show:=True)
                 Dim db = NewInspection(w, file, "Mainline")
                 Dim id = w.ctlHeaderInfo.Runs.RunID
-                Dim db2 = NewInspection(w, file, "Mainline")
+                NewInspection(w, file, "Mainline")
                 w.ProcessCommandLine(New ObjectModel.ReadOnlyCollection(Of String)({db, "/I" & id, "/T2"}))
                 Assert.Equal(db, w.slblStagingPath.Text)
                 Assert.Equal(id, w.ctlHeaderInfo.Runs.RunID)
@@ -291,7 +291,7 @@ Public Class InspectionJobTests
     Public Sub new_inspection_from_an_IPF_film_refuses_a_film_of_the_other_type()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         Global.My.MySettings.Default.OverrideIPFTypeCheck = False
-        Dim file = NewLibrary("PrismaIPF")
+        NewLibrary("PrismaIPF")
         Dim manholeFilm = VideoJobTests.MakeFilm("prisma-ipf-manhole", 3, True)
         Dim mainlineFilm = VideoJobTests.MakeFilm("prisma-ipf-mainline", 3, False)
         Try
@@ -316,7 +316,7 @@ Public Class InspectionJobTests
     <Fact>
     Public Sub tools_menu_shows_the_unfolded_view_and_the_panoramo_settings()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
-        Dim file = NewLibrary("PrismaTools")
+        NewLibrary("PrismaTools")
         Dim film = VideoJobTests.MakeFilm("prisma-tools", 4, False)
         Try
             Using w = MainWindow(show:=True)

@@ -56,7 +56,7 @@ Public Class JobTests
     <Fact>
     Public Sub start_behind_the_gate_lists_templates_and_sets_the_menus()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
-        Dim lib1 = NewLibrary("PrismaStart")
+        NewLibrary("PrismaStart")
         Try
             Using w = MainWindow()
                 Dim names = w.mnuFileMainlineNew.DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text.ToUpper()).ToList()
