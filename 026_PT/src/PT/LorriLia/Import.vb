@@ -914,8 +914,6 @@ Partial Friend Class Import
 
             Dim dtHeader As New DataTable("TXT")
             Dim strColumn As String
-            Dim strRow() As String
-            Dim strCol() As String
 
             Dim bolFirst As Boolean = True
             For Each strRowData As String In strData.Split(New String() {vbCrLf}, StringSplitOptions.None)
