@@ -341,7 +341,7 @@ Partial Public Class MACPHeader
                         ' Only columns not listed above reach this branch.
                         If objRSFields Is Nothing = False Then
                             ' A State of 1 is adStateOpen.
-                            If objRSFields.State = 1 Then
+                            If objRSFields.State = ADODB.ObjectStateEnum.adStateOpen Then
                                 Try
                                     ' Find searches forward from the current record, so the cursor
                                     ' is rewound to the first record before each lookup. Without
@@ -504,7 +504,7 @@ Partial Public Class MACPHeader
         Catch ex As Exception
         Finally
             ' Close is called only on an open recordset, since the open above may have failed.
-            If Not objRSFields Is Nothing AndAlso objRSFields.State = 1 Then objRSFields.Close()
+            If Not objRSFields Is Nothing AndAlso objRSFields.State = ADODB.ObjectStateEnum.adStateOpen Then objRSFields.Close()
             objRSFields = Nothing
         End Try
     End Sub

@@ -56,7 +56,7 @@ Partial Public Class MACPHeader
             rec = DirectCast(Params(0), ADODB.Recordset)
             ' 1 is adStateOpen. A closed recordset cannot take field writes, so the call returns
             ' without touching it.
-            If rec.State <> 1 Then Return Nothing
+            If rec.State <> ADODB.ObjectStateEnum.adStateOpen Then Return Nothing
             With rec
                 ' Every case matches on the exact runtime type, so a subclass of these controls
                 ' matches no case and writes nothing. TextBoxExtraInfo therefore never reaches the

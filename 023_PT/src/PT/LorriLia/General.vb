@@ -219,7 +219,7 @@ Module General
         If File.Exists(DBPath) Then
             conADO = ConnectionADO(DBPath, True)
             ' State 1 is adStateOpen; ConnectionADO hands back an unopened connection on failure.
-            If (conADO.State = 1) Then
+            If (conADO.State = ADODB.ObjectStateEnum.adStateOpen) Then
                 rs = New ADOR.Recordset
                 ' MHRun has no filter variable, so it always yields an empty list.
                 If (InspType <> InspectionType.MHRun) Then
@@ -303,7 +303,7 @@ Module General
         Finally
             ' Cleanup errors are ignored so the value already read is still returned.
             Try
-                If rs.State <> 0 Then rs.Close()
+                If rs.State <> ADOR.ObjectStateEnum.adStateClosed Then rs.Close()
                 con.Close()
                 rs = Nothing
                 con = Nothing

@@ -32,7 +32,7 @@ Partial Public Class frmMain
         Dim strWhere As String = ""
         Dim objValue As Object
 
-        If KeyFields Is Nothing OrElse gconLibraryADO Is Nothing OrElse gconLibraryADO.State <> 1 Then Return False
+        If KeyFields Is Nothing OrElse gconLibraryADO Is Nothing OrElse gconLibraryADO.State <> ADODB.ObjectStateEnum.adStateOpen Then Return False
         Try
             cmd = New ADODB.Command
             cmd.ActiveConnection = gconLibraryADO
@@ -58,7 +58,7 @@ Partial Public Class frmMain
             NETLog.LogFlow("Duplicate check failed: " & ex.Message, NETLog.enuCommonEvent.ceNA, 0)
             Return False
         Finally
-            If rsLibrary IsNot Nothing AndAlso rsLibrary.State = 1 Then rsLibrary.Close()
+            If rsLibrary IsNot Nothing AndAlso rsLibrary.State = ADODB.ObjectStateEnum.adStateOpen Then rsLibrary.Close()
         End Try
     End Function
 
@@ -90,9 +90,9 @@ Partial Public Class frmMain
             If LibraryType = Globals.DatabaseType.SQLServerType Then
                 bOpen = LibraryConnectionOpenADO(Destination, LibraryType)
             Else
-                If gconLibraryADO IsNot Nothing AndAlso gconLibraryADO.State = 1 Then gconLibraryADO.Close()
+                If gconLibraryADO IsNot Nothing AndAlso gconLibraryADO.State = ADODB.ObjectStateEnum.adStateOpen Then gconLibraryADO.Close()
                 gconLibraryADO = General.ConnectionADO(Destination, False)
-                bOpen = (gconLibraryADO.State = 1)
+                bOpen = (gconLibraryADO.State = ADODB.ObjectStateEnum.adStateOpen)
             End If
             If Not bOpen Then
                 mstrInspectionAddError = "Library could not be opened"
@@ -145,12 +145,12 @@ Partial Public Class frmMain
             mstrInspectionAddError = ex.Message
             NETLog.LogCustom("Error adding [" & Source & "] to the Library: " & ex.ToString, 0)
         Finally
-            If rsSource IsNot Nothing AndAlso rsSource.State = 1 Then rsSource.Close()
-            If rsDest IsNot Nothing AndAlso rsDest.State = 1 Then
+            If rsSource IsNot Nothing AndAlso rsSource.State = ADOR.ObjectStateEnum.adStateOpen Then rsSource.Close()
+            If rsDest IsNot Nothing AndAlso rsDest.State = ADOR.ObjectStateEnum.adStateOpen Then
                 If rsDest.EditMode = ADOR.EditModeEnum.adEditAdd Then rsDest.CancelUpdate()
                 rsDest.Close()
             End If
-            If mconSourceADO IsNot Nothing AndAlso mconSourceADO.State = 1 Then mconSourceADO.Close()
+            If mconSourceADO IsNot Nothing AndAlso mconSourceADO.State = ADODB.ObjectStateEnum.adStateOpen Then mconSourceADO.Close()
             mbStructureOnly = False
         End Try
     End Sub
@@ -190,8 +190,8 @@ Partial Public Class frmMain
         Catch ex As Exception
             NETLog.LogCustom("The " & Table & " of " & ParentIDField & " " & SourceID & " could not be added: " & ex.Message, 0)
         Finally
-            If rsChild IsNot Nothing AndAlso rsChild.State = 1 Then rsChild.Close()
-            If rsDest.State = 1 Then rsDest.Close()
+            If rsChild IsNot Nothing AndAlso rsChild.State = ADODB.ObjectStateEnum.adStateOpen Then rsChild.Close()
+            If rsDest.State = ADOR.ObjectStateEnum.adStateOpen Then rsDest.Close()
         End Try
     End Sub
 

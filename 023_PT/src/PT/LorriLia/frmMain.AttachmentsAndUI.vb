@@ -174,14 +174,14 @@ Partial Public Class frmMain
         Finally
             ' State 1 is adStateOpen. A row left in add mode by an early exit is cancelled before
             ' Close.
-            If (rsAttachments_Dest IsNot Nothing) AndAlso (rsAttachments_Dest.State = 1) Then
+            If (rsAttachments_Dest IsNot Nothing) AndAlso (rsAttachments_Dest.State = ADOR.ObjectStateEnum.adStateOpen) Then
                 If rsAttachments_Dest.EditMode = ADOR.EditModeEnum.adEditAdd Then
                     rsAttachments_Dest.CancelUpdate()
                 End If
                 rsAttachments_Dest.Close()
             End If
             rsAttachments_Dest = Nothing
-            If (rsAttachments_Source IsNot Nothing) AndAlso (rsAttachments_Source.State = 1) Then rsAttachments_Source.Close()
+            If (rsAttachments_Source IsNot Nothing) AndAlso (rsAttachments_Source.State = ADOR.ObjectStateEnum.adStateOpen) Then rsAttachments_Source.Close()
             rsAttachments_Source = Nothing
         End Try
 

@@ -250,7 +250,7 @@ Partial Public Class frmMain
                             ' State 1 means open. When the inspection database could not be
                             ' opened, the library compare is skipped and the library status keeps
                             ' its earlier value.
-                            If conInspection.State = 1 Then
+                            If conInspection.State = ADODB.ObjectStateEnum.adStateOpen Then
                                 'For each Table, get the data and compare to the library to assign a status
                                 objRs_Library = New ADOR.Recordset
 
@@ -287,7 +287,7 @@ Partial Public Class frmMain
                                     End Try
 
                                     'if the recordset was opened, then compare its data to the library to see if it exists
-                                    If objRs_Library.State = 1 Then
+                                    If objRs_Library.State = ADOR.ObjectStateEnum.adStateOpen Then
                                         Do While objRs_Library.EOF = False
                                             ' Each record sets the status, so a mix of found and
                                             ' missing records ends as Partial, and Partial never
@@ -412,9 +412,9 @@ Partial Public Class frmMain
         Finally
             ' This cleanup also runs after an error, so the recordset and connection are closed
             ' and the in-progress flag is cleared.
-            If Not objRs_Library Is Nothing AndAlso objRs_Library.State = 1 Then objRs_Library.Close()
+            If Not objRs_Library Is Nothing AndAlso objRs_Library.State = ADOR.ObjectStateEnum.adStateOpen Then objRs_Library.Close()
             objRs_Library = Nothing
-            If Not conInspection Is Nothing AndAlso conInspection.State = 1 Then conInspection.Close()
+            If Not conInspection Is Nothing AndAlso conInspection.State = ADODB.ObjectStateEnum.adStateOpen Then conInspection.Close()
             conInspection = Nothing
             mbInProcess_ItemStatusRefresh = False
         End Try
@@ -620,7 +620,7 @@ Partial Public Class frmMain
             Trace.Unindent()
 
             'Close the library - we were done with it sooner but this is the last resort
-            If Not gconLibraryADO Is Nothing AndAlso gconLibraryADO.State = 1 Then
+            If Not gconLibraryADO Is Nothing AndAlso gconLibraryADO.State = ADODB.ObjectStateEnum.adStateOpen Then
                 gconLibraryADO.Close()
                 NETLog.LogFlow("Closed ADO Connection to LorriLia Library [" & txtLibrary.Text & "]", NETLog.enuCommonEvent.ceNA, 0)
             End If
@@ -665,7 +665,7 @@ Partial Public Class frmMain
             Dim strSQL As String
 
             objConn = General.ConnectionServerADO(ConnectionString)
-            If objConn.State = 1 Then
+            If objConn.State = ADODB.ObjectStateEnum.adStateOpen Then
                 objRS = New ADOR.Recordset
 
                 ' MHRun reads no filter and returns an empty collection.

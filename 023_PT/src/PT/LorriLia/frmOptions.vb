@@ -557,7 +557,7 @@ Public Class frmOptions
 
         Finally
             ' State 1 is adStateOpen; closing a recordset that was never opened would throw.
-            If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
+            If rs IsNot Nothing AndAlso rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
             rs = Nothing
 
             cltCatalog = Nothing
