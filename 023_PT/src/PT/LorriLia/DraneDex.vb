@@ -898,7 +898,7 @@ Public NotInheritable Class DraneDex
     Private Sub LoadModules()
         For i As Integer = grpModules.Controls.Count - 1 To 0 Step -1
             Dim ctrl As Control = grpModules.Controls(i)
-            If TypeName(ctrl).ToString.ToUpper = "CHECKBOX" OrElse "LoadModules".Equals(ctrl.Tag) Then
+            If TypeName(ctrl).ToUpper = "CHECKBOX" OrElse "LoadModules".Equals(ctrl.Tag) Then
                 Try
                     grpModules.Controls.Remove(ctrl)
                     ctrl.Dispose()

@@ -266,11 +266,9 @@ Partial Public Class frmMain
                                     Try
                                         'set the gloval loop collections of key stirng values to check
                                         'set the counters for each insp type to display in the status
-                                        Dim SQL As String
-                                        SQL = strTables(i)
                                         ' A static cursor is used so that RecordCount holds the
                                         ' real row count for the per-type totals.
-                                        objRs_Library.Open(SQL, conInspection, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
+                                        objRs_Library.Open(strTables(i), conInspection, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
                                         Select Case i
                                             Case 0 'mainlines
                                                 intMainlineCount = objRs_Library.RecordCount
@@ -450,7 +448,7 @@ Partial Public Class frmMain
             Next
             PathListfile.Close()
         Catch ex As Exception
-            NETLog.LogFlow(ex.Message.ToString, NETLog.enuCommonEvent.ceNA, 0)
+            NETLog.LogFlow(ex.Message, NETLog.enuCommonEvent.ceNA, 0)
         End Try
     End Sub
 
