@@ -251,7 +251,7 @@ Public Class frmOptions
     Private Sub KeyFieldsSet(ByVal inspType As General.InspectionType, ByVal scFields As Specialized.StringCollection)
         Dim Buffer As String
         Dim str As String
-        Dim ta As String
+        Dim strVariableName As String
         Dim cn As ADODB.Connection
         Dim cnm As MySql.Data.MySqlClient.MySqlConnection
         Dim rs As ADOR.Recordset = New ADOR.Recordset
@@ -260,11 +260,11 @@ Public Class frmOptions
 
         Select Case inspType
             Case InspectionType.Lateral
-                ta = "DuplicateKeyLateralFields"
+                strVariableName = "DuplicateKeyLateralFields"
             Case InspectionType.Manhole
-                ta = "DuplicateKeyMHField"
+                strVariableName = "DuplicateKeyMHField"
             Case Else
-                ta = "DuplicateKeyMainFields"
+                strVariableName = "DuplicateKeyMainFields"
         End Select
 
         For Each str In scFields
@@ -278,7 +278,7 @@ Public Class frmOptions
         If My.Settings.LibraryType = Globals.DatabaseType.AccessFileType Then
             cn = General.ConnectionADO(mstrLibraryPath, False)
             If cn IsNot Nothing Then
-                str = "SELECT * FROM Variables WHERE VariableName = '" & ta & "'"
+                str = "SELECT * FROM Variables WHERE VariableName = '" & strVariableName & "'"
                 ' A keyset cursor with a pessimistic lock is needed so the recordset can be
                 ' updated and can report a real RecordCount. A forward-only cursor reports -1.
                 rs.Open(str, cn, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
@@ -296,7 +296,7 @@ Public Class frmOptions
                     'Record does not already exist -- must create it
                     Try
                         rs.AddNew()
-                        rs.Fields("VariableName").Value = ta
+                        rs.Fields("VariableName").Value = strVariableName
                         rs.Fields("VariableValue").Value = Buffer
                         rs.Update()
                     Catch ex As Exception
@@ -317,7 +317,7 @@ Public Class frmOptions
                 Try
                     command.Connection = cnm
                     command.CommandText = str
-                    command.Parameters.AddWithValue("@name", ta)
+                    command.Parameters.AddWithValue("@name", strVariableName)
                     ' Both parameters are bound once so the same command serves either the insert
                     ' or the update below.
                     command.Parameters.AddWithValue("@value", Buffer)
