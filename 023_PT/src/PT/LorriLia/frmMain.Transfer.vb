@@ -237,15 +237,15 @@ Partial Public Class frmMain
 
         ' Invoke waits for the delegate to finish, so blnProcessOkay is set before it is read
         ' below.
-        Dim maddAddData As Action = Sub()
+        Dim actMakeNewLibrary As Action = Sub()
                                         blnProcessOkay = MakeNewLibraryFromTemplate(SelectedOnly, strTemplateLibrary, strNewLibrary)
                                     End Sub
 
         'run on the UI thread
         If InvokeRequired = True Then
-            Me.Invoke(maddAddData)
+            Me.Invoke(actMakeNewLibrary)
         Else
-            maddAddData.Invoke()
+            actMakeNewLibrary.Invoke()
         End If
 
         If blnProcessOkay Then
