@@ -317,8 +317,8 @@ Friend Class PTADO
         Dim i As Integer
 
         Dim strSQL As String = ""
-        Dim strNC_ As String = ""
         Dim strNC As String = ""
+        Dim strChar As String = ""
         Dim strCode As String = ""
         Dim boolGetCode As Boolean = False
 
@@ -339,7 +339,7 @@ Friend Class PTADO
             rsNC.Open(strSQL, conDB, CursorTypeEnum.adOpenStatic, LockTypeEnum.adLockReadOnly)
             ' A missing row or a null value throws here, and the result is an empty
             ' dictionary.
-            strNC_ = CStr(rsNC.Fields("VariableValue").Value)
+            strNC = CStr(rsNC.Fields("VariableValue").Value)
             rsNC.Close()
             rsNC = Nothing
             ' The connection is closed before parsing, so the loop holds no database handle.
@@ -348,9 +348,9 @@ Friend Class PTADO
 
             fieldDict = New Dictionary(Of String, String)
 
-            For i = 1 To Len(strNC_) Step 1
-                strNC = Mid(strNC_, i, 1)
-                Select Case strNC
+            For i = 1 To Len(strNC) Step 1
+                strChar = Mid(strNC, i, 1)
+                Select Case strChar
                     Case "{"
                         boolGetCode = True
                     Case "}"
@@ -362,7 +362,7 @@ Friend Class PTADO
                         strCode = ""
                     Case Else
                         If boolGetCode Then
-                            strCode = strCode & strNC
+                            strCode = strCode & strChar
                         End If
                 End Select
             Next
