@@ -498,7 +498,7 @@ Partial Public Class RenviDexCtl
             ' and then to frames. For example, 25,000,000 at 30 fps gives 2.5 s × 30 = 75.
             ' Math.Round rounds halves to even, so 74.5 becomes 74. A zero AverageFrameRate always
             ' gives frame 0.
-            If Not NavItem Is Nothing Then mobjPTPlayback.CurrentFrame = Long.Parse(Math.Round(Double.Parse(NavItem.TimeInVideo) / 10000000 * mobjPTPlayback.Rendering.AverageFrameRate, 0))
+            If Not NavItem Is Nothing Then mobjPTPlayback.CurrentFrame = Long.Parse(Math.Round(Double.Parse(NavItem.TimeInVideo) / TimeSpan.TicksPerSecond * mobjPTPlayback.Rendering.AverageFrameRate, 0))
         End If
     End Sub
 
@@ -508,7 +508,7 @@ Partial Public Class RenviDexCtl
             ' This is the inverse of NavigateToFrame. Frame 75 at 30 fps gives 75 / 30 ×
             ' 10,000,000 = 25,000,000. A zero AverageFrameRate makes the quotient non-finite, and
             ' the Long.Parse then throws.
-            TimeInVideo = Long.Parse(Math.Round(Double.Parse(mobjPTPlayback.CurrentFrame) / mobjPTPlayback.Rendering.AverageFrameRate * 10000000, 0))
+            TimeInVideo = Long.Parse(Math.Round(Double.Parse(mobjPTPlayback.CurrentFrame) / mobjPTPlayback.Rendering.AverageFrameRate * TimeSpan.TicksPerSecond, 0))
             Dim NavItem As PanomorphNavigationItem
             ' This uses the same rule as NavigateToFrame, applied to time: the last item, in list
             ' order, at or before the frame's time, falling back to the first item.
