@@ -144,7 +144,7 @@ Partial Public Class MACPHeader
       End Try
    End Sub
 
-   Private Sub txtYearLaid_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtYearBuilt.Validating, txtYearRehabilitated.Validating
+   Private Sub Year_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtYearBuilt.Validating, txtYearRehabilitated.Validating
       ' The "1/1/" prefix lets a bare year parse as a date. For example, "1998" becomes "1/1/1998"
       ' and is stored back as "1998". A two-digit entry is expanded by the parser's two-digit-year
       ' rule. Anything that does not parse is cleared, and empty text is left empty.

@@ -179,7 +179,7 @@ Partial Public Class MACPHeader
                                             Case Me.txtTime.Name.ToUpper
                                                 txtTime_Validating(objControl, New System.ComponentModel.CancelEventArgs)
                                             Case Me.txtYearBuilt.Name.ToUpper, Me.txtYearRehabilitated.Name.ToUpper
-                                                txtYearLaid_Validating(objControl, New System.ComponentModel.CancelEventArgs)
+                                                Year_Validating(objControl, New System.ComponentModel.CancelEventArgs)
                                             Case Me.txtHoleNumber.Name.ToUpper, Me.txtStepNumber.Name.ToUpper
                                                 PositiveNumber_Validating(objControl, New System.ComponentModel.CancelEventArgs)
                                             Case Me.txtFrameBearingSurfaceDepth.Name.ToUpper, Me.txtFrameBearingSurfaceWidth.Name.ToUpper, Me.txtFrameClearOpeningDiameter.Name.ToUpper, Me.txtFrameOffsetDistance.Name.ToUpper, Me.txtFrameDepth.Name.ToUpper, Me.txtRimToInvert.Name.ToUpper, Me.txtGradeToInvert.Name.ToUpper, Me.txtRimToGrade.Name.ToUpper, Me.txtCoverSize.Name.ToUpper, Me.txtCoverSizeWidth.Name.ToUpper, Me.txtCoverBearingSurfaceDiameter.Name.ToUpper, Me.txtCoverBearingSurfaceDiameterWidth.Name.ToUpper, Me.txtRingAdjustmentHeight.Name.ToUpper, Me.txtChimneyClearOpeningDiameter.Name.ToUpper, Me.txtChimneyDepth.Name.ToUpper, Me.txtConeDepth.Name.ToUpper, Me.txtWallDepth.Name.ToUpper, Me.txtWallDiameter.Name.ToUpper, Me.txtWallWidth.Name.ToUpper, Me.txtPressureValue.Name.ToUpper
