@@ -36,11 +36,11 @@ Module DBMerge
         Try
 
             'Create ADO.NET connection
-            Dim dbConnection As New OleDb.OleDbConnectionStringBuilder
+            Dim DBConnectBuilder As New OleDb.OleDbConnectionStringBuilder
 
 
             'Create string to connect to mdb or accdb
-            With dbConnection
+            With DBConnectBuilder
 
                 .Provider = "Microsoft.Jet.OLEDB.4.0"
                 .DataSource = strPath
@@ -50,11 +50,11 @@ Module DBMerge
 
             If IsLibrary Then
                 mconLibrary = New OleDb.OleDbConnection
-                mconLibrary.ConnectionString = dbConnection.ConnectionString
+                mconLibrary.ConnectionString = DBConnectBuilder.ConnectionString
                 mconLibrary.Open()
             Else
                 mconInspectionDB = New OleDb.OleDbConnection
-                mconInspectionDB.ConnectionString = dbConnection.ConnectionString
+                mconInspectionDB.ConnectionString = DBConnectBuilder.ConnectionString
                 mconInspectionDB.Open()
             End If
 
