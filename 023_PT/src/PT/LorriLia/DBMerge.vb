@@ -117,8 +117,6 @@ Module DBMerge
                 ' written.
                 For Each dcInspectionCol In dsInspectionRuns.Tables("Runs").Columns
 
-                    Dim value As Object
-
                     Select Case dcInspectionCol.ColumnName.ToUpper
 
 
@@ -134,9 +132,7 @@ Module DBMerge
 
                         Case Else
 
-                            value = drInspectionRun(dcInspectionCol.ColumnName)
-
-                            drLibraryRun(dcInspectionCol.ColumnName) = value
+                            drLibraryRun(dcInspectionCol.ColumnName) = drInspectionRun(dcInspectionCol.ColumnName)
 
                     End Select
 
