@@ -551,9 +551,7 @@ Partial Public Class MACPHeader
 
             ' Only the fallback paths append ".ptv". The resolved name gets no extension added
             ' here.
-            Dim strProposedName = RemoveInvalidCharacters(strFilterResolved)
-
-            Return strProposedName
+            Return RemoveInvalidCharacters(strFilterResolved)
 
         Catch ex As Exception
             Return Me.RemoveInvalidCharacters(Now.ToString) & ".ptv"
