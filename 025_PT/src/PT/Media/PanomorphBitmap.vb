@@ -503,8 +503,7 @@ Public Class PanomorphBitmap
                 Call CheckLength(stream, DataSize)
                 bytTempData = New Byte(DataSize - 1) {}
                 stream.Read(bytTempData, 0, bytTempData.Length)
-                Dim strData As String = System.Text.UnicodeEncoding.Unicode.GetString(bytTempData)
-                mData = strData
+                mData = System.Text.UnicodeEncoding.Unicode.GetString(bytTempData)
 
                 ' The single encoded image fills everything after the header, so this branch needs
                 ' a stream whose Length is known.
