@@ -723,10 +723,9 @@ Public Class frmOptions
 
     Private Function IsTextField(ByVal objField As ADODB.Field) As Boolean
 
-        Dim bolNonStringFieldType As Boolean = True
         ' Select Case True runs the first arm whose expression is True. All char, wide-char and
         ' long-text ADO types count as text.
-        Select Case bolNonStringFieldType
+        Select Case True
             Case objField.Type = ADODB.DataTypeEnum.adChar, _
                  objField.Type = ADODB.DataTypeEnum.adVarChar
                 Return True
