@@ -818,7 +818,7 @@ Public NotInheritable Class DraneDex
 
     End Sub
 
-    Private Sub TableLayoutPanel1_Paint(sender As Object, e As PaintEventArgs) Handles tlpPatents.Paint
+    Private Sub tlpPatents_Paint(sender As Object, e As PaintEventArgs) Handles tlpPatents.Paint
 
     End Sub
 

@@ -1024,7 +1024,7 @@ Public Class frmOptions
 
     End Sub
 
-    Private Sub optServerType_CheckedChanged(sender As Object, e As EventArgs) Handles optMySQL.CheckedChanged
+    Private Sub optMySQL_CheckedChanged(sender As Object, e As EventArgs) Handles optMySQL.CheckedChanged
 
     End Sub
 
