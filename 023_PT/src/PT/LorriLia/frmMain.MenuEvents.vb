@@ -34,7 +34,7 @@ Private Sub mnuRestoreToNew_Click(ByVal sender As System.Object, ByVal e As Syst
             ' SelectedItems(0) throws when nothing is selected. The Catch below treats that as a
             ' no-op.
             Dim InspectionFolder = My.Computer.FileSystem.GetParentPath(lvwInspections.SelectedItems(0).Name)
-            Shell("explorer.exe """ & InspectionFolder & """", 1)
+            Shell("explorer.exe """ & InspectionFolder & """", AppWinStyle.NormalFocus)
         Catch exp As Exception
             ' just means there weren't any items selected
         End Try
@@ -222,7 +222,7 @@ End Sub
 
     Private Sub ExplorePath(ByVal PathName As String)
 
-        Shell("explorer.exe """ & PathName & """", 1)
+        Shell("explorer.exe """ & PathName & """", AppWinStyle.NormalFocus)
 
     End Sub
 #End Region
