@@ -422,10 +422,9 @@ End Sub
 
         If Directory.Exists(txtArchiveDir.Text) Then
             Dim c As New ProcessStartInfo
-            Dim arguments As String = """" & txtArchiveDir.Text & """"
 
             c.FileName = "Explorer.exe"
-            c.Arguments = arguments
+            c.Arguments = """" & txtArchiveDir.Text & """"
 
             Process.Start(c)
 
