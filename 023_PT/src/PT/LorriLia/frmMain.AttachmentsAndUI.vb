@@ -216,10 +216,8 @@ Partial Public Class frmMain
         Catch ex As System.Exception
             ' If Open throws, mconSourceADO holds a new, unopened connection, so callers must
             ' check the return value.
-            Dim msg As String
-            msg = "Error opening connection to [" + strPTD + "]. " + ex.Message()
             'Logging Block
-            NETLog.LogFlow(msg, NETLog.enuCommonEvent.ceNA, 0)
+            NETLog.LogFlow("Error opening connection to [" + strPTD + "]. " + ex.Message(), NETLog.enuCommonEvent.ceNA, 0)
             Return False
         Finally
             Trace.Flush()
