@@ -13,7 +13,7 @@ Partial Public Class frmMain
 
     Private Declare Ansi Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
 
-    Private Sub AddAttachments(ByVal RunID_Source As Long, ByVal RunID_Dest As Long, ByVal IDFieldName As String,
+    Private Sub AddAttachments(ByVal SourceID As Long, ByVal DestID As Long, ByVal IDFieldName As String,
                                ByVal strPTD As String, ByVal LibraryType As Globals.DatabaseType)
         'Purpose: add the attachments for a given runID to the destination run
         'Created: 12/18/2001
@@ -31,14 +31,14 @@ Partial Public Class frmMain
             ' behind. IDFieldName is spliced into the SQL, so it must be one of the key column
             ' names handled below.
             strSQL = "SELECT * FROM Attachments " & _
-                "WHERE " & IDFieldName & " = " & RunID_Source & " AND (DetailID <= 0 OR DetailID IS NULL)"
+                "WHERE " & IDFieldName & " = " & SourceID & " AND (DetailID <= 0 OR DetailID IS NULL)"
             rsAttachments_Source.Open(strSQL, mconSourceADO, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockReadOnly)
             ' A keyset cursor with pessimistic locking on the whole table lets AddNew and Update
             ' insert rows.
             rsAttachments_Dest.Open("Attachments", General.gconLibraryADO, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockPessimistic)
             If rsAttachments_Source.RecordCount > 0 Then
                 'Logging Block
-                NETLog.LogCustom("Adding Attachments for " & IDFieldName & " [" & CStr(RunID_Source) & "]" & "…", 0)
+                NETLog.LogCustom("Adding Attachments for " & IDFieldName & " [" & CStr(SourceID) & "]" & "…", 0)
             End If
 
             'Set attachment directory based on PTD
@@ -54,7 +54,7 @@ Partial Public Class frmMain
                         ' rather than copied from the source.
                         Case "RunID", "MHID", "ConnectionID"
                             If pFld.Name = IDFieldName Then
-                                rsAttachments_Dest.Fields(pFld.Name).Value = RunID_Dest
+                                rsAttachments_Dest.Fields(pFld.Name).Value = DestID
                             End If
                         Case "FileLocation"
                             strFile = ""
@@ -161,7 +161,7 @@ Partial Public Class frmMain
                     'and go on - it will get resolved when the attachment is updated from the
                     'LorriLia program
                     'Logging Block
-                    NETLog.LogCustom("Update Attachment for ID " & RunID_Dest & " cannot not be completed." & vbCrLf & ex.ToString, 0)
+                    NETLog.LogCustom("Update Attachment for ID " & DestID & " cannot not be completed." & vbCrLf & ex.ToString, 0)
                     If rsAttachments_Dest.EditMode = ADOR.EditModeEnum.adEditAdd Then
                         rsAttachments_Dest.CancelUpdate()
                     End If
