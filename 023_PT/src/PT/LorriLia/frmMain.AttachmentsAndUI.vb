@@ -626,16 +626,13 @@ Partial Public Class frmMain
         'Purpose: add a LorriLia Archive Manager Scan staging path
         'Created: 8/20/2004
 
-        Dim strDirectory As String
-
         With fbd
             .ShowNewFolderButton = False
             .Description = "Include the following LorriLia Scan Staging Path:"
             .SelectedPath = My.Settings.MRUStagingDir
             If .ShowDialog() = DialogResult.OK Then
                 If My.Computer.FileSystem.DirectoryExists(.SelectedPath) Then
-                    strDirectory = .SelectedPath
-                    My.Settings.MRUStagingDir = strDirectory
+                    My.Settings.MRUStagingDir = .SelectedPath
                     Me.lvwStagingPaths.Items.Add(.SelectedPath)
                     ' A width of -1 sizes the column to its longest item.
                     lvwStagingPaths.Columns("Path").Width = -1
