@@ -95,9 +95,9 @@ Err_Handler:
 
         Select Case intLinUnit
 
-            Case 0
+            Case GPSDevice.Linear_Units.luFeet
                 strReturnCoord = Format$(CoordInDD / 3.2808399, strPadding)
-            Case 1
+            Case GPSDevice.Linear_Units.luMeters
                 strReturnCoord = Format$(CoordInDD, strPadding)
 
         End Select
@@ -188,12 +188,12 @@ Err_Handler:
 110:        Select Case intAngUnit
 
                 ' Decimal degrees keep the sign produced by Format.
-                Case 0
+                Case GPSDevice.Angular_Units.auDecimalDegrees
 111:                strReturnCoord = Format$(CoordInDD, strPadding) & "°"
 112:
                 ' Degrees and minutes are truncated from the absolute value, and seconds are
                 ' rounded by the mask: 51.5125 gives 51° 30' 45".
-                Case 1
+                Case GPSDevice.Angular_Units.auDMS
 113:                intDeg = CInt(roundDown(Math.Abs(CoordInDD)))
 114:                intMin = CInt(roundDown((Math.Abs(CoordInDD) - intDeg) * 60))
 
@@ -207,7 +207,7 @@ Err_Handler:
 116:                strReturnCoord = intDeg & "° " & intMin & "' " & intSec & """"
 117:
                 ' Degrees and decimal minutes: 51.5125 gives 51° 30.75'.
-                Case 2
+                Case GPSDevice.Angular_Units.auDDMM_MMMMM
 118:                intDeg = CInt(roundDown(Math.Abs(CoordInDD)))
 119:                If Not IsNumeric(Format$((Math.Abs(CoordInDD) - intDeg) * 60, strPadding)) Then
                         intdd = 0
@@ -227,16 +227,16 @@ Err_Handler:
 
 122:        Select Case intDirUnit
                 ' Only non-negative values get a "+" prefix.
-                Case 0
+                Case GPSDevice.Directional_Units.duPlusMinus
 
 123:                If CoordInDD >= 0 Then
 124:                    strReturnCoord = "+" & strReturnCoord
-                    ElseIf intAngUnit = 1 Or intAngUnit = 2 Then
+                    ElseIf intAngUnit = GPSDevice.Angular_Units.auDMS Or intAngUnit = GPSDevice.Angular_Units.auDDMM_MMMMM Then
                         strReturnCoord = "-" & strReturnCoord
                     End If
 125:
                 ' Zero counts as north or east.
-                Case 1
+                Case GPSDevice.Directional_Units.duNSEW
 126:                If CoordInDD >= 0 Then
 127:                    If Meas = CoordType.ctLatitude Then
 128:                        strReturnCoord = strReturnCoord & " N"
@@ -263,10 +263,10 @@ Err_Handler:
 
 134:        Select Case intLinUnit
                 ' Converts metres to feet, e.g. 100 at two places prints "328.08".
-                Case 0
+                Case GPSDevice.Linear_Units.luFeet
 135:                strReturnCoord = Format$(CoordInDD * 3.2808399, strPadding)
 136:
-                Case 1
+                Case GPSDevice.Linear_Units.luMeters
 137:                strReturnCoord = Format$(CoordInDD, strPadding)
             End Select
         End If
