@@ -672,14 +672,14 @@ Public Class VT150
                 Exit Sub
             End While
 
-            ' bb lets only one Print run at a time. Waits while another print is running or
+            ' mbolPrinting lets only one Print run at a time. Waits while another print is running or
             ' refresh is held.
-            Do While (bb OrElse Me.HoldRefresh)
+            Do While (mbolPrinting OrElse Me.HoldRefresh)
                 Application.DoEvents()
             Loop
 
-            bb = True
-            ' Marks that this call set bb, so Finally clears bb only when this call owns it.
+            mbolPrinting = True
+            ' Marks that this call set mbolPrinting, so Finally clears mbolPrinting only when this call owns it.
             bolInMTHREAD = True
 
             ' Missing keys leave the type 0 and the start row 0.
@@ -799,7 +799,7 @@ Public Class VT150
                 End Try
             End If
         Finally
-            If (bolInMTHREAD) Then bb = False
+            If (bolInMTHREAD) Then mbolPrinting = False
         End Try
 
     End Sub
@@ -853,7 +853,7 @@ Public Class VT150
 
 #Region " * * * Class Scope Variables and Events * * * "
 
-    Private bb As Boolean
+    Private mbolPrinting As Boolean
 
 #End Region
 
