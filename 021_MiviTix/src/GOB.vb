@@ -667,12 +667,11 @@ Public Class GOB
 
         Try
             ' get type of overlay currently loaded
-            Dim T As String = Me.GetType.ToString
             ' Called on the plain GOB this method only dispatches: it tries each device class in
             ' turn and returns the first device object that answers. Called on a device class it
             ' takes the Else branch and probes the serial ports itself. The test compares type
             ' names, so any subclass counts as a device.
-            If T = GetType(GOB).ToString Then
+            If Me.GetType.ToString = GetType(GOB).ToString Then
                 ' Need to determine what device it is
 
                 If (Type And OverlayTypes.PII) = OverlayTypes.PII Or Type = OverlayTypes.None Then
