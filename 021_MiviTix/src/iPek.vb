@@ -443,10 +443,9 @@ Imports MiviTix.IGOB.OverlayFonts
                                 htcVal(1) = Asc(strLocation.Substring(7, 1))
                                 htcVal(2) = Asc(strLocation.Substring(6, 1))
                                 htcVal(3) = Asc(strLocation.Substring(5, 1))
-                                Dim sngLoc As Single = BitConverter.ToSingle(htcVal, 0)
                                 ' SetLocation updates the stored value without writing it back
                                 ' to the device.
-                                SetLocation = sngLoc
+                                SetLocation = BitConverter.ToSingle(htcVal, 0)
                             End If
                         Else
                             If SendCommand(Chr(48) & Chr(1) & Chr(0) & Chr(0), 11, True, strLocation) Then
@@ -455,8 +454,7 @@ Imports MiviTix.IGOB.OverlayFonts
                                 htcVal(1) = Asc(strLocation.Substring(7, 1))
                                 htcVal(2) = Asc(strLocation.Substring(6, 1))
                                 htcVal(3) = Asc(strLocation.Substring(5, 1))
-                                Dim sngLoc As Single = BitConverter.ToSingle(htcVal, 0)
-                                SetLocation = sngLoc
+                                SetLocation = BitConverter.ToSingle(htcVal, 0)
                             End If
                         End If
                     End SyncLock
