@@ -1357,7 +1357,7 @@ Public Class MIRAVEL
                 ' the fields are 2, 3 and 4.
                 If Not bolLateral And Not bolRTC Then
 
-                    intStartCol = CInt(Row)
+                    intStartCol = Row
                     If intStartCol <= 0 Then intStartCol = 1
 
                     strLine = mobjData.PageData(intStartCol, mobjPages.Page, mobjPages.SetCount)
@@ -1507,7 +1507,7 @@ Public Class MIRAVEL
                         ' Get the data type
                         collection.Add(TypeOnly, "TYPE")
 
-                        intStartRow = CInt(Row)
+                        intStartRow = Row
                         If intStartRow <= 0 Then intStartRow = 1
 
                         strData = mobjData.PageData(intStartRow, mobjPages.Page, mobjPages.SetCount)

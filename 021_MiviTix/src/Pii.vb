@@ -1401,7 +1401,7 @@ Public Class Pii
                                     ' {C1806.
                                     strAbsoluteData = strAbsoluteData & "{C" & CInt(intCol - (strText.Length / 2)).ToString("00") & (intRow + i).ToString("00") & strText
                                 Case ((Me.mobjTitle.Position And ITitle.TextPosition.Right) = ITitle.TextPosition.Right)
-                                    strAbsoluteData = strAbsoluteData & "{C" & CInt(intCol - strText.Length).ToString("00") & (intRow + i).ToString("00") & strText
+                                    strAbsoluteData = strAbsoluteData & "{C" & (intCol - strText.Length).ToString("00") & (intRow + i).ToString("00") & strText
                                 Case Else
                                     strAbsoluteData = strAbsoluteData & "{C" & intCol.ToString("00") & (intRow + i).ToString("00") & strText
                             End Select

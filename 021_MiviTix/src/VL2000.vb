@@ -424,7 +424,7 @@ Public Class VL2000
                     ' Lines are counted back from the middle or bottom of the font's rows. With 11
                     ' rows and 3 lines, bottom gives row 8, so the lines sit on rows 8 to 10.
                     Case (mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle : intYPos = CType(CType(mobjFonts.ActiveFont, IFont).Rows / 2 - intYPos, Integer)
-                    Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom : intYPos = CType(CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intYPos, Integer)
+                    Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom : intYPos = CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intYPos
                     Case Else : intYPos = 0
                 End Select
                 If intYPos < 0 Then intYPos = 0

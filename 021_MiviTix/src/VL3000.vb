@@ -651,7 +651,7 @@ Imports System.IO.Ports
                         Case (mobjTitle.Position And ITitle.TextPosition.Middle) = ITitle.TextPosition.Middle
                             intLines = CInt((CType(mobjFonts.ActiveFont, IFont).Rows / 2) - intLines)
                         Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
-                            intLines = CInt((CType(mobjFonts.ActiveFont, IFont).Rows - 1) - intLines)
+                            intLines = (CType(mobjFonts.ActiveFont, IFont).Rows - 1) - intLines
                         Case Else
                             intLines = 0
                     End Select
@@ -709,7 +709,7 @@ Imports System.IO.Ports
                                 mobjPort.Write(strData.Substring(0, strData.IndexOf(vbCrLf)))
                             End SyncLock
                             SendSecondLevelCommand("S" & CStr(Chr(intRow + intIndex)) & CStr(Chr(Me.Column)), -1, False)
-                            strData = strData.Substring(strData.IndexOf(vbCrLf) + CStr(vbCrLf).Length)
+                            strData = strData.Substring(strData.IndexOf(vbCrLf) + vbCrLf.Length)
                             intIndex += 1
                         Loop
                     Else

@@ -798,7 +798,7 @@ Imports MiviTix.IGOB.OverlayFonts
                                 ' - 1 - 2 = 13.
                                 intRowTitle = CInt((CType(mobjFonts.ActiveFont, IFont).Rows / 2) - intRowTitle)
                             Case (mobjTitle.Position And ITitle.TextPosition.Bottom) = ITitle.TextPosition.Bottom
-                                intRowTitle = CInt(CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intRowTitle)
+                                intRowTitle = CType(mobjFonts.ActiveFont, IFont).Rows - 1 - intRowTitle
                             Case Else
                                 intRowTitle = 0
                         End Select
