@@ -758,8 +758,7 @@ Public Class ISTOSD
                 If SendCommand(READCOUNTER, 9, True, strETC) Then
                     If strETC.Length >= 9 Then
                         ' OK
-                        Dim sngLocation As Single = Val(strETC)
-                        Me.SetLocation = sngLocation
+                        Me.SetLocation = Val(strETC)
                     End If
                 End If
             End If
