@@ -426,7 +426,7 @@ Public Class [DisplayData]
         End Try
     End Function
 
-    ' Bug 2898 - new bulk add function
+    ' Bulk add function
     Public Sub BulkAdd(ByVal strBulkData As String) Implements IDisplayData.BulkAdd
         Dim arrRows() As String = Nothing
         Dim strCurrVal As String = ""
@@ -456,7 +456,7 @@ Public Class [DisplayData]
         End Try
     End Sub
 
-    ' Bug 3851 - Add a DisplayData.Clear method. Basically the same code that is in DisplayData.Dispose, except
+    ' The DisplayData.Clear method. Basically the same code that is in DisplayData.Dispose, except
     '            it raises the RowRemoveing event
     Public Sub Clear() Implements IDisplayData.Clear
         Dim currIDataRow As IDataRow = Nothing
