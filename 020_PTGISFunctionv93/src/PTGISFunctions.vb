@@ -217,8 +217,8 @@ Public Class PTGISFunctions
                 If TypeOf appROT.Item(intApp) Is IMxApplication Then
                     ' appROT lists running applications. Only entries that are IMxApplication are
                     ' searched.
-                    For intDoc = 0 To CType(appROT(intApp), IApplication).Templates.Count - 1
-                        If CType(appROT(intApp), IApplication).Templates(intDoc).ToUpper = MapPath.ToUpper Then
+                    For intDoc = 0 To appROT(intApp).Templates.Count - 1
+                        If appROT(intApp).Templates(intDoc).ToUpper = MapPath.ToUpper Then
                             objWinPos = CType(appROT(intApp), IWindowPosition)
                             objState = objWinPos.State
                             objWinPos.State = esriWindowState.esriWSMinimize 'Restore is not reliable
@@ -229,7 +229,7 @@ Public Class PTGISFunctions
                             End If
                             objWinPos = Nothing
 
-                            If Me.mbolGetDocument Then Me.mobjMapDocument = CType(CType(appROT(intApp), IApplication).Document, IMxDocument)
+                            If Me.mbolGetDocument Then Me.mobjMapDocument = CType(appROT(intApp).Document, IMxDocument)
                             Return True
                         End If
                     Next
