@@ -1014,11 +1014,11 @@ Friend Class GISMap
                 Dim rctWindow As Drawing.Rectangle = New Drawing.Rectangle( _
                      My.Settings.GISMapLastPosition, Me.Size)
                 Dim blDone As Boolean = False
-                For Each blnds As Screen In Screen.AllScreens
+                For Each scr As Screen In Screen.AllScreens
                     ' The saved position is used only if the whole window lies inside one screen's
                     ' working area. Otherwise the window is centered on the primary screen. For
                     ' example, a 1920-wide screen and a 784-wide form give X = 568.
-                    If blnds.WorkingArea.Contains(rctWindow) Then
+                    If scr.WorkingArea.Contains(rctWindow) Then
                         Me.Location = My.Settings.GISMapLastPosition
                         blDone = True
                         Exit For
