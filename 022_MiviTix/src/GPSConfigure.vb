@@ -297,9 +297,8 @@ Friend Class GPSConfigure
         If txtDataStream.InvokeRequired Then
 
             '   Do an Invoke to push the Data String into the NMEA Data Stream window.
-            Dim d As New InsertNewNMEASentenceCallback(AddressOf InsertNewNMEASentence)
             ' Invoke blocks the caller until the UI thread has inserted the sentence.
-            Me.Invoke(d, New Object() {strCommData})
+            Me.Invoke(New InsertNewNMEASentenceCallback(AddressOf InsertNewNMEASentence), New Object() {strCommData})
 
         Else
 
@@ -406,8 +405,7 @@ Friend Class GPSConfigure
     Private Sub GPSConfigure_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseClick
         ' MouseClick on the form fires only over empty form area, not over child controls.
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            Dim mouseLoc As Point = New Point(e.X, e.Y)
-            mnuPopup.Show(Me, mouseLoc)
+            mnuPopup.Show(Me, New Point(e.X, e.Y))
         End If
     End Sub
 
