@@ -39,21 +39,21 @@ Public Class HelperFunctions
             ' The format text is compared as a number. These cases must match the numbers that
             ' .Format writes.
             Select Case arr(3)
-                Case 0
+                Case VideoFormat.AVI
                     retcodec = New AVIVideo()
-                Case 1
+                Case VideoFormat.Thrivx
                     retcodec = New ThrivxVideo()
-                Case 2
+                Case VideoFormat.VitecMPEG1
                     retcodec = New VitecMPEG1Video()
-                Case 3
+                Case VideoFormat.VitecMPEG2
                     retcodec = New VitecMPEG2Video()
-                Case 4
+                Case VideoFormat.WindowsMedia
                     retcodec = New WindowsMediaVideo()
-                Case 5
+                Case VideoFormat.WebMVP8
                     retcodec = New WebMVideo()
-                Case 6
+                Case VideoFormat.MJPEG
                     retcodec = New MJPEGVideo()
-                Case 7
+                Case VideoFormat.H264
                     retcodec = New H264Video()
                 Case Else
                     Return Nothing
@@ -102,19 +102,19 @@ Public Class HelperFunctions
             End If
 
             Select Case arr(3)
-                Case 1
+                Case AudioFormat.MP3
                     retcodec = New MP3Audio()
-                Case 2
+                Case AudioFormat.Thrivx
                     retcodec = New ThrivxAudio()
-                Case 3
+                Case AudioFormat.VitecAudio
                     retcodec = New VitecAudio()
-                Case 0
+                Case AudioFormat.WAV
                     retcodec = New WavAudio()
-                Case 4
+                Case AudioFormat.WindowsMedia
                     retcodec = New WindowsMediaAudio()
-                Case 5
+                Case AudioFormat.Vorbis
                     retcodec = New VorbisAudio()
-                Case 6
+                Case AudioFormat.AAC
                     retcodec = New AACAudio()
                 Case Else
                     Return Nothing
