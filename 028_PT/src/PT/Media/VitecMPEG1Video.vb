@@ -97,8 +97,8 @@ Public Class VitecMPEG1Video
                 IEnc.LoadVideoEncoderPropertiesFromRegistry()
                 IEnc.InputTypeDefined()
 
-                Dim fltQuality As Boolean = False
-                Dim fltCustom As Boolean = False
+                Dim bolQuality As Boolean = False
+                Dim bolCustom As Boolean = False
                 Dim bolOutOfBox As Boolean = False
                 Dim bolUseHSyncFrequency As Boolean = False
                 Dim bolIsNominal As Boolean = False
@@ -110,16 +110,16 @@ Public Class VitecMPEG1Video
 
                 ' The HSync frequency and frame rate read here are not passed to
                 ' put_EncoderSetting, so they are never written back.
-                IEnc.get_EncoderSetting(fltQuality, intMaxCodecHeight, intMaxKeyFrameSpacing, sngHSyncFrequency, sngFrameRate, intQuality,
-                                        fltCustom, bolOutOfBox, bolUseHSyncFrequency, bolIsNominal)
+                IEnc.get_EncoderSetting(bolQuality, intMaxCodecHeight, intMaxKeyFrameSpacing, sngHSyncFrequency, sngFrameRate, intQuality,
+                                        bolCustom, bolOutOfBox, bolUseHSyncFrequency, bolIsNominal)
 
-                fltQuality = False
-                fltCustom = False
+                bolQuality = False
+                bolCustom = False
                 bolOutOfBox = False
                 bolUseHSyncFrequency = False
                 bolIsNominal = False
 
-                IEnc.put_EncoderSetting(fltQuality, intMaxCodecHeight, intMaxKeyFrameSpacing, intQuality, fltCustom, bolOutOfBox, bolUseHSyncFrequency, bolIsNominal)
+                IEnc.put_EncoderSetting(bolQuality, intMaxCodecHeight, intMaxKeyFrameSpacing, intQuality, bolCustom, bolOutOfBox, bolUseHSyncFrequency, bolIsNominal)
 
                 Dim wWidth As Integer = 0
                 Dim wHeight As Integer

@@ -109,16 +109,16 @@ Public Class VitecMPEG2Video
             Dim c As Boolean = 0 'MPEG 2
             Dim w As Boolean = 0 'Enable Audio AC3
 
-            Dim dblFrameSize As UInteger = 0
-            Dim dblFrameRate As UInteger = 0
-            Dim dblAspectRatio As UInteger = 0
-            Dim lngVideoFilter As Single = 0
-            Dim dblColourTemp As Single = 0
+            Dim intFrameSize As UInteger = 0
+            Dim intFrameRate As UInteger = 0
+            Dim intAspectRatio As UInteger = 0
+            Dim sngVideoFilter As Single = 0
+            Dim sngColourTemp As Single = 0
 
             ' The get and put signatures differ. Get also returns video filter and colour
             ' temperature, and it places aspect ratio after them. Keep each argument in the
             ' position its own signature expects.
-            idir.get_EncoderSetting(l, dblFrameSize, dblFrameRate, lngVideoFilter, dblColourTemp, dblAspectRatio, f, o, c, w)
+            idir.get_EncoderSetting(l, intFrameSize, intFrameRate, sngVideoFilter, sngColourTemp, intAspectRatio, f, o, c, w)
 
             ' Audio encoding is forced on and the other four flags are cleared, whatever was
             ' stored.
@@ -127,7 +127,7 @@ Public Class VitecMPEG2Video
             o = 0
             c = 0
             w = 0
-            idir.put_EncoderSetting(l, dblFrameSize, dblFrameRate, dblAspectRatio, f, o, c, w)
+            idir.put_EncoderSetting(l, intFrameSize, intFrameRate, intAspectRatio, f, o, c, w)
 
 
             Dim lngContainerFormat As Integer = 0
@@ -142,10 +142,10 @@ Public Class VitecMPEG2Video
             Dim lngBFrWt As Integer = 0
 
 
-            Dim lngEntropyMode As Boolean = 0
+            Dim bolEntropyMode As Boolean = 0
 
             'Obligatoriskt att läsa ut svar genom varje "get" += 0 räcker
-            idir.get_VideoSetting(lngContainerFormat, lngVideoOption, lngEntropyMode, lngGopFrames, w, dwNumOfABuffers, lngVideoBitrate, lngKeyFrameStrategy, lngNumBFrames, lngQuant, lngBFrWt)
+            idir.get_VideoSetting(lngContainerFormat, lngVideoOption, bolEntropyMode, lngGopFrames, w, dwNumOfABuffers, lngVideoBitrate, lngKeyFrameStrategy, lngNumBFrames, lngQuant, lngBFrWt)
 
             ' The bitrate is written as-is. The 300 to 8000 range from BitrateMinimum and
             ' BitrateMaximum is not enforced here.
