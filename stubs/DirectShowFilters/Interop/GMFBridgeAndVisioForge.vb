@@ -11,7 +11,7 @@ Namespace DirectShowFilters
     Friend Class GMFBridge
         Implements IGMFBridgeController
         Private ReadOnly mstreams As New List(Of Boolean)
-        Private mlngOffset As Double = 0
+        Private mdblOffset As Double = 0
 
         Public Sub AddStream(bVideo As Short, AllowedTypes As IGMFBridgeController.eFormatType, bDiscardUnconnected As Short) Implements IGMFBridgeController.AddStream
             mstreams.Add(bVideo <> 0)
@@ -61,7 +61,7 @@ Namespace DirectShowFilters
         Public Sub NoMoreSegments() Implements IGMFBridgeController.NoMoreSegments
         End Sub
         Public Function GetSegmentOffset() As Double Implements IGMFBridgeController.GetSegmentOffset
-            Return mlngOffset
+            Return mdblOffset
         End Function
     End Class
 
@@ -80,7 +80,7 @@ Namespace DirectShowFilters
         End Sub
         ''' <summary>Kbps, as the codec class passes it.</summary>
         Public Sub put_Bitrate(lValue As Integer) Implements IH264Encoder.put_Bitrate
-            Bitrate = CInt(lValue * 1000)
+            Bitrate = lValue * 1000
         End Sub
         Public Sub get_RateControl(ByRef pValue As rate_control) Implements IH264Encoder.get_RateControl
             pValue = mRate
