@@ -61,9 +61,9 @@ Public Class AACAudio
 
             ' Modules(0) is the main executable, so the filter file is looked for in the
             ' executable's directory.
-            Dim aacFilterPath As String = Process.GetCurrentProcess.Modules(0).FileName
+            Dim processFileName As String = Process.GetCurrentProcess.Modules(0).FileName
 
-            pnativeAAC = CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(aacFilterPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeAACEncoder).GUID, pBaseFilter)
+            pnativeAAC = CreateCOMFilterFromPath(IO.Path.Combine(IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeAACEncoder).GUID, pBaseFilter)
 
             ' If loading from the path gave no filter, the registered COM class is used instead.
             If pBaseFilter Is Nothing Then

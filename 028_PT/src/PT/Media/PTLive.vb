@@ -754,8 +754,8 @@ Public Class PTLive
                                 ' Modules(0) is the host process's executable, so filter files are
                                 ' looked for beside the program that loads this component; for COM
                                 ' clients, that is the client executable.
-                                Dim aacDLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                aacEncoderIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(aacDLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeAACEncoder).GUID, GetType(IBaseFilter), aacEncoder)
+                                Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                aacEncoderIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeAACEncoder).GUID, GetType(IBaseFilter), aacEncoder)
                                 ' When loading from the file yields nothing, the registered COM
                                 ' class is tried instead.
                                 If aacEncoder Is Nothing Then
@@ -779,8 +779,8 @@ Public Class PTLive
                             Dim h264Encoder As VisioForgeH264Encoder = Nothing
                             Dim h264EncoderIntermediate As IntPtr = IntPtr.Zero
                             Try
-                                Dim h264DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                h264EncoderIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(h264DLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeH264Encoder).GUID, GetType(IBaseFilter), h264Encoder)
+                                Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                h264EncoderIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeH264Encoder).GUID, GetType(IBaseFilter), h264Encoder)
                                 If h264Encoder Is Nothing Then
                                     h264Encoder = New VisioForgeH264Encoder
                                 End If
@@ -801,8 +801,8 @@ Public Class PTLive
                             Dim mp4Muxer As VisioForgeMuxer = Nothing
                             Dim mp4MuxerIntermediate As IntPtr = IntPtr.Zero
                             Try
-                                Dim mp4DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                mp4MuxerIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(mp4DLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeMuxer).GUID, GetType(IBaseFilter), mp4Muxer)
+                                Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                mp4MuxerIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeMuxer).GUID, GetType(IBaseFilter), mp4Muxer)
                                 If mp4Muxer Is Nothing Then
                                     mp4Muxer = New VisioForgeMuxer
                                 End If
@@ -823,8 +823,8 @@ Public Class PTLive
                             Dim RGB2YUV As VisioForgeRGB2YUV = Nothing
                             Dim RGB2YUVIntermediate As IntPtr = IntPtr.Zero
                             Try
-                                Dim RGB2YUVDLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                RGB2YUVIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(RGB2YUVDLLPath), "VisioForge_RGB2YUV.ax"), GetType(VisioForgeRGB2YUV).GUID, GetType(IBaseFilter), RGB2YUV)
+                                Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                RGB2YUVIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_RGB2YUV.ax"), GetType(VisioForgeRGB2YUV).GUID, GetType(IBaseFilter), RGB2YUV)
                                 If RGB2YUV Is Nothing Then
                                     RGB2YUV = New VisioForgeRGB2YUV
                                 End If
@@ -845,8 +845,8 @@ Public Class PTLive
                             Dim YUV2RGB As VisioForgeYUV2RGB = Nothing
                             Dim YUV2RGBIntermediate As IntPtr = IntPtr.Zero
                             Try
-                                Dim YUV2RGBDLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                YUV2RGBIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(YUV2RGBDLLPath), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, GetType(IBaseFilter), YUV2RGB)
+                                Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                YUV2RGBIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, GetType(IBaseFilter), YUV2RGB)
                                 If YUV2RGB Is Nothing Then
                                     YUV2RGB = New VisioForgeYUV2RGB
                                 End If
@@ -867,8 +867,8 @@ Public Class PTLive
                             Dim Bridge As IGMFBridgeController = Nothing
                             Dim BridgeIntermediate As IntPtr = IntPtr.Zero
                             Try
-                                Dim GMFLiveDllPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                BridgeIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(GMFLiveDllPath), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), Bridge)
+                                Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                BridgeIntermediate = FilterUtils.CreateCOMObjectFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "GMFBridge.dll"), GetType(GMFBridge).GUID, GetType(IGMFBridgeController), Bridge)
                                 If Bridge Is Nothing Then
                                     Bridge = New GMFBridge
                                 End If
@@ -1777,18 +1777,18 @@ Public Class PTLive
                         mifsWriter = CType(New FileWriter, IFileSinkFilter)
                     Case GetType(H264Video).Name
                         Try
-                            Dim h264DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                            Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
                             ' The encoder and muxer are loaded from the filter file beside the
                             ' host executable, falling back to the registered class. The returned
                             ' handle is kept until DestroyCapture.
-                            mintVideoEncoder = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(h264DLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeH264Encoder).GUID, CType(mivcVideoCodec, ICodecInternal).BaseFilter)
+                            mintVideoEncoder = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeH264Encoder).GUID, CType(mivcVideoCodec, ICodecInternal).BaseFilter)
                             If CType(mivcVideoCodec, ICodecInternal).BaseFilter Is Nothing Then
                                 CType(mivcVideoCodec, ICodecInternal).BaseFilter = New VisioForgeH264Encoder
                             End If
                             mibfVideoEncoder = CType(mivcVideoCodec, ICodecInternal).BaseFilter
 
 
-                            mintMuxer = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(h264DLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeMuxer).GUID, mibfMuxer)
+                            mintMuxer = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeMuxer).GUID, mibfMuxer)
                             If mibfMuxer Is Nothing Then
                                 mibfMuxer = New VisioForgeMuxer
                             End If
@@ -1952,8 +1952,8 @@ Public Class PTLive
                         End If
                     Case GetType(AACAudio).Name
                         Try
-                            Dim h264DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                            mintAudioEncoder = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(h264DLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeAACEncoder).GUID, CType(miacAudioCodec, ICodecInternal).BaseFilter)
+                            Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                            mintAudioEncoder = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeAACEncoder).GUID, CType(miacAudioCodec, ICodecInternal).BaseFilter)
                             If CType(miacAudioCodec, ICodecInternal).BaseFilter Is Nothing Then
                                 CType(miacAudioCodec, ICodecInternal).BaseFilter = New VisioForgeAACEncoder
                             End If
@@ -1962,7 +1962,7 @@ Public Class PTLive
                             ' With H264 video the MP4 muxer already exists and is shared.
                             ' Audio-only AAC creates the muxer here.
                             If mibfMuxer Is Nothing Then
-                                mintMuxer = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(h264DLLPath), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeMuxer).GUID, mibfMuxer)
+                                mintMuxer = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_MP4_Filters.ax"), GetType(VisioForgeMuxer).GUID, mibfMuxer)
                                 If mibfMuxer Is Nothing Then
                                     mibfMuxer = New VisioForgeMuxer
                                 End If
@@ -2607,8 +2607,8 @@ Public Class PTLive
                     Dim useddeinterlace As Boolean = False
 
                     Try
-                        Dim DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                        mintDeinterlace = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPath), "DeinterlaceAdvanced.ax"), GetType(DeinterlaceFilter).GUID, mibfDeinterlace)
+                        Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                        mintDeinterlace = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "DeinterlaceAdvanced.ax"), GetType(DeinterlaceFilter).GUID, mibfDeinterlace)
                         If mibfDeinterlace Is Nothing Then
                             mibfDeinterlace = New DeinterlaceFilter
                         End If
@@ -2657,8 +2657,8 @@ Public Class PTLive
                     Dim usedYUV2RGB1 As Boolean = False
 
                     Try
-                        Dim DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                        mintYUVRGB1 = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPath), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, mibfYUVRGB1)
+                        Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                        mintYUVRGB1 = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, mibfYUVRGB1)
 
                         If mibfYUVRGB1 Is Nothing Then
                             mibfYUVRGB1 = New VisioForgeYUV2RGB
@@ -2775,8 +2775,8 @@ Public Class PTLive
                         Select Case True
                             Case TypeOf mivcVideoCodec Is H264Video
                                 Try
-                                    Dim DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                                    mRGBYUV = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPath), "VisioForge_RGB2YUV.ax"), GetType(VisioForgeRGB2YUV).GUID, mibfRGB2YUV)
+                                    Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                                    mRGBYUV = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_RGB2YUV.ax"), GetType(VisioForgeRGB2YUV).GUID, mibfRGB2YUV)
                                     If mibfRGB2YUV Is Nothing Then
                                         mibfRGB2YUV = New VisioForgeRGB2YUV
                                     End If
@@ -3331,8 +3331,8 @@ Public Class PTLive
                 Dim usedYUV2RGB2 As Boolean = False
 
                 Try
-                    Dim DLLPath As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
-                    mintYUVRGB2 = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(DLLPath), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, mibfYUVRGB2)
+                    Dim processFileName As String = System.Diagnostics.Process.GetCurrentProcess().Modules(0).FileName
+                    mintYUVRGB2 = FilterUtils.CreateCOMFilterFromPath(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(processFileName), "VisioForge_YUV2RGB.ax"), GetType(VisioForgeYUV2RGB).GUID, mibfYUVRGB2)
 
                     If mibfYUVRGB2 Is Nothing Then
                         mibfYUVRGB2 = New VisioForgeYUV2RGB
