@@ -139,8 +139,7 @@ Namespace PT.Media
             End Get
             Set(ByVal value As String)
                 ' Ignored while transcoding, as with the codec properties.
-                Dim s As IPTTranscode.TranscodingState = State
-                Select Case s
+                Select Case State
                     Case IPTTranscode.TranscodingState.Idle
                         mstrDestinationPath = value
                     Case IPTTranscode.TranscodingState.Transcoding
@@ -154,8 +153,7 @@ Namespace PT.Media
             End Get
             Set(ByVal value As String)
                 ' Ignored while transcoding, as with the codec properties.
-                Dim s As IPTTranscode.TranscodingState = State
-                Select Case s
+                Select Case State
                     Case IPTTranscode.TranscodingState.Idle
                         mstrSourcePath = value
                     Case IPTTranscode.TranscodingState.Transcoding
@@ -193,8 +191,7 @@ Namespace PT.Media
 
         Public Function CancelTranscode() As Boolean Implements IPTTranscode.CancelTranscode
             Try
-                Dim s As IPTTranscode.TranscodingState = State
-                Select Case s
+                Select Case State
                     Case IPTTranscode.TranscodingState.Idle
                         Return False
                     Case IPTTranscode.TranscodingState.Transcoding
@@ -234,8 +231,7 @@ Namespace PT.Media
 
         Public Function CompleteTranscode() As Boolean Implements IPTTranscode.CompleteTranscode
             Try
-                Dim s As IPTTranscode.TranscodingState = State
-                Select Case s
+                Select Case State
                     Case IPTTranscode.TranscodingState.Idle
                         ' Nothing is running, so there is nothing left to finish and this counts
                         ' as success. CancelTranscode returns False in the same state.
