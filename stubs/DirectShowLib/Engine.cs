@@ -408,8 +408,7 @@ namespace DirectShowLib.Engine
                         pin.DeliverEndOfStream();
                         break;
                     }
-                    long t = fmt.Video ? start + n * frameTicks : start + n * frameTicks;
-                    if (!fmt.Video) t = start + (long)(n * 1000000L);
+                    long t = start + n * frameTicks;
                     n++;
                     bool paced = live || (owner.Graph != null && owner.Graph.Renders);
                     if (paced && owner.State == FilterState.Running)

@@ -50,7 +50,7 @@ namespace DirectShowLib
             foreach (var p in new[] { vpump, apump }) if (p != null) { if (State != FilterState.Stopped && Connected(p)) p.Start(position); else p.Position = position; }
         }
         bool Connected(StreamPump p) { return p == vpump ? vpin.Peer != null : apin.Peer != null; }
-        void StartPumps() { foreach (var p in new[] { vpump, apump }) if (p != null && Connected(p) && !p.Alive) p.Start(p.Position >= Duration && Duration > 0 ? p.Position : p.Position); }
+        void StartPumps() { foreach (var p in new[] { vpump, apump }) if (p != null && Connected(p) && !p.Alive) p.Start(p.Position); }
         public override void OnRun() { StartPumps(); if (vpump != null) vpump.Wake(); if (apump != null) apump.Wake(); }
         public override void OnPause() { StartPumps(); }
         public override void OnStop() { foreach (var p in new[] { vpump, apump }) if (p != null) { long pos = p.Position; p.Stop(); p.Position = pos; } }
