@@ -456,7 +456,7 @@ Namespace ADODB
             JetType = JetSchema.TypeOfDecl(Convert.ToString(schema("DataTypeName")))
             ' The declared size (TEXT(50)) comes as ColumnSize; a text without one is a memo.
             Dim size As Integer = If(TypeOf schema("ColumnSize") Is Integer, CInt(schema("ColumnSize")), 0)
-            If JetType.Code = 203 AndAlso size > 0 AndAlso size < 65536 Then JetType.Code = 202 : JetType.Size = size : JetType.IsLong = False
+            If JetType.Code = DataTypeEnum.adLongVarWChar AndAlso size > 0 AndAlso size < 65536 Then JetType.Code = DataTypeEnum.adVarWChar : JetType.Size = size : JetType.IsLong = False
             AllowNull = Not (TypeOf schema("AllowDBNull") Is Boolean) OrElse CBool(schema("AllowDBNull"))
             IsKey = TypeOf schema("IsKey") Is Boolean AndAlso CBool(schema("IsKey"))
             IsAutoIncrement = TypeOf schema("IsAutoIncrement") Is Boolean AndAlso CBool(schema("IsAutoIncrement"))
@@ -503,13 +503,13 @@ Namespace ADODB
         Public ReadOnly Property DefinedSize As Integer Implements Field.DefinedSize
             Get
                 Select Case JetType.Code
-                    Case 202 : Return JetType.Size
-                    Case 203, 205 : Return 536870910
-                    Case 2, 11 : Return 2
-                    Case 17 : Return 1
-                    Case 3, 4 : Return 4
-                    Case 72 : Return 16
-                    Case 131 : Return 19
+                    Case DataTypeEnum.adVarWChar : Return JetType.Size
+                    Case DataTypeEnum.adLongVarWChar, DataTypeEnum.adLongVarBinary : Return 536870910
+                    Case DataTypeEnum.adSmallInt, DataTypeEnum.adBoolean : Return 2
+                    Case DataTypeEnum.adUnsignedTinyInt : Return 1
+                    Case DataTypeEnum.adInteger, DataTypeEnum.adSingle : Return 4
+                    Case DataTypeEnum.adGUID : Return 16
+                    Case DataTypeEnum.adNumeric : Return 19
                     Case Else : Return 8
                 End Select
             End Get
@@ -519,7 +519,7 @@ Namespace ADODB
             Get
                 Dim a As FieldAttributeEnum = If(_rs.Updatable AndAlso Not IsAutoIncrement, FieldAttributeEnum.adFldUpdatable, 0)
                 If AllowNull Then a = a Or FieldAttributeEnum.adFldIsNullable Or FieldAttributeEnum.adFldMayBeNull
-                If JetType.IsLong Then a = a Or FieldAttributeEnum.adFldLong Else If JetType.Code <> 202 Then a = a Or FieldAttributeEnum.adFldFixed
+                If JetType.IsLong Then a = a Or FieldAttributeEnum.adFldLong Else If JetType.Code <> DataTypeEnum.adVarWChar Then a = a Or FieldAttributeEnum.adFldFixed
                 If IsKey Then a = a Or FieldAttributeEnum.adFldKeyColumn
                 Return a
             End Get

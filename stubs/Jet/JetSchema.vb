@@ -28,38 +28,38 @@ Friend Module JetSchema
         If args.Length > 0 Then Integer.TryParse(args(0).Trim(), n1)
         Select Case name
             Case "INT", "INTEGER", "LONG", "MEDIUMINT", "INT4", "COUNTER", "AUTOINCREMENT"
-                t.Code = 3 : t.Precision = 10
+                t.Code = ADODB.DataTypeEnum.adInteger : t.Precision = 10
             Case "BIGINT", "INT8"
-                t.Code = 20 : t.Precision = 19
+                t.Code = ADODB.DataTypeEnum.adBigInt : t.Precision = 19
             Case "SMALLINT", "SHORT", "INT2"
-                t.Code = 2 : t.Precision = 5
+                t.Code = ADODB.DataTypeEnum.adSmallInt : t.Precision = 5
             Case "TINYINT", "BYTE"
-                t.Code = 17 : t.Precision = 3
+                t.Code = ADODB.DataTypeEnum.adUnsignedTinyInt : t.Precision = 3
             Case "BIT", "BOOL", "BOOLEAN", "YESNO", "LOGICAL"
-                t.Code = 11 : t.Size = 2
+                t.Code = ADODB.DataTypeEnum.adBoolean : t.Size = 2
             Case "SINGLE"
-                t.Code = 4 : t.Precision = 7
+                t.Code = ADODB.DataTypeEnum.adSingle : t.Precision = 7
             Case "REAL", "FLOAT", "DOUBLE", "NUMBER"
-                t.Code = 5 : t.Precision = 15
+                t.Code = ADODB.DataTypeEnum.adDouble : t.Precision = 15
             Case "MONEY", "CURRENCY", "SMALLMONEY"
-                t.Code = 6 : t.Precision = 19 : t.Scale = 4
+                t.Code = ADODB.DataTypeEnum.adCurrency : t.Precision = 19 : t.Scale = 4
             Case "DECIMAL", "NUMERIC"
-                t.Code = 131 : t.Precision = If(n1 > 0, n1, 18)
+                t.Code = ADODB.DataTypeEnum.adNumeric : t.Precision = If(n1 > 0, n1, 18)
                 If args.Length > 1 Then Integer.TryParse(args(1).Trim(), t.Scale)
             Case "DATETIME", "DATE", "TIME", "TIMESTAMP", "SMALLDATETIME"
-                t.Code = 7
+                t.Code = ADODB.DataTypeEnum.adDate
             Case "GUID", "UNIQUEIDENTIFIER"
-                t.Code = 72 : t.Size = 16
+                t.Code = ADODB.DataTypeEnum.adGUID : t.Size = 16
             Case "BLOB", "IMAGE", "BINARY", "VARBINARY", "LONGBINARY", "OLEOBJECT", "GENERAL"
-                t.Code = 205 : t.IsLong = True
+                t.Code = ADODB.DataTypeEnum.adLongVarBinary : t.IsLong = True
             Case "TEXT", "MEMO", "NTEXT", "CLOB", "LONGTEXT", "LONGCHAR", "NOTE"
                 If n1 > 0 AndAlso name = "TEXT" Then
-                    t.Code = 202 : t.Size = n1
+                    t.Code = ADODB.DataTypeEnum.adVarWChar : t.Size = n1
                 Else
-                    t.Code = 203 : t.IsLong = True
+                    t.Code = ADODB.DataTypeEnum.adLongVarWChar : t.IsLong = True
                 End If
             Case Else
-                t.Code = 202 : t.Size = If(n1 > 0, n1, 255)
+                t.Code = ADODB.DataTypeEnum.adVarWChar : t.Size = If(n1 > 0, n1, 255)
         End Select
         Return t
     End Function
@@ -67,19 +67,19 @@ Friend Module JetSchema
     ''' <summary>The Jet type name for an ADO type code, for DDL.</summary>
     Friend Function DeclOfType(code As Integer, size As Integer, precision As Integer, scale As Integer) As String
         Select Case code
-            Case 2 : Return "SMALLINT"
-            Case 3, 19 : Return "INT"
-            Case 20, 21 : Return "BIGINT"
-            Case 16, 17 : Return "TINYINT"
-            Case 4 : Return "SINGLE"
-            Case 5 : Return "DOUBLE"
-            Case 6 : Return "MONEY"
-            Case 14, 131, 139 : Return "DECIMAL(" & If(precision > 0, precision, 18) & "," & scale & ")"
-            Case 11 : Return "BIT"
-            Case 7, 133, 134, 135 : Return "DATETIME"
-            Case 72 : Return "GUID"
-            Case 128, 204, 205 : Return "BLOB"
-            Case 201, 203 : Return "TEXT"
+            Case ADODB.DataTypeEnum.adSmallInt : Return "SMALLINT"
+            Case ADODB.DataTypeEnum.adInteger, ADODB.DataTypeEnum.adUnsignedInt : Return "INT"
+            Case ADODB.DataTypeEnum.adBigInt, ADODB.DataTypeEnum.adUnsignedBigInt : Return "BIGINT"
+            Case ADODB.DataTypeEnum.adTinyInt, ADODB.DataTypeEnum.adUnsignedTinyInt : Return "TINYINT"
+            Case ADODB.DataTypeEnum.adSingle : Return "SINGLE"
+            Case ADODB.DataTypeEnum.adDouble : Return "DOUBLE"
+            Case ADODB.DataTypeEnum.adCurrency : Return "MONEY"
+            Case ADODB.DataTypeEnum.adDecimal, ADODB.DataTypeEnum.adNumeric, ADODB.DataTypeEnum.adVarNumeric : Return "DECIMAL(" & If(precision > 0, precision, 18) & "," & scale & ")"
+            Case ADODB.DataTypeEnum.adBoolean : Return "BIT"
+            Case ADODB.DataTypeEnum.adDate, ADODB.DataTypeEnum.adDBDate, ADODB.DataTypeEnum.adDBTime, ADODB.DataTypeEnum.adDBTimeStamp : Return "DATETIME"
+            Case ADODB.DataTypeEnum.adGUID : Return "GUID"
+            Case ADODB.DataTypeEnum.adBinary, ADODB.DataTypeEnum.adVarBinary, ADODB.DataTypeEnum.adLongVarBinary : Return "BLOB"
+            Case ADODB.DataTypeEnum.adLongVarChar, ADODB.DataTypeEnum.adLongVarWChar : Return "TEXT"
             Case Else : Return "VARCHAR(" & If(size > 0, size, 255) & ")"
         End Select
     End Function
@@ -176,16 +176,16 @@ Friend Module JetSchema
                 If Not IsDBNull(c.DefaultValue) Then row("COLUMN_DEFAULT") = c.DefaultValue.ToString()
                 row("IS_NULLABLE") = Not c.NotNull AndAlso c.PkOrdinal = 0
                 ' Jet reports text and memo alike as WChar; a memo has no maximum length.
-                row("DATA_TYPE") = If(t.Code = 202 OrElse t.Code = 203, 130, t.Code)
+                row("DATA_TYPE") = If(t.Code = ADODB.DataTypeEnum.adVarWChar OrElse t.Code = ADODB.DataTypeEnum.adLongVarWChar, ADODB.DataTypeEnum.adWChar, t.Code)
                 row("COLUMN_FLAGS") = If(t.IsLong, &H80, 0) Or If(row("IS_NULLABLE"), &H60, 0) Or If(t.Size > 0 AndAlso Not t.IsLong, &H10, 0)
-                If t.Code = 202 OrElse t.Code = 203 Then
+                If t.Code = ADODB.DataTypeEnum.adVarWChar OrElse t.Code = ADODB.DataTypeEnum.adLongVarWChar Then
                     row("CHARACTER_MAXIMUM_LENGTH") = If(t.IsLong, 0, t.Size)
                     row("CHARACTER_OCTET_LENGTH") = If(t.IsLong, 0, t.Size * 2)
-                ElseIf t.Code = 205 Then
+                ElseIf t.Code = ADODB.DataTypeEnum.adLongVarBinary Then
                     row("CHARACTER_MAXIMUM_LENGTH") = 0
                 End If
                 If t.Precision > 0 Then row("NUMERIC_PRECISION") = t.Precision
-                If t.Code = 131 OrElse t.Code = 6 Then row("NUMERIC_SCALE") = CShort(t.Scale)
+                If t.Code = ADODB.DataTypeEnum.adNumeric OrElse t.Code = ADODB.DataTypeEnum.adCurrency Then row("NUMERIC_SCALE") = CShort(t.Scale)
                 dt.Rows.Add(row)
             Next
         Next
