@@ -340,7 +340,6 @@ Partial Public Class MACPHeader
                     Case Else
                         ' Only columns not listed above reach this branch.
                         If objRSFields Is Nothing = False Then
-                            ' A State of 1 is adStateOpen.
                             If objRSFields.State = ADODB.ObjectStateEnum.adStateOpen Then
                                 Try
                                     ' Find searches forward from the current record, so the cursor

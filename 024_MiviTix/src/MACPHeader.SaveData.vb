@@ -54,8 +54,7 @@ Partial Public Class MACPHeader
             ' below turns that into a silent return.
             If Not Params(0).GetType.Equals(GetType(RecordsetClass)) Then Return Nothing
             rec = DirectCast(Params(0), ADODB.Recordset)
-            ' 1 is adStateOpen. A closed recordset cannot take field writes, so the call returns
-            ' without touching it.
+            ' A closed recordset cannot take field writes, so the call returns without touching it.
             If rec.State <> ADODB.ObjectStateEnum.adStateOpen Then Return Nothing
             With rec
                 ' Every case matches on the exact runtime type, so a subclass of these controls

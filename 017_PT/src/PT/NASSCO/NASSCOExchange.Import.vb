@@ -398,14 +398,14 @@ VBErrorHandler:
 
                 End Select
 
-                ' State 1 means open; the lateral case below 4.4 never opens rs.
+                ' The lateral case below 4.4 never opens rs.
                 If rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
                 rs = Nothing
             End If
 
         Catch ex As Exception
             ' The exception is shown but not rethrown, so the caller carries on.
-            MessageBox.Show(ex.Message.ToString)
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
     ''' <summary>

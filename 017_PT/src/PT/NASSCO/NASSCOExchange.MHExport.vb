@@ -437,7 +437,7 @@ Err_Handler:
             Case -2147352571  'Value not compatible
                 strErrorTitle = "The Inspection [" & mstrInspectionName & "] contains an incident with invalid PACP data: "
 
-                ' The field is read only while the details recordset is open (state 1).
+                ' The field is read only while the details recordset is open.
                 ' strFieldName is set before each copy so this message can name the source field.
                 If RSPT.State = ADOR.ObjectStateEnum.adStateOpen Then
                     If IsDBNull(RSPT.Fields(strFieldName).Value) Then

@@ -145,8 +145,8 @@ Partial Public Class NASSCOValidate
         End Try
 
 
-        ' A State of 1 means open. If either the source or the target inspection table failed to
-        ' open, nothing is copied, but the compliance checks at the end still run.
+        ' If either the source or the target inspection table failed to open, nothing
+        ' is copied, but the compliance checks at the end still run.
         If rsManhole.State = ADOR.ObjectStateEnum.adStateOpen And rsManhole2.State = ADOR.ObjectStateEnum.adStateOpen Then
             Try
                 Do While Not rsManhole.EOF

@@ -218,7 +218,7 @@ Module General
         scMPEGFilterFieldItems = New System.Collections.Specialized.StringCollection
         If File.Exists(DBPath) Then
             conADO = ConnectionADO(DBPath, True)
-            ' State 1 is adStateOpen; ConnectionADO hands back an unopened connection on failure.
+            ' ConnectionADO hands back an unopened connection on failure.
             If (conADO.State = ADODB.ObjectStateEnum.adStateOpen) Then
                 rs = New ADOR.Recordset
                 ' MHRun has no filter variable, so it always yields an empty list.

@@ -172,8 +172,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             NETLog.LogCustom(ex.ToString, 0)
         Finally
-            ' State 1 is adStateOpen. A row left in add mode by an early exit is cancelled before
-            ' Close.
+            ' A row left in add mode by an early exit is cancelled before Close.
             If (rsAttachments_Dest IsNot Nothing) AndAlso (rsAttachments_Dest.State = ADOR.ObjectStateEnum.adStateOpen) Then
                 If rsAttachments_Dest.EditMode = ADOR.EditModeEnum.adEditAdd Then
                     rsAttachments_Dest.CancelUpdate()

@@ -247,9 +247,8 @@ Partial Public Class frmMain
                                 NETLog.LogFlow("" & objLI.Name & " could not be opened" & vbCrLf & excp.ToString, NETLog.enuCommonEvent.ceNA, 0)
                             End Try
 
-                            ' State 1 means open. When the inspection database could not be
-                            ' opened, the library compare is skipped and the library status keeps
-                            ' its earlier value.
+                            ' When the inspection database could not be opened, the library compare
+                            ' is skipped and the library status keeps its earlier value.
                             If conInspection.State = ADODB.ObjectStateEnum.adStateOpen Then
                                 'For each Table, get the data and compare to the library to assign a status
                                 objRs_Library = New ADOR.Recordset

@@ -556,7 +556,7 @@ Public Class frmOptions
             Trace.WriteLine(ex.Message)
 
         Finally
-            ' State 1 is adStateOpen; closing a recordset that was never opened would throw.
+            ' Closing a recordset that was never opened would throw.
             If rs IsNot Nothing AndAlso rs.State = ADOR.ObjectStateEnum.adStateOpen Then rs.Close()
             rs = Nothing
 
