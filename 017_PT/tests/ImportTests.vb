@@ -173,14 +173,7 @@ Public Class ImportTests
         Dim mdb = Path.Combine(dir, "Out.mdb")
         Dim ptl = NewLibrary(dir)
         Dim shown As New List(Of String)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility AndAlso Not TypeOf d Is PT.BRAREZA.PTAdminCode)
-                               If dlg Is Nothing Then Return
-                               shown.Add(dlg.GetType().Name)
-                               dlg.DialogResult = DialogResult.OK
-                           End Sub
-        t.Start()
+        Dim t = OkEachDialog(shown)
         Using f As New NASSCOUtility
             f.Show()
             Application.DoEvents()
@@ -214,14 +207,7 @@ Public Class ImportTests
                   "UPDATE LACP_Conditions SET Clock_At_From = NULL WHERE LACP_Code = 'CL'")
         Dim ptl = NewLibrary(dir)
         Dim shown As New List(Of String)
-        Dim t As New Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility AndAlso Not TypeOf d Is PT.BRAREZA.PTAdminCode)
-                               If dlg Is Nothing Then Return
-                               shown.Add(dlg.GetType().Name)
-                               dlg.DialogResult = DialogResult.OK
-                           End Sub
-        t.Start()
+        Dim t = OkEachDialog(shown)
         Using f As New NASSCOUtility
             f.Show()
             Application.DoEvents()
@@ -238,6 +224,19 @@ Public Class ImportTests
         Assert.Equal({"ImportWarning"}, shown.ToArray())
         Assert.Contains("The code [CL] at 5.0", File.ReadAllText(Path.Combine(Path.GetTempPath(), "NASSCODataValidation.log")))
     End Sub
+
+    ' Answers OK to each dialog the utility opens (not the utility or its admin codes) and notes its type.
+    Private Shared Function OkEachDialog(shown As List(Of String)) As Timer
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(d) d.Visible AndAlso Not TypeOf d Is NASSCOUtility AndAlso Not TypeOf d Is PT.BRAREZA.PTAdminCode)
+                               If dlg Is Nothing Then Return
+                               shown.Add(dlg.GetType().Name)
+                               dlg.DialogResult = DialogResult.OK
+                           End Sub
+        t.Start()
+        Return t
+    End Function
 
     Private Shared Sub WaitFor(done As Func(Of Boolean))
         Dim t = Now
