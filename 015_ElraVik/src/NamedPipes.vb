@@ -109,7 +109,7 @@ Public Class NamedPipes
                     Dim sid As SecurityIdentifier
                     Dim AccessRule As PipeAccessRule
                     PipeSecurity = New PipeSecurity
-                    sid = New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)
+                    sid = If(Environment.OSVersion.Platform = PlatformID.Win32NT, WindowsIdentity.GetCurrent().User, New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing)) ' only this user; Mono's WindowsIdentity has no User and Mono takes no pipe ACL
                     AccessRule = New PipeAccessRule(sid, PipeAccessRights.ReadWrite, AccessControlType.Allow)
                     sid = Nothing
                     PipeSecurity.AddAccessRule(AccessRule)
