@@ -152,7 +152,7 @@ Friend Class GISMap
                         Dim id As Integer = idIds.Next
                         ' IEnumIDs.Next returns -1 once the IDs are exhausted, which ends the
                         ' loop.
-                        While id > 0
+                        While id <> -1
                             Dim qf As IQueryFilter = New QueryFilter
                             qf.SubFields = "*"
                             qf.WhereClause = flyrSelect.SelectionSet.Target.OIDFieldName & " = " & id
