@@ -275,6 +275,21 @@ Public Class PTGISMapTests
         Assert.Empty(Search(map, "Pipes", "<All Fields>", "it's", exact:=True))
     End Sub
 
+    ' A shapefile numbers its features from 0: the first one is listed with the others.
+    <Fact>
+    Public Sub Search_ListsFeaturesNumberedFromZero()
+        Dim shapes As String = Path.Combine(Path.GetDirectoryName(Mxd), customer & ".mxd")
+        Dim text As String = File.ReadAllText(Mxd)
+        For i As Integer = 1 To 4
+            text = text.Replace("<Feature MHID=""MH-10" & i, "<Feature OBJECTID=""" & (i - 1) & """ MHID=""MH-10" & i)
+        Next
+        File.WriteAllText(shapes, text)
+        Dim map As Form = Open()
+        maps(0).MXDFile = shapes
+        Assert.Equal({"Selected Item 1", "Selected Item 2", "Selected Item 3", "Selected Item 4"}, Search(map, "Manholes", "<All Fields>", "MH-10"))
+        Assert.Equal("Manhole ID = MH-101", Value(map, 0, "Manhole ID"))
+    End Sub
+
     <Fact>
     Public Sub FieldMapping_SavesLinksAndHeading_ReloadsAndUnlinks()
         Dim map As Form = Open()
