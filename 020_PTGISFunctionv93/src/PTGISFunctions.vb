@@ -55,7 +55,7 @@ Public Class PTGISFunctions
     'Highlighting will continue until another feature is selected or the screen is refreshed.
     'The Zoom Level should be an integer and greater or equal to 1000 and less than or equal to 100,000. If Zoom Level is missing, it defaults to 1000.
     Public Function LocateFeatures(ByVal MapPath As String, ByVal LayerNames As String, ByVal WhereClause As String, ByVal ZoomLevel As Single) As Boolean Implements IPTGISFunctions.LocateFeatures
-        Dim objEnumSelFeature As IEnumFeature
+        Dim objEnumSelFeature As IEnumIDs
         Dim objFeature As IFeature
         Dim objEnvelope As ESRI.ArcGIS.Geometry.IEnvelope
         Dim objQFilter As IQueryFilter
@@ -95,7 +95,7 @@ Public Class PTGISFunctions
 
             'Set up the expression and get active view of map
             objAV = Me.mobjMapDocument.FocusMap
-            Me.mobjMapDocument.FocusMap.ClearSelection() 'FeatureSelection below must hold only this call's features
+            Me.mobjMapDocument.FocusMap.ClearSelection() 'a layer's SelectionSet below must hold only this call's features
             objAV.ScreenDisplay.DisplayTransformation.ToMapPoint(0, 0).Envelope.Expand(mobjMapDocument.SearchTolerance, mobjMapDocument.SearchTolerance, False)
 
             'loop through each layer name
@@ -130,8 +130,8 @@ Public Class PTGISFunctions
                             Catch ex As Exception
                             End Try
 
-                            'Return the selected features for this layer
-                            objEnumSelFeature = mobjMapDocument.FocusMap.FeatureSelection
+                            'Return the IDs of the selected features for this layer
+                            objEnumSelFeature = objFeatureSelection.SelectionSet.IDs
                             objEnumSelFeature.Reset()
 
                             'Get the envelope around the selected feature
@@ -140,7 +140,8 @@ Public Class PTGISFunctions
                             ' (0,0)-(10,10) and (5,-2)-(20,8) give (0,-2)-(20,10).
                             For i = 0 To objFeatureSelection.SelectionSet.Count - 1
                                 If objFeatureSelection.SelectionSet.Count > 0 Then bolFoundFeature = True
-                                objFeature = objEnumSelFeature.Next
+                                objQFilter.WhereClause = pFLayer.FeatureClass.OIDFieldName & " = " & objEnumSelFeature.Next
+                                objFeature = pFLayer.FeatureClass.Search(objQFilter, False).NextFeature
                                 If i = 0 Then
                                     objEnvelope = objFeature.Shape.Envelope
                                 Else
