@@ -22,8 +22,8 @@ Public Class PTGISFunctionsTests
         Return Nothing
     End Function
 
-    ' Runs LocateFeatures, closing the message box it shows; caption gets that box's caption.
-    Private Function Locate(ByVal layers As String, ByVal where As String, ByVal zoom As Single, ByRef caption As String) As Boolean
+    ' Runs LocateFeatures (on document, default the sample), closing the message box it shows; caption gets that box's caption.
+    Private Function Locate(ByVal layers As String, ByVal where As String, ByVal zoom As Single, ByRef caption As String, Optional ByVal document As String = Nothing) As Boolean
         Dim shown As String = Nothing
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
@@ -33,7 +33,7 @@ Public Class PTGISFunctionsTests
                                End Sub
         timer.Start()
         Try
-            Return gis.LocateFeatures(mapPath, layers, where, zoom)
+            Return gis.LocateFeatures(If(document, mapPath), layers, where, zoom)
         Finally
             timer.Dispose()
             caption = shown
@@ -94,6 +94,25 @@ Public Class PTGISFunctionsTests
         Assert.True(Locate(layers, where, zoom, caption))
         Assert.Null(caption)
         AssertView(RunningMap(mapPath), x, y, scale)
+    End Sub
+
+    ' Layers that share a field: each named layer zooms to its own features, so the last one,
+    ' Pipes, sets the view, not the manhole that Manholes selected before it.
+    <Fact>
+    Public Sub LocateFeatures_SeveralLayersEachZoomToTheirOwnFeatures()
+        Dim document As String = Path.Combine(Path.GetTempPath(), "Locate-" & Guid.NewGuid().ToString("N") & ".mxd")
+        File.WriteAllText(document, "<MapDocument><Map>" &
+                          "<FeatureLayer name=""Manholes""><Field name=""FACILITYID"" type=""String""/><Feature FACILITYID=""F-1"" shape=""1000 1000""/></FeatureLayer>" &
+                          "<FeatureLayer name=""Pipes""><Field name=""FACILITYID"" type=""String""/><Feature FACILITYID=""F-1"" shape=""1100 1000, 1200 1050""/></FeatureLayer>" &
+                          "</Map></MapDocument>")
+        Try
+            Dim caption As String = Nothing
+            Assert.True(Locate("Manholes;Pipes", "FACILITYID = 'F-1'", 1000, caption, document))
+            Assert.Null(caption)
+            AssertView(RunningMap(document), 1150, 1025, 1000)
+        Finally
+            File.Delete(document)
+        End Try
     End Sub
 
     <Theory>
