@@ -167,9 +167,8 @@ Partial Public Class frmMain
 
         ' Age is whole days since the staging folder was created, and the test is strict: with
         ' DeleteAfter = 7, a 7-day-old folder is kept and an 8-day-old one is deleted. This runs
-        ' whether or not the copy succeeded, and it deletes the staging folder, not the archive
-        ' copy.
-        If My.Settings.AutoDelete And Not mbTransferDisabled Then
+        ' only when the copy succeeded, and it deletes the staging folder, not the archive copy.
+        If My.Settings.AutoDelete And Not mbTransferDisabled And blnSuccess Then
             If lngFolderAge > lngDaysToDelete Then
                 NETLog.LogCustom("Preparing to delete directory " & objInspDir.Name & " because it is older than " & lngDaysToDelete & " days; ensuring all folder contents are writable.", 0)
                 Dim objInspFile As FileInfo = Nothing
