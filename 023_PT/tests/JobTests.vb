@@ -200,6 +200,35 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Transfer_AutoDeleteKeepsAnOldInspectionThatWasNotArchived()
+        ' Two staging paths each hold an eight-day-old MH1_MH2; with Leave, only the first is archived.
+        Dim root As String = NewRoot()
+        MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
+        Directory.Move(Path.Combine(root, "Staging"), Path.Combine(root, "StagingA"))
+        Dim other As String = MakeInspection(root, "MH1_MH2", "MH9", "MH10", 9)
+        For Each folder As String In {Path.Combine(root, "StagingA", "MH1_MH2"), Path.GetDirectoryName(other)}
+            Directory.SetLastWriteTime(folder, DateTime.Now.AddDays(-8))
+        Next
+        Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
+        Dim f As frmMain = NewForm(libFile, Path.Combine(root, "Archive"), Path.Combine(root, "StagingA"))
+        Try
+            f.lvwStagingPaths.Items.Add(Path.Combine(root, "Staging"), Path.Combine(root, "Staging"), "").Checked = True
+            Global.My.MySettings.Default.TransferBehavior = General.TransferBehavior.Leave
+            Global.My.MySettings.Default.AutoDelete = True
+            Global.My.MySettings.Default.DeleteAfter = 7
+            Find(f)
+            f.cmdCopy.PerformClick()
+            Pump(Function() Not f.wrkProcess.IsBusy AndAlso Not CBool(GetField(f, "mbInProcess")))
+            Assert.Equal(1L, CLng(Scalar(libFile, "SELECT COUNT(*) FROM Runs")))
+            Dim archived As String = CStr(Scalar(libFile, "SELECT Upstream_MH FROM Runs"))
+            Dim notArchived As String = If(archived = "MH1", other, Path.Combine(root, "StagingA", "MH1_MH2", "NASSCOv6.ptd"))
+            Assert.True(File.Exists(notArchived))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CreateLibraryFromStaging()
         Dim root As String = NewRoot()
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
