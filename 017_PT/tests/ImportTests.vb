@@ -136,7 +136,9 @@ Public Class ImportTests
         Dim mdb = ExchangeFile(dir, False)
         Dim video = Path.Combine(dir, "run1.mpg")
         File.WriteAllText(video, "video")
+        ' Only the sound pipe is kept (the test lateral has no ending access point), so no warning stops the import.
         Exec(mdb, "DELETE FROM Conditions WHERE InspectionID = 2; DELETE FROM Inspections WHERE InspectionID = 2;" &
+                  "DELETE FROM LACP_Conditions; DELETE FROM LACP_Inspections;" &
                   "INSERT INTO Media_Inspections (InspectionID, Video_Location, Video_Name) VALUES (1, '" & dir & "', 'run1.mpg')")
         Dim ptl = NewLibrary(dir)
         Dim archive = Path.Combine(dir, "Archive")

@@ -80,6 +80,8 @@ Namespace PT.NASSCO
                 ' The code column name differs between database formats, so it is resolved per
                 ' format.
                 strXField = DetailFieldNameNormalize(ConditionFields.cfCode)
+                ' The lateral code column is LACP_Code where the file has one, as the import reads it.
+                If strXField = "PACP_Code" AndAlso FieldExists(rsConditions, "LACP_Code") Then strXField = "LACP_Code"
 
                 Do While Not rsConditions.EOF
                     'Grab field index.
@@ -156,7 +158,7 @@ Namespace PT.NASSCO
                         If mCurrentInspectionTypeProc = InspectionTypes.itLateral Then
                             strSQL = "SELECT * FROM LACP_Conditions " & _
                                 "WHERE InspectionID = " & InspectionID & " " & _
-                                "AND PACP_Code = 'MWL'"
+                                "AND " & strXField & " = 'MWL'"
                         Else
                             strSQL = "SELECT * FROM Conditions " & _
                                 "WHERE InspectionID = " & InspectionID & " " & _
