@@ -116,6 +116,23 @@ Public Class ValidationTests
         Assert.DoesNotContain(ProblemsOf(Validate(ptd), 1), Function(p) p.Contains("must extend at least"))
     End Sub
 
+    ' A lateral of an exchange file, its codes in LACP_Code, gets the access point checks: the
+    ' test lateral starts with AMH but has no ending access point.
+    <Fact>
+    Public Sub A_lateral_of_an_exchange_file_without_its_ending_access_point_is_reported()
+        Dim dir = NewFolder("exchangelateral")
+        Dim mdb = Path.Combine(dir, "Pipes.mdb")
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.LorriLiaDBPath = FullLorriLiaFile(dir)
+            nx.PACPorLACP_DBPath = mdb
+            ExportTests.Export(nx, False)
+        End Using
+        Dim lateral = Validate(mdb, native:=False).Problems.Rows.Cast(Of DataRow).Where(Function(d) CInt(d("InspectionType")) = NASSCOExchange.InspectionTypes.itLateral).Select(Function(d) d("Description").ToString)
+        Assert.Contains(lateral, Function(p) p.Contains("An ending Access Point code"))
+        Assert.DoesNotContain(lateral, Function(p) p.Contains("must start with an Access Point"))
+    End Sub
+
     <Fact>
     Public Sub A_clean_file_reports_no_problems_and_no_report()
         Dim ptd = LorriLiaFile(NewFolder("clean"))
