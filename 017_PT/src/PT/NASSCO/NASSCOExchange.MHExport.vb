@@ -338,7 +338,7 @@ Partial Public Class NASSCOExchange
                             End If
                         Else
                             ' no extra comment
-                            RSPTI.Fields("Remarks").Value = RSPT.Fields("Comment")
+                            RSPTI.Fields("Remarks").Value = RSPT.Fields("Comment").Value
                         End If
 
                         RSPTI.Update()
