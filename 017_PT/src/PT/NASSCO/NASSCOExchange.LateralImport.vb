@@ -214,6 +214,8 @@ Partial Public Class NASSCOExchange
                 Case Else
                     fld.Value = mrsLACPInspections.Fields(strObjectName).Value
             End Select
+            ' A multiple-step error above cancelled the row, so nothing more is written to it.
+            If mbolInvalidHeader Then Exit Sub
         Next
 
         Call PLACPCustomImport(mrsLACPInspections.Fields("InspectionID").Value, True)
