@@ -68,6 +68,8 @@ Partial Public Class NASSCOExchange
 136:                fldField.Value = mrsPACPInspections.Fields(strFieldName)
             End Select
 138:
+            ' A multiple-step error above cancelled the row, so nothing more is written to it.
+            If mbolInvalidHeader Then Exit Sub
         Next fldField
 
         ' - Import PLACP Custom Fields
