@@ -483,7 +483,7 @@ Public Class Rausch
                             SendCommData(RC_NAK)
                             bolSuccess = ReceiveRauschData(strFrame, strTempReturnData)
                             intRetry = intRetry - 1
-                            If intRetry < 1 And Not bolSuccess Then Exit While
+                            If intRetry < 1 Or Not bolSuccess Then Exit While
                         End If
                     End While
                 End If
