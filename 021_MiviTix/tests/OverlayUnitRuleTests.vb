@@ -28,6 +28,34 @@ Public Class OverlayUnitRuleTests
     End Sub
 
     <Fact>
+    Public Sub Rausch_read_gives_up_when_every_data_frame_has_a_bad_checksum()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Using u As RauschUnit = CType(Unit("RAUSCH", "COM67"), RauschUnit)
+            Dim overlay As IGOB = Detect("COM67", IGOB.OverlayTypes.Rausch)
+            Try
+                u.Moving = False
+                u.Counter = 33.3
+                Assert.Equal(33.3F, overlay.Location)
+                u.Counter = 44.4
+                u.CorruptReplies = 1000
+                Dim got As Single = 0
+                Dim reader As New Thread(Sub() got = overlay.Location)
+                reader.IsBackground = True
+                reader.Start()
+                Dim ended As Boolean = reader.Join(20000)
+                Dim frames As Integer = 1000 - u.CorruptReplies
+                u.CorruptReplies = 0
+                Assert.True(ended, "the read was still asking again after " & frames & " bad frames")
+                ' The first frame and ten asked again, then the last good reading stays.
+                Assert.Equal(11, frames)
+                Assert.Equal(33.3F, got)
+            Finally
+                overlay.ReleaseObject()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub K2_reply_with_a_bad_CRC_gets_one_resend_of_the_request()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
         Using u As K2Unit = CType(Unit("K2", "COM62"), K2Unit)
