@@ -1304,8 +1304,10 @@ Public Class K2
 
             End Try
             Try
-                mobjPort.Close()
-                mobjPort.Open()
+                SyncLock Me
+                    mobjPort.Close()
+                    mobjPort.Open()
+                End SyncLock
             Catch
 
             End Try
