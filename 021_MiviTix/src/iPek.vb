@@ -1011,8 +1011,10 @@ Imports MiviTix.IGOB.OverlayFonts
 
             If Not IsNothing(mobjPort) Then
                 Try
-                    mobjPort.Close()
-                    mobjPort.Open()
+                    SyncLock objLocationQueryThread
+                        mobjPort.Close()
+                        mobjPort.Open()
+                    End SyncLock
                 Catch exReopen As Exception
                 End Try
             End If
