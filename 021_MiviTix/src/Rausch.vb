@@ -1057,7 +1057,9 @@ Public Class Rausch
             Catch x As Exception
             End Try
             Try
-                If Not IsNothing(mobjPort) Then mobjPort.Close() : mobjPort.Open()
+                SyncLock Me
+                    If Not IsNothing(mobjPort) Then mobjPort.Close() : mobjPort.Open()
+                End SyncLock
             Catch x As Exception
             End Try
         Finally
