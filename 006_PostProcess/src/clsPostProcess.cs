@@ -59,7 +59,8 @@ public class clsPostProcess
     /// <summary>
     /// Every argument is joined with a trailing space and the result is split on ';', so parameters
     /// may span several command-line tokens. At least five fields are required. Any zero or
-    /// negative key setting (a zero compression or start hour excepted) leaves initDone false and exit true.
+    /// negative key setting (a zero compression or start hour excepted), or a log file that can't be created,
+    /// leaves initDone false and exit true.
     /// </summary>
     public clsPostProcess(String[] Args)
     {
@@ -75,7 +76,7 @@ public class clsPostProcess
             if (args.Length >= 5)
             {
                 m_config = new clsPPConfigParams(args);
-                if ((m_config.path.Length > 0) && (m_config.overlap > 0) && (m_config.pixelPerMM > 0) && (m_config.compression >= 0) &&
+                if ((m_config.logfile != null) && (m_config.path.Length > 0) && (m_config.overlap > 0) && (m_config.pixelPerMM > 0) && (m_config.compression >= 0) &&
                     (m_config.SSwidth > 0) && (m_config.startangle >= 0) && (m_config.waterwidth > 0))
                 {
                     m_initDone = true;
