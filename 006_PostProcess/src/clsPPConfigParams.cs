@@ -317,8 +317,8 @@ public class clsPPConfigParams
 
         // open the logfile
         Boolean OpenOK = false;
-        // Retries until the file opens, showing a message box after each failure. If the file can
-        // never be created, the constructor never returns.
+        // If the file can't be created, a message box says so and the constructor returns without
+        // a logfile, which the caller takes as wrong parameters.
         while (!OpenOK)
         {
             try
@@ -332,6 +332,7 @@ public class clsPPConfigParams
             {
                 MessageBox.Show("The log file can't be created.\nException: " + e.Message, "Post Process",
                     MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1);
+                return;
             }
         }
 
