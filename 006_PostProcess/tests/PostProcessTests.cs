@@ -49,6 +49,25 @@ namespace PostProcess.Tests
         }
 
         [Fact]
+        public void MissingFolderShowsTheLogErrorOnceAndRefusesTheParameters()
+        {
+            clsPostProcess pp = null;
+            MessageBoxes boxes = null;
+            System.Threading.Thread t = new System.Threading.Thread(delegate ()
+            {
+                using (boxes = new MessageBoxes(DialogResult.OK))
+                    pp = new clsPostProcess(new[] { "/tmp/PPMissing" + Guid.NewGuid().ToString("N") + ";20;1;90;1000;6;1.5;0;ENGLISH" });
+            });
+            t.IsBackground = true;
+            t.SetApartmentState(System.Threading.ApartmentState.STA);
+            t.Start();
+            Assert.True(t.Join(10000));
+            Assert.StartsWith("The log file can't be created.", Assert.Single(boxes.Texts));
+            Assert.False(pp.initDone);
+            Assert.True(pp.exit);
+        }
+
+        [Fact]
         public void StartStitchesScansIntoStripsWithLogQualityAndFrontViews()
         {
             using (Scans s = new Scans(6, 360, 0))
