@@ -257,10 +257,13 @@ Public Class PTGISFunctions
             mxDocument.Parent.Visible = True
             ' New MxDocument starts a new ArcMap process, and Parent is that application.
             mxDocument.Parent.OpenDocument(MapPath)
+            Dim swWait As Stopwatch = Stopwatch.StartNew
             Try
                 ' Polls every 10 ms. CheckInstance catches its own exceptions and returns False,
-                ' so the loop ends only once the instance lists MapPath.
+                ' so the loop ends once the instance lists MapPath, or with False after two
+                ' minutes (MapPath written otherwise than ArcMap lists it, or not opened).
                 Do Until CheckInstance(MapPath)  'Wait until ESRI finishes opening the document
+                    If swWait.Elapsed.TotalMinutes >= 2 Then Return False
                     Thread.Sleep(10)
                 Loop
             Catch ex As Exception
