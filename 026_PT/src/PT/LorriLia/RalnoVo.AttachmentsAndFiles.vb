@@ -84,10 +84,10 @@ Partial Public Class RalnoVo
                 Try
                     Dim AttachmentRow As DataRowView = Nothing
 
-                    ' The Filename test reads the Details row, not the attachment. When it is
-                    ' null, AttachmentRow stays Nothing and a new attachment row is added further
-                    ' down, even if one already exists.
-                    If DetailViews.Count > 0 And Not IsDBNull(r("Filename")) Then
+                    ' The Filename test reads the detail's first attachment. When it is null,
+                    ' AttachmentRow stays Nothing and a new attachment row is added further down,
+                    ' even if one already exists.
+                    If DetailViews.Count > 0 AndAlso Not IsDBNull(DetailViews(0)("Filename")) Then
                         AttachmentRow = DetailViews(0)
                         ' FileLocation resolves against the database folder unless it is rooted.
                         ' For example, with the database at C:\Jobs\a.mdb and FileLocation
@@ -182,8 +182,6 @@ Partial Public Class RalnoVo
                 End Try
             Next
 
-            AttachmentDT.AcceptChanges()
-
             ' The command builder derives Update, Insert and Delete from a single-table SELECT.
             ' Attachments needs a primary key or unique column for Update and Delete to be
             ' generated.
@@ -195,6 +193,7 @@ Partial Public Class RalnoVo
             CANDDataAdapter.InsertCommand = CANDDataCommandBuilder.GetInsertCommand(True)
 
             CANDDataAdapter.Update(AttachmentDT)
+            AttachmentDT.AcceptChanges()
 
             Return True
 
