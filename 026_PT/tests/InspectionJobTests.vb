@@ -314,6 +314,32 @@ Public Class InspectionJobTests
     End Sub
 
     <Fact>
+    Public Sub a_saved_observation_on_an_IPF_film_is_attached_with_its_still()
+        Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
+        NewLibrary("PrismaAttach")
+        Dim film = VideoJobTests.MakeFilm("prisma-attach", 4, False)
+        Try
+            Using w = MainWindow(show:=True)
+                Dim item = w.mnuFileMainlineNewIPF.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text.ToUpper() = "PRISMAATTACH")
+                Dim shown As New List(Of String)
+                WithDialogs(Sub(f) PickFile(f, film, shown), Sub() item.PerformClick())
+                Invoke(w, "TagObservation")
+                w.ctlDetail.iCode = "CL"
+                WithDialogs(Sub(f)
+                                shown.Add(Member(Of String)(f, "msgbox_text"))
+                                f.Close()
+                            End Sub, Sub() w.ctlDetail.Save())
+                Assert.True(shown.Count = 0, String.Join("|", shown))
+                Dim db = w.slblStagingPath.Text
+                Dim name = CStr(Scalar(db, "SELECT Filename FROM Attachments WHERE DetailID = " & w.ctlDetail.DetailID))
+                Assert.True(IO.File.Exists(Path.Combine(Path.GetDirectoryName(db), name)), name)
+            End Using
+        Finally
+            DropLibrary("PrismaAttach")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub tools_menu_shows_the_unfolded_view_and_the_panoramo_settings()
         Global.My.MySettings.Default.LicensedProduct = Global.My.MySettings.Products.MIRAVEL
         NewLibrary("PrismaTools")
