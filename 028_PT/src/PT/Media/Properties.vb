@@ -680,8 +680,9 @@ Public Class Properties
                             cboAudioMode.Enabled = False
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
+                            ' WAV is also MJPEG video's audio, so MJPEG stays selected.
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is PT.Media.AVIVideo Then
+                                If TypeOf (c) Is PT.Media.AVIVideo AndAlso Not TypeOf cboVideoCodecs.SelectedItem Is PT.Media.MJPEGVideo Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
