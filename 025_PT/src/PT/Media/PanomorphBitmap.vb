@@ -408,7 +408,7 @@ Public Class PanomorphBitmap
         If Not System.IO.File.Exists(ImageFilePath) Then Return Nothing
         Dim objStream As FileStream = Nothing
         Try
-            objStream = New FileStream(ImageFilePath, FileMode.Open)
+            objStream = New FileStream(ImageFilePath, FileMode.Open, FileAccess.Read)
             Return FromStream(objStream, Data)
         Catch ex As Exception
             Throw ex
