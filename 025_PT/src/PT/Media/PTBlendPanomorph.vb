@@ -94,7 +94,7 @@ Namespace PT.Media
                         Dim lstrSmall2AfterBlendFilePath As String = IO.Path.Combine(mstrTargetFolderPath, i & "bottomoutput.bmp")
                         Dim lstrBlendBitmapFilePath As String = IO.Path.Combine(mstrTargetFolderPath, i & "blendoutput.bmp")
                         Dim lstrCommandLineArguments As String = ""
-                        Using fsImageStreamTop As New System.IO.FileStream(lstrImageFiles(i), IO.FileMode.Open)
+                        Using fsImageStreamTop As New System.IO.FileStream(lstrImageFiles(i), IO.FileMode.Open, IO.FileAccess.Read)
                             Using lbmpImageToBlendToTheTop As Bitmap = System.Drawing.Bitmap.FromStream(fsImageStreamTop)
                                 Using lbmpNewTopSmallBitmap As New Bitmap(lbmpSingle.Width, BlendWorkingImageHeight)
                                     Using g As Graphics = Graphics.FromImage(lbmpNewTopSmallBitmap)
