@@ -1015,8 +1015,8 @@ Partial Public Class RenviDexCtl
         mobjRenviDex.CancelPlay()
     End Sub
     Public Sub UnloadPipe() Implements IRenviDex.UnloadPipe
-        ' The playback object is replaced rather than reset. Only UseOverlayFilter is carried
-        ' over. The other settings applied in the constructor take the new instance's own values.
+        ' The playback object is replaced rather than reset, with the settings applied in the
+        ' constructor. Only UseOverlayFilter is carried over from the old instance.
         Dim useOverlay As Boolean = mobjPTPlayback.UseOverlayFilter
         mobjRenviDex.UnloadPipe()
         mobjPTPlayback.Dispose()
@@ -1024,8 +1024,10 @@ Partial Public Class RenviDexCtl
         ' the new instance.
         mobjPTPlayback = New PTPlayback
         AttachRendering()
+        mobjPTPlayback.CreateMP4Demux = False
         mobjPTPlayback.PanomorphVideo = True
         mobjPTPlayback.UseOverlayFilter = useOverlay
+        mobjPTPlayback.UseSampleGrabber = True
         ' The unfolded view still refers to the disposed instance until it is pointed at the new
         ' one here.
         mobjRenviDex.UnfoldedView.SourcePlayback = mobjPTPlayback
