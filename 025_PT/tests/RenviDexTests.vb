@@ -114,6 +114,31 @@ Public Class RenviDexTests
         End Using
     End Sub
 
+    <Runtime.InteropServices.DllImport("libc")> Private Shared Function geteuid() As UInteger
+    End Function
+    <Runtime.InteropServices.DllImport("libc")> Private Shared Function seteuid(ByVal uid As UInteger) As Integer
+    End Function
+
+    ' A picture file the user may only read loads; root reads it as nobody, as root may write any file.
+    <Fact>
+    Public Sub PanomorphBitmap_LoadsAPictureTheUserMayOnlyRead()
+        Dim file As String = TempPath("readonly.png")
+        Using bmp As Bitmap = Picture(32, 40)
+            bmp.Save(file, ImageFormat.Png)
+        End Using
+        IO.File.SetAttributes(file, FileAttributes.ReadOnly)
+        Dim root As Boolean = geteuid() = 0
+        If root Then Assert.Equal(0, seteuid(65534))
+        Try
+            Using pano As PanomorphBitmap = PanomorphBitmap.FromImageFile(file, "d")
+                Assert.Equal(40, pano.TotalHeight)
+            End Using
+        Finally
+            If root Then seteuid(0)
+            IO.File.SetAttributes(file, FileAttributes.Normal)
+        End Try
+    End Sub
+
     ' Version 1 files hold tiles of any height; reading recuts them into square tiles.
     <Fact>
     Public Sub PanomorphBitmap_ReadsVersion1AndRejectsOthers()
