@@ -149,6 +149,30 @@ Public Class MediaTests
         End Using
     End Sub
 
+    ' MJPEG video picked in the dialog stays picked (its WAV audio does not switch it to AVI).
+    <Fact>
+    Public Sub Properties_PickingMJPEGVideoKeepsIt()
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
+                                 If dlg Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 dlg.BeginInvoke(New MethodInvoker(Sub()
+                                                                       Dim codecs As ComboBox = dlg.Controls.Find("cboVideoCodecs", True)(0)
+                                                                       codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is MJPEGVideo)
+                                                                       DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                   End Sub))
+                             End Sub
+        Using live As New PTLive
+            live.CurrentVideoDevice = PTLive.VideoDevices(0)
+            tmr.Start()
+            live.ShowProperties()
+            tmr.Dispose()
+            Assert.IsType(Of MJPEGVideo)(live.VideoCodec)
+            Assert.IsType(Of WavAudio)(live.AudioCodec)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MediaType_StringRoundTrip()
         Dim mt As New MediaType(MediaType.DSMediaSubType.YUY2, 640, 480, MediaType.DSAnalogVideoStandard.NTSC_M, 15, 30)
