@@ -495,7 +495,7 @@ Imports MiviTix.IGOB.OverlayFonts
                                             strLocation) Then
                                 Dim intIndex As Integer = strLocation.IndexOf(Chr(2) & Chr(32) & Chr(1))
                                 If intIndex >= 0 Then
-                                    If strLocation.Substring(intIndex).Length > (7 + intIndex) Then
+                                    If strLocation.Substring(intIndex).Length > 7 Then
                                         ' Legacy tilt is a 16-bit count, low byte at offset 6
                                         ' and high byte at offset 7. Example: count 1000 gives
                                         ' 0.03214 * 1000 - 16.4 = 15.74, then 0.1574, then
