@@ -160,6 +160,51 @@ Public Class OverlayUnitRuleTests
         End Try
     End Sub
 
+    ''' <summary>An iPek whose legacy tilt reply comes after two stray bytes.</summary>
+    Private Class IPekWithBytesBeforeTilt
+        Inherits IPekUnit
+        Public Sub New(ByVal port As String)
+            MyBase.New(port)
+        End Sub
+        Protected Overrides Sub Receive(ByVal data As Byte())
+            If data.Length > 2 AndAlso data(1) = 32 AndAlso data(2) = 1 Then Send(New Byte() {6, 0, 0})
+            MyBase.Receive(data)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub IPek_legacy_tilt_is_read_when_its_reply_does_not_start_the_buffer()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Const Prefs As String = "SOFTWARE\Mirelia Technologies\LorriLia Scan\Prefs"
+        Dim existed As Boolean = Registry.LocalMachine.OpenSubKey(Prefs) IsNot Nothing
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(Prefs)
+            key.SetValue("iPekInclinationEnable", "True")
+            key.SetValue("iPekNewInclination", "False")
+        End Using
+        Try
+            Using u As New IPekWithBytesBeforeTilt("COM68")
+                Dim overlay As IGOB = Detect("COM68", IGOB.OverlayTypes.iPek)
+                Try
+                    u.Moving = False
+                    u.Inclination = 8.0
+                    Until(Function() Math.Abs(overlay.CameraInclination.Value - 8) < 0.05)
+                    Assert.Equal(8.0, overlay.CameraInclination.Value, 1)
+                Finally
+                    overlay.ReleaseObject()
+                End Try
+            End Using
+        Finally
+            If existed Then
+                Using key As RegistryKey = Registry.LocalMachine.OpenSubKey(Prefs, True)
+                    key.DeleteValue("iPekInclinationEnable", False)
+                    key.DeleteValue("iPekNewInclination", False)
+                End Using
+            Else
+                Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Mirelia Technologies\LorriLia Scan", False)
+            End If
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Colours_go_out_as_unit_commands_and_the_XBob4_screen_size_is_read_from_it()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
