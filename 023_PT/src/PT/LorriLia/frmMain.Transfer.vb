@@ -125,7 +125,9 @@ Partial Public Class frmMain
         End If
 
         If blnSuccess Then
-            If Directory.Exists(txtArchiveDir.Text) Then
+            ' A copy is checked against the archive it went to, the library's folder when the box
+            ' is empty.
+            If Directory.Exists(If(mbTransferDisabled, txtArchiveDir.Text, strArchiveDir)) Then
                 Dim blnLibraryCheck As Boolean = False
                 If My.Settings.LibraryType = Globals.DatabaseType.SQLServerType Then
                     'that's the ConnString and we just need to check for something in it
