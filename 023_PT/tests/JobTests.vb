@@ -229,6 +229,25 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Transfer_WithTheArchiveClearedAddsWhatWentToTheLibraryFolder()
+        ' The archive box held the library's folder at Find and was cleared before the transfer.
+        Dim root As String = NewRoot()
+        MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
+        Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
+        Dim f As frmMain = NewForm(libFile, root, Path.Combine(root, "Staging"))
+        Try
+            Find(f)
+            Invoke(f, "mnuClearArchiveField_Click", f, EventArgs.Empty)
+            f.cmdCopy.PerformClick()
+            Pump(Function() Not f.wrkProcess.IsBusy AndAlso Not CBool(GetField(f, "mbInProcess")))
+            Assert.True(File.Exists(Path.Combine(root, "MH1_MH2", "NASSCOv6.ptd")))
+            Assert.Equal(1L, CLng(Scalar(libFile, "SELECT COUNT(*) FROM Runs")))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CreateLibraryFromStaging()
         Dim root As String = NewRoot()
         MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1)
