@@ -39,11 +39,11 @@ Partial Public Class NASSCOValidate
 	End Function
 	
 	''' <summary>
-	''' Runs only when LorriLiaNative is False, ValidationMajorVersion is above 2 and the
-	''' ImportStrict setting is on; otherwise nothing is checked or logged. Material, Height, Shape
-	''' and Pipe_Joint_Length mismatches set mbNonComplianceWarning only when the matching change
-	''' code is not found between the two surveys. The other mismatches are logged without setting
-	''' any flag.
+	''' Runs only when LorriLiaNative is False, the inspection is not a lateral,
+	''' ValidationMajorVersion is above 2 and the ImportStrict setting is on; otherwise nothing is
+	''' checked or logged. Material, Height, Shape and Pipe_Joint_Length mismatches set
+	''' mbNonComplianceWarning only when the matching change code is not found between the two
+	''' surveys. The other mismatches are logged without setting any flag.
 	''' </summary>
 	Private Sub ValidatePACPReversals(ByVal conPACPData As ADODB.Connection, ByVal InspectionID As Long)
         ' Checks the Reverse_Setup field to see if this Inspection is a reversal of another one.
@@ -58,8 +58,9 @@ Partial Public Class NASSCOValidate
         Dim rsInspection, rsReversed_Insp As ADOR.Recordset
         Dim strQuery As String
         Dim guidClass As System.Guid
-        ' LorriLia-native files skip all reversal checks.
-        If Not mbValidateLorriLia Then
+        ' LorriLia-native files skip all reversal checks, and so do laterals: the queries below read
+        ' the mainline Inspections table, which a lateral's InspectionID does not key.
+        If Not mbValidateLorriLia And mCurrentInspectionTypeProc <> InspectionTypes.itLateral Then
 100:        If msngValidationMajorVersion > 2 And My.Settings.ImportStrict = True Then
 102:            strQuery = "SELECT * FROM Inspections WHERE InspectionID IN (SELECT Reverse_Setup FROM Inspections WHERE InspectionID = " & InspectionID & ")"
 104:            guidClass = New System.Guid("00000535-0000-0010-8000-00AA006D2EA4")
@@ -83,7 +84,7 @@ Partial Public Class NASSCOValidate
 124:                            mbNonComplianceWarning = True
                             End If
                         End If
-126:                    If CSng(rsInspection.Fields("Height").Value) <> CSng(rsReversed_Insp.Fields("Height").Value) Then
+126:                    If rsInspection.Fields("Height").Value.ToString <> rsReversed_Insp.Fields("Height").Value.ToString Then
 128:                        If Not FindCode(conPACPData, InspectionID, rsReversed_Insp.Fields!InspectionID.Value, "MSC") Then
 130:                            LogDataProblem(mCurrentInspectionNameProc, "This segment should have at least (1) Pipe Size Change [MSC] code logged.", DataProblem.dpUnclear, False, mCurrentInspectionTypeProc, InspectionID)
 132:                            mbNonComplianceWarning = True
