@@ -133,6 +133,33 @@ Public Class ValidationTests
         Assert.DoesNotContain(lateral, Function(p) p.Contains("must start with an Access Point"))
     End Sub
 
+    ' Under strict validation a reversal of a pipe whose height is not recorded, in either
+    ' survey, is not asked for a size change code.
+    <Fact>
+    Public Sub A_reversal_with_no_height_in_either_survey_needs_no_size_change_code()
+        Dim dir = NewFolder("reversalheight")
+        Dim mdb = Path.Combine(dir, "Pipes.mdb")
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.LorriLiaDBPath = LorriLiaFile(dir)
+            nx.PACPorLACP_DBPath = mdb
+            ExportTests.Export(nx, False)
+        End Using
+        Exec(mdb, "UPDATE Inspections SET Height = NULL; UPDATE Inspections SET Reverse_Setup = (SELECT MIN(InspectionID) FROM Inspections) WHERE InspectionID > (SELECT MIN(InspectionID) FROM Inspections)")
+        Assert.DoesNotContain(ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString), Function(p) p.Contains("[MSC]"))
+    End Sub
+
+    ''' <summary>Validates an exchange file with the strict validation setting on.</summary>
+    Private Shared Function ValidateStrict(mdb As String) As Result
+        Dim settings = GetType(NASSCOUtility).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
+        settings.GetType().GetProperty("ImportStrict").SetValue(settings, True)
+        Try
+            Return Validate(mdb, native:=False)
+        Finally
+            settings.GetType().GetProperty("ImportStrict").SetValue(settings, False)
+        End Try
+    End Function
+
     <Fact>
     Public Sub A_clean_file_reports_no_problems_and_no_report()
         Dim ptd = LorriLiaFile(NewFolder("clean"))
