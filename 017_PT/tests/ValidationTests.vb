@@ -149,6 +149,24 @@ Public Class ValidationTests
         Assert.DoesNotContain(ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString), Function(p) p.Contains("[MSC]"))
     End Sub
 
+    ' Under strict validation a lateral is not given the reversal problems of the pipe whose
+    ' InspectionID it shares (its own table has no Reverse_Setup).
+    <Fact>
+    Public Sub A_lateral_is_not_given_the_reversal_problems_of_the_pipe_with_its_ID()
+        Dim dir = NewFolder("reversallateral")
+        Dim mdb = Path.Combine(dir, "Pipes.mdb")
+        Using nx As New NASSCOExchange
+            nx.ExportVersionTarget = 6
+            nx.LorriLiaDBPath = FullLorriLiaFile(dir)
+            nx.PACPorLACP_DBPath = mdb
+            ExportTests.Export(nx, False)
+        End Using
+        Exec(mdb, "UPDATE Inspections SET Reverse_Setup = 1 WHERE InspectionID = 2; UPDATE LACP_Conditions SET InspectionID = 2; UPDATE LACP_Inspections SET InspectionID = 2")
+        Dim rows = ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Where(Function(d) d("Description").ToString.Contains("Reversal of InspectionID = 1"))
+        Assert.NotEmpty(rows)
+        Assert.DoesNotContain(rows, Function(d) CInt(d("InspectionType")) = NASSCOExchange.InspectionTypes.itLateral)
+    End Sub
+
     ''' <summary>Validates an exchange file with the strict validation setting on.</summary>
     Private Shared Function ValidateStrict(mdb As String) As Result
         Dim settings = GetType(NASSCOUtility).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
