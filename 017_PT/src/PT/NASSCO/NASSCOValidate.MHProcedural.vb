@@ -8,7 +8,8 @@ Partial Public Class NASSCOValidate
 
     ''' <summary>
     ''' Runs the procedural MACP checks on every manhole in scope and then on each of its pipe
-    ''' connections. Problems go to LogDataProblem and exceptions to mstrValidationLogProc.
+    ''' connections. Problems go to LogDataProblem and exceptions to mstrValidationLogProc. An
+    ''' exception that ends the manhole loop is also logged as a problem of the manhole it hit.
     ''' Cancellation is honoured only between manholes.
     ''' </summary>
     Private Sub BGValidateNASSCOMHProcedural()
@@ -463,6 +464,7 @@ Partial Public Class NASSCOValidate
 
         Catch ex As Exception
             mstrValidationLogProc &= vbNewLine & ex.Message
+            LogDataProblem(mCurrentInspectionNameProc, ex.Message, DataProblem.dpProcedural, False, mCurrentInspectionTypeProc, lngInspectionID)
         Finally
             If rsConnects.State = ADOR.ObjectStateEnum.adStateOpen Then rsConnects.Close()
             If rsInspections.State = ADOR.ObjectStateEnum.adStateOpen Then rsInspections.Close()
