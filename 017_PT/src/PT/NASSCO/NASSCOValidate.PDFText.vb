@@ -290,8 +290,8 @@ Partial Public Class NASSCOValidate
         Dim sngBulletY As Single
         Dim iDisplayType As Integer
 
-        ' Any exception ends the listing early, but the legend and footer below are still drawn on
-        ' the pages already made.
+        ' Any exception ends the listing early and is shown, but the legend and footer below are
+        ' still drawn on the pages already made.
         Try
             ' First pass: it sets the compliance flags and collects the distinct inspection names
             ' for each type, in first-seen order. That order is the order of the report sections.
@@ -453,7 +453,7 @@ Partial Public Class NASSCOValidate
 
             '   set header and footer
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
         DrawLegend()
