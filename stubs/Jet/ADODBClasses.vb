@@ -673,6 +673,16 @@ Namespace ADODB
 
         Public Sub Open(<[Optional]()> Source As Object, <[Optional]()> ActiveConnection As Object, Optional CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified, Optional LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional Options As Integer = -1) Implements _Recordset.Open
             If _table IsNot Nothing Then Throw New COMException("Operation is not allowed when the object is open.", &H800A0E79)
+            If TypeOf Source Is CommandClass Then
+                ' A command as the source runs on its own connection with its parameters.
+                Dim cmd As CommandClass = DirectCast(Source, CommandClass)
+                Dim values As New List(Of Object)
+                For Each p As Parameter In cmd.Parameters
+                    values.Add(p.Value)
+                Next
+                OpenWith(cmd.CommandText, DirectCast(cmd.ActiveConnection, ConnectionClass), values, If(LockType = LockTypeEnum.adLockUnspecified, LockTypeEnum.adLockReadOnly, LockType))
+                Return
+            End If
             If ActiveConnection IsNot Nothing AndAlso Not TypeOf ActiveConnection Is Reflection.Missing Then Me.ActiveConnection = ActiveConnection
             If _conn Is Nothing Then Throw New COMException("The connection cannot be used to perform this operation. It is either closed or invalid in this context.", &H800A0E7D)
             Dim sql As String = CStr(Source)
