@@ -133,11 +133,11 @@ Public Class ValidationTests
         Assert.DoesNotContain(lateral, Function(p) p.Contains("must start with an Access Point"))
     End Sub
 
-    ' Under strict validation a reversal of a pipe whose height is not recorded, in either
-    ' survey, is not asked for a size change code.
+    ' Under strict validation a reversal is asked for no size change code when neither survey
+    ' records a height, nor for a material change code that is logged on either survey.
     <Fact>
-    Public Sub A_reversal_with_no_height_in_either_survey_needs_no_size_change_code()
-        Dim dir = NewFolder("reversalheight")
+    Public Sub A_reversal_is_asked_for_no_change_code_that_it_needs_not_or_has()
+        Dim dir = NewFolder("reversal")
         Dim mdb = Path.Combine(dir, "Pipes.mdb")
         Using nx As New NASSCOExchange
             nx.ExportVersionTarget = 6
@@ -145,8 +145,10 @@ Public Class ValidationTests
             nx.PACPorLACP_DBPath = mdb
             ExportTests.Export(nx, False)
         End Using
-        Exec(mdb, "UPDATE Inspections SET Height = NULL; UPDATE Inspections SET Reverse_Setup = (SELECT MIN(InspectionID) FROM Inspections) WHERE InspectionID > (SELECT MIN(InspectionID) FROM Inspections)")
-        Assert.DoesNotContain(ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString), Function(p) p.Contains("[MSC]"))
+        Exec(mdb, "UPDATE Inspections SET Height = NULL, Material = 'PVC'; UPDATE Inspections SET Material = 'VCP', Reverse_Setup = (SELECT MIN(InspectionID) FROM Inspections) WHERE InspectionID > (SELECT MIN(InspectionID) FROM Inspections); UPDATE Conditions SET PACP_Code = 'MMC' WHERE ConditionID = (SELECT MAX(ConditionID) FROM Conditions)")
+        Dim problems = ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString).ToList
+        Assert.DoesNotContain(problems, Function(p) p.Contains("[MSC]"))
+        Assert.DoesNotContain(problems, Function(p) p.Contains("[MMC]"))
     End Sub
 
     ' Under strict validation a lateral is not given the reversal problems of the pipe whose
