@@ -281,8 +281,8 @@ Partial Public Class NASSCOExchange
 
                 rsLatDetails.Fields("Footage").Value = rsPLACPConditions.Fields("Distance").Value
 
-                'Import frames if needed
-                If bolImportFrames = True Then
+                'Import frames if needed; a null Counter stores no frame
+                If bolImportFrames = True AndAlso Not IsDBNull(rsPLACPConditions.Fields("Counter").Value) Then
                     'Compute frames number from counter
                     vSeconds = rsPLACPConditions.Fields("Counter").Value
 
