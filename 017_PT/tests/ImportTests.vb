@@ -69,6 +69,23 @@ Public Class ImportTests
         Assert.Equal("1|2", Scalar(ptl, "SELECT COUNT(DISTINCT c.ConnectionID) || '|' || COUNT(d.DetailID) FROM Connections c LEFT JOIN Details d ON d.ConnectionID = c.ConnectionID"))
     End Sub
 
+    ' With ImportFrames on, a lateral condition without a Counter gets no frame, not the one
+    ' of the condition before it (10 s at 29.97 frames a second).
+    <Fact>
+    Public Sub A_lateral_condition_without_a_counter_gets_no_frame()
+        Dim dir = NewFolder("importframes")
+        Dim mdb = ExchangeFile(dir, False)
+        Exec(mdb, "UPDATE LACP_Conditions SET Counter = CASE LACP_Code WHEN 'AMH' THEN 10 END")
+        Dim ptl = NewLibrary(dir)
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\VelviRix\NASSCO Exchange", "ImportFrames", "True")
+        Try
+            Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Finally
+            Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\VelviRix\NASSCO Exchange", True).DeleteValue("ImportFrames", False)
+        End Try
+        Assert.Equal("AMH|300;CL|", Scalar(ptl, "SELECT group_concat(ConditionCode || '|' || ifnull(VideoFrameNumber, ''), ';') FROM (SELECT * FROM Details WHERE ConnectionID IS NOT NULL ORDER BY DetailID)"))
+    End Sub
+
     <Fact>
     Public Sub Manholes_with_connections_are_imported()
         Dim dir = NewFolder("importmh")
