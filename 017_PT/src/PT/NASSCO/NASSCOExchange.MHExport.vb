@@ -118,6 +118,8 @@ Partial Public Class NASSCOExchange
 
                 'Use the fields collection to build the MACP inspection
                 For Each iField In mrsMACPInspections.Fields
+                    ' A multiple-step error above cancelled the row, so nothing more is written to it.
+                    If boolInspectionAborted Then Exit For
                     strFieldName = iField.Name
 
                     Select Case iField.Name
@@ -201,11 +203,11 @@ Partial Public Class NASSCOExchange
                 Next
 
                 ' InspectionLevel defaults to "Level 1" when the source gave no value.
-                If IsDBNull(mrsMACPInspections.Fields("InspectionLevel").Value) Then
+                If Not boolInspectionAborted AndAlso IsDBNull(mrsMACPInspections.Fields("InspectionLevel").Value) Then
                     mrsMACPInspections.Fields("InspectionLevel").Value = "Level 1"
                 End If
 
-                mrsMACPInspections.Update()
+                If Not boolInspectionAborted Then mrsMACPInspections.Update()
                 ' The error handler can set boolSkipInspection during Update and then resume here.
                 ' Connections are exported only if the inspection row was written.
                 If Not boolSkipInspection Then
