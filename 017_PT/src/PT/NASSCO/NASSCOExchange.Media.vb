@@ -161,7 +161,7 @@ Partial Public Class NASSCOExchange
                 Try
                     ' The Attachments row is written before the file is looked up, so an image
                     ' whose file is missing still keeps its name and stored location in the
-                    ' company database.
+                    ' company database. A moved or copied image is then pointed at the archive.
                     rs_Attachments.AddNew()
                     rs_Attachments.Fields("MHRunID").Value = MHRunID
                     rs_Attachments.Fields("FileLocation").Value = rs_MH_Connections_Media.Fields("Image_Path").Value
@@ -181,6 +181,8 @@ Partial Public Class NASSCOExchange
                                 If m_mediaHandling = MediaHandlingConstants.mediaMove Then
                                     Try
                                         IO.File.Move(strImportFile, strMediaArchivePath)
+                                        rs_Attachments.Fields("FileLocation").Value = mstrVideoArchiveFolder
+                                        rs_Attachments.Update()
                                     Catch ex As Exception
                                         strLogEntry = "Error copying " & strImportFile & " to " & mstrVideoArchiveFolder & ". " & Err.Description
                                         mImportLog.WriteLine(strLogEntry)
@@ -190,6 +192,8 @@ Partial Public Class NASSCOExchange
                                 ElseIf m_mediaHandling = MediaHandlingConstants.mediaCopy Then
                                     Try
                                         IO.File.Copy(strImportFile, strMediaArchivePath)
+                                        rs_Attachments.Fields("FileLocation").Value = mstrVideoArchiveFolder
+                                        rs_Attachments.Update()
                                     Catch ex As Exception
                                         strLogEntry = "Error moving " & strImportFile & " to " & mstrVideoArchiveFolder & ". " & Err.Description
                                         mImportLog.WriteLine(strLogEntry)
@@ -227,7 +231,8 @@ Partial Public Class NASSCOExchange
                     strVideoFileName = rs_MH_Connections_Media.Fields("Video_File").Value.ToString
                     strVideoImportFile = IO.Path.Combine(rs_MH_Connections_Media.Fields("Video_File_Path").Value.ToString, strVideoFileName)
                     ' The video path is written to the current MHRuns row selected by MHRunID,
-                    ' before checking whether the file exists.
+                    ' before checking whether the file exists, and rewritten to the archive path
+                    ' once the file is moved or copied there.
                     rs_MHRuns.Fields("Video_Path").Value = strVideoImportFile
                     rs_MHRuns.Update()
                     bNoVideo += 1
@@ -248,6 +253,8 @@ Partial Public Class NASSCOExchange
                                     IO.File.Copy(strVideoImportFile, strVideoFilePath)
                                     strLogEntry = strLogEntry & "and copied to [" & strVideoFilePath & "]."
                                 End If
+                                rs_MHRuns.Fields("Video_Path").Value = strVideoFilePath
+                                rs_MHRuns.Update()
                             Else
                                 strLogEntry = strLogEntry & "but the archive location [" & strVideoFilePath & "] is invalid."
                             End If
@@ -318,7 +325,8 @@ Partial Public Class NASSCOExchange
 
     ''' <summary>
     ''' bLateral picks both the source table and the Attachments key column. Lateral media is keyed
-    ''' by ConnectionID, pipe media by RunID.
+    ''' by ConnectionID, pipe media by RunID, taken from the current LorriLia row
+    ''' (mrsPTLatInspections or mrsPTRuns); InspectionID is the exchange file's.
     ''' </summary>
     Private Sub PLACPInspectionImagesImport(ByVal bRelativePath As Boolean, ByVal bLateral As Boolean, ByVal InspectionID As Long)
         Dim InspectionIDField As String
@@ -397,6 +405,7 @@ Partial Public Class NASSCOExchange
                                     If m_mediaHandling = MediaHandlingConstants.mediaMove Then
                                         Try
                                             IO.File.Move(strImageFilePath, strMediaArchivePath)
+                                            strImageFilePath = strMediaArchivePath
                                         Catch ex As Exception
                                             strLogEntry = "Error copying " & strImageFilePath & " to " & mstrVideoArchiveFolder & ". " & Err.Description
                                             mImportLog.WriteLine(strLogEntry)
@@ -406,6 +415,7 @@ Partial Public Class NASSCOExchange
                                     ElseIf m_mediaHandling = MediaHandlingConstants.mediaCopy Then
                                         Try
                                             IO.File.Copy(strImageFilePath, strMediaArchivePath)
+                                            strImageFilePath = strMediaArchivePath
                                         Catch ex As Exception
                                             strLogEntry = "Error moving " & strImageFilePath & " to " & mstrVideoArchiveFolder & ". " & Err.Description
                                             mImportLog.WriteLine(strLogEntry)
@@ -434,11 +444,11 @@ Partial Public Class NASSCOExchange
                         'at this point we need to find the PLACP_Media record that matches the unique inspectionID and gather the image records
                         'add images to Attachments table in PT
                         rs_Attachments.AddNew()
-                        rs_Attachments.Fields(InspectionIDField).Value = InspectionID
+                        rs_Attachments.Fields(InspectionIDField).Value = If(bLateral, mrsPTLatInspections, mrsPTRuns).Fields(InspectionIDField).Value
                         rs_Attachments.Fields("Filename").Value = strImageFileName
-                        ' When the file was found, FileLocation records the folder where it was
-                        ' actually found. Otherwise the location is kept exactly as the exchange
-                        ' file gave it.
+                        ' When the file was found, FileLocation records the folder where it now
+                        ' is (the archive once moved or copied there). Otherwise the location is
+                        ' kept exactly as the exchange file gave it.
                         If IO.File.Exists(strImageFilePath) Then
                             rs_Attachments.Fields("FileLocation").Value = IO.Path.GetDirectoryName(strImageFilePath)
                         Else
@@ -526,6 +536,7 @@ Partial Public Class NASSCOExchange
                                 If m_mediaHandling = MediaHandlingConstants.mediaMove Then
                                     Try
                                         IO.File.Move(strImageFilePath, strMediaArchivePath)
+                                        strImageFilePath = strMediaArchivePath
                                     Catch ex As Exception
                                         strLogEntry = "Error copying " & strImageFilePath & " to " & mstrVideoArchiveFolder & ". " & Err.Description
                                         mImportLog.WriteLine(strLogEntry)
@@ -535,6 +546,7 @@ Partial Public Class NASSCOExchange
                                 ElseIf m_mediaHandling = MediaHandlingConstants.mediaCopy Then
                                     Try
                                         IO.File.Copy(strImageFilePath, strMediaArchivePath)
+                                        strImageFilePath = strMediaArchivePath
                                     Catch ex As Exception
                                         strLogEntry = "Error moving " & strImageFilePath & " to " & mstrVideoArchiveFolder & ". " & Err.Description
                                         mImportLog.WriteLine(strLogEntry)
