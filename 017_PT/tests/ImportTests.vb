@@ -28,10 +28,15 @@ Public Class ImportTests
         Return ptl
     End Function
 
-    Private Shared Sub Import(ptl As String, mdb As String, macp As Boolean, dupe As NASSCOExchange.DuplicateBehaviorConstants)
+    Private Shared Sub Import(ptl As String, mdb As String, macp As Boolean, dupe As NASSCOExchange.DuplicateBehaviorConstants, Optional moveTo As String = Nothing)
         Using nx As New NASSCOExchange
             nx.LorriLiaDBPath = ptl
             nx.DuplicateBehavior = dupe
+            If moveTo IsNot Nothing Then
+                nx.MediaHandling = NASSCOExchange.MediaHandlingConstants.mediaMove
+                nx.VideoArchiveFolder = Directory.CreateDirectory(moveTo).FullName
+                nx.SnapshotArchiveFolder = nx.VideoArchiveFolder
+            End If
             If macp Then
                 nx.MACPDBPath = mdb
                 nx.MACPImport()
@@ -95,6 +100,20 @@ Public Class ImportTests
         Assert.Equal("MH9", Scalar(ptl, "SELECT Manhole_Number FROM Manholes"))
         Assert.Equal("MWL", Scalar(ptl, "SELECT ConditionCode FROM Details WHERE MHID = (SELECT MHID FROM Manholes)"))
         Assert.Equal("1|0|8.0;2|1|10.0", Scalar(ptl, "SELECT group_concat(Pipe_Number || '|' || Outgoing || '|' || Diam_1, ';') FROM (SELECT * FROM MHRuns ORDER BY Pipe_Number)"))
+    End Sub
+
+    ' A lateral's image moved into the archive is attached to that lateral, not to the library's
+    ' connection that has the exchange file's ID, and where it now is.
+    <Fact>
+    Public Sub A_moved_lateral_image_is_attached_to_its_lateral_in_the_archive()
+        Dim dir = NewFolder("importlatimage")
+        Dim mdb = ExchangeFile(dir, False)
+        File.WriteAllText(Path.Combine(dir, "lat1.jpg"), "image")
+        Exec(mdb, "INSERT INTO LACP_Media_Inspections (InspectionID, Image_Location, Image_Name) VALUES (1, '" & dir & "', 'lat1.jpg')")
+        Dim ptl = NewLibrary(dir)
+        Exec(ptl, "INSERT INTO Connections (ConnectionID, Lateral_Segment_Reference) VALUES (1, 'OLD')")
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport, Path.Combine(dir, "Archive"))
+        Assert.Equal("L1|" & Path.Combine(dir, "Archive"), Scalar(ptl, "SELECT c.Lateral_Segment_Reference || '|' || a.FileLocation FROM Attachments a JOIN Connections c ON c.ConnectionID = a.ConnectionID"))
     End Sub
 
     ' A second import of the same file meets each inspection as a duplicate: skip leaves one
