@@ -116,6 +116,21 @@ Public Class ImportTests
         Assert.Equal("L1|" & Path.Combine(dir, "Archive"), Scalar(ptl, "SELECT c.Lateral_Segment_Reference || '|' || a.FileLocation FROM Attachments a JOIN Connections c ON c.ConnectionID = a.ConnectionID"))
     End Sub
 
+    ' A manhole pipe's image and video moved into the archive are linked where they now are.
+    <Fact>
+    Public Sub Moved_media_of_a_manhole_pipe_are_linked_in_the_archive()
+        Dim dir = NewFolder("importmhmedia")
+        Dim mdb = ExchangeFile(dir, True)
+        File.WriteAllText(Path.Combine(dir, "con1.jpg"), "image")
+        File.WriteAllText(Path.Combine(dir, "pipe1.mpg"), "video")
+        Exec(mdb, "INSERT INTO MH_Connections_Media (ConnectionID, Image_Reference, Image_Path, Video_File) VALUES (1, 'con1.jpg', '" & dir & "', '');" &
+                  "INSERT INTO MH_Connections_Media (ConnectionID, Video_File, Video_File_Path) VALUES (1, 'pipe1.mpg', '" & dir & "')")
+        Dim ptl = NewLibrary(dir)
+        Dim archive = Path.Combine(dir, "Archive")
+        Import(ptl, mdb, True, NASSCOExchange.DuplicateBehaviorConstants.dupeImport, archive)
+        Assert.Equal(archive & "|" & Path.Combine(archive, "pipe1.mpg"), Scalar(ptl, "SELECT a.FileLocation || '|' || r.Video_Path FROM Attachments a JOIN MHRuns r ON r.MHRunID = a.MHRunID"))
+    End Sub
+
     ' A second import of the same file meets each inspection as a duplicate: skip leaves one
     ' copy, overwrite replaces it (its conditions not doubled), duplicate adds another.
     <Theory>
