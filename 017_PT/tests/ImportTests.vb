@@ -4,20 +4,13 @@ Imports PT.NASSCO
 Public Class ImportTests
 
     ''' <summary>Exports the full test file into a new exchange file (PACP/LACP or MACP).</summary>
-    Private Shared Function ExchangeFile(dir As String, macp As Boolean) As String
+    Friend Shared Function ExchangeFile(dir As String, macp As Boolean) As String
         Dim mdb = Path.Combine(dir, If(macp, "MH.mdb", "Pipes.mdb"))
-        Dim done As Boolean
         Using nx As New NASSCOExchange
             nx.ExportVersionTarget = 6
             nx.LorriLiaDBPath = FullLorriLiaFile(dir)
             If macp Then nx.MACPDBPath = mdb Else nx.PACPorLACP_DBPath = mdb
-            AddHandler nx.InspectionsExchanged, Sub(p, a) done = True
-            If macp Then nx.MACPExport() Else nx.PLACPExport()
-            Dim t = Now
-            While Not done AndAlso (Now - t).TotalSeconds < 60
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            End While
+            ExportTests.Export(nx, macp)
         End Using
         Return mdb
     End Function

@@ -120,14 +120,7 @@ Public Class ValidationTests
     ' test lateral starts with AMH but has no ending access point.
     <Fact>
     Public Sub A_lateral_of_an_exchange_file_without_its_ending_access_point_is_reported()
-        Dim dir = NewFolder("exchangelateral")
-        Dim mdb = Path.Combine(dir, "Pipes.mdb")
-        Using nx As New NASSCOExchange
-            nx.ExportVersionTarget = 6
-            nx.LorriLiaDBPath = FullLorriLiaFile(dir)
-            nx.PACPorLACP_DBPath = mdb
-            ExportTests.Export(nx, False)
-        End Using
+        Dim mdb = ImportTests.ExchangeFile(NewFolder("exchangelateral"), False)
         Dim lateral = Validate(mdb, native:=False).Problems.Rows.Cast(Of DataRow).Where(Function(d) CInt(d("InspectionType")) = NASSCOExchange.InspectionTypes.itLateral).Select(Function(d) d("Description").ToString)
         Assert.Contains(lateral, Function(p) p.Contains("An ending Access Point code"))
         Assert.DoesNotContain(lateral, Function(p) p.Contains("must start with an Access Point"))
@@ -137,14 +130,7 @@ Public Class ValidationTests
     ' records a height, nor for a material change code that is logged on either survey.
     <Fact>
     Public Sub A_reversal_is_asked_for_no_change_code_that_it_needs_not_or_has()
-        Dim dir = NewFolder("reversal")
-        Dim mdb = Path.Combine(dir, "Pipes.mdb")
-        Using nx As New NASSCOExchange
-            nx.ExportVersionTarget = 6
-            nx.LorriLiaDBPath = LorriLiaFile(dir)
-            nx.PACPorLACP_DBPath = mdb
-            ExportTests.Export(nx, False)
-        End Using
+        Dim mdb = ImportTests.ExchangeFile(NewFolder("reversal"), False)
         Exec(mdb, "UPDATE Inspections SET Height = NULL, Material = 'PVC'; UPDATE Inspections SET Material = 'VCP', Reverse_Setup = (SELECT MIN(InspectionID) FROM Inspections) WHERE InspectionID > (SELECT MIN(InspectionID) FROM Inspections); UPDATE Conditions SET PACP_Code = 'MMC' WHERE ConditionID = (SELECT MAX(ConditionID) FROM Conditions)")
         Dim problems = ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Select(Function(d) d("Description").ToString).ToList
         Assert.DoesNotContain(problems, Function(p) p.Contains("[MSC]"))
@@ -155,14 +141,7 @@ Public Class ValidationTests
     ' InspectionID it shares (its own table has no Reverse_Setup).
     <Fact>
     Public Sub A_lateral_is_not_given_the_reversal_problems_of_the_pipe_with_its_ID()
-        Dim dir = NewFolder("reversallateral")
-        Dim mdb = Path.Combine(dir, "Pipes.mdb")
-        Using nx As New NASSCOExchange
-            nx.ExportVersionTarget = 6
-            nx.LorriLiaDBPath = FullLorriLiaFile(dir)
-            nx.PACPorLACP_DBPath = mdb
-            ExportTests.Export(nx, False)
-        End Using
+        Dim mdb = ImportTests.ExchangeFile(NewFolder("reversallateral"), False)
         Exec(mdb, "UPDATE Inspections SET Reverse_Setup = 1 WHERE InspectionID = 2; UPDATE LACP_Conditions SET InspectionID = 2; UPDATE LACP_Inspections SET InspectionID = 2")
         Dim rows = ValidateStrict(mdb).Problems.Rows.Cast(Of DataRow).Where(Function(d) d("Description").ToString.Contains("Reversal of InspectionID = 1"))
         Assert.NotEmpty(rows)

@@ -130,12 +130,13 @@ Public Class OverlayUnitRuleTests
         Const Prefs As String = "SOFTWARE\Mirelia Technologies\LorriLia Scan\Prefs"
         Dim existed As Boolean = Registry.LocalMachine.OpenSubKey(Prefs) IsNot Nothing
         Try
-            For Each newTilt As String In New String() {"False", "True"}
+            ' Legacy tilt, new tilt, then legacy tilt whose reply comes after two stray bytes.
+            For pass As Integer = 0 To 2
                 Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(Prefs)
                     key.SetValue("iPekInclinationEnable", "True")
-                    key.SetValue("iPekNewInclination", newTilt)
+                    key.SetValue("iPekNewInclination", (pass = 1).ToString)
                 End Using
-                Using u As OverlayUnit = Unit("IPEK", "COM65")
+                Using u As OverlayUnit = If(pass = 2, New IPekWithBytesBeforeTilt("COM65"), Unit("IPEK", "COM65"))
                     Dim overlay As IGOB = Detect("COM65", IGOB.OverlayTypes.iPek)
                     Try
                         Assert.True(overlay.CameraInclination.Enabled)
@@ -171,39 +172,6 @@ Public Class OverlayUnitRuleTests
             MyBase.Receive(data)
         End Sub
     End Class
-
-    <Fact>
-    Public Sub IPek_legacy_tilt_is_read_when_its_reply_does_not_start_the_buffer()
-        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
-        Const Prefs As String = "SOFTWARE\Mirelia Technologies\LorriLia Scan\Prefs"
-        Dim existed As Boolean = Registry.LocalMachine.OpenSubKey(Prefs) IsNot Nothing
-        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey(Prefs)
-            key.SetValue("iPekInclinationEnable", "True")
-            key.SetValue("iPekNewInclination", "False")
-        End Using
-        Try
-            Using u As New IPekWithBytesBeforeTilt("COM68")
-                Dim overlay As IGOB = Detect("COM68", IGOB.OverlayTypes.iPek)
-                Try
-                    u.Moving = False
-                    u.Inclination = 8.0
-                    Until(Function() Math.Abs(overlay.CameraInclination.Value - 8) < 0.05)
-                    Assert.Equal(8.0, overlay.CameraInclination.Value, 1)
-                Finally
-                    overlay.ReleaseObject()
-                End Try
-            End Using
-        Finally
-            If existed Then
-                Using key As RegistryKey = Registry.LocalMachine.OpenSubKey(Prefs, True)
-                    key.DeleteValue("iPekInclinationEnable", False)
-                    key.DeleteValue("iPekNewInclination", False)
-                End Using
-            Else
-                Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\Mirelia Technologies\LorriLia Scan", False)
-            End If
-        End Try
-    End Sub
 
     <Fact>
     Public Sub Colours_go_out_as_unit_commands_and_the_XBob4_screen_size_is_read_from_it()
