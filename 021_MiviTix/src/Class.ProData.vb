@@ -295,7 +295,7 @@ Public Class ProData
             If strReceive.Length > 0 Then
                 If strReceive.LastIndexOf("F#") >= 7 Then
                     strReceive = strReceive.Substring(strReceive.LastIndexOf("F#") - 7, 7)
-                    SetLocation = Convert.ToSingle(strReceive)
+                    SetLocation = Convert.ToSingle(strReceive, Globalization.CultureInfo.InvariantCulture)
                 End If
             End If
 
@@ -372,9 +372,9 @@ Public Class ProData
             Try
                 If Not mbolDisposing Then
                     If Value > 0 Then
-                        SendCommand(PREFIX & PRESET_DISTANCE & "+" & Value.ToString("0000.0").Replace(".", "") & SUFFIX, 0, False)
+                        SendCommand(PREFIX & PRESET_DISTANCE & "+" & Value.ToString("0000.0", Globalization.CultureInfo.InvariantCulture).Replace(".", "") & SUFFIX, 0, False)
                     Else
-                        SendCommand(PREFIX & PRESET_DISTANCE & Value.ToString("0000.0").Replace(".", "") & SUFFIX, 0, False)
+                        SendCommand(PREFIX & PRESET_DISTANCE & Value.ToString("0000.0", Globalization.CultureInfo.InvariantCulture).Replace(".", "") & SUFFIX, 0, False)
                     End If
                     msngLocation = Value
                     RaiseEvent LocationChanged()
