@@ -148,7 +148,7 @@ Public Class K2
                     Dim strValue As String = System.Text.Encoding.Unicode.GetString(bytZero.Skip(3).Take(bytZero.Length - 4).ToArray)
                     If strValue.Contains(PRESSURE_COMMAND & "=") Then
                         strValue = strValue.Substring(strValue.IndexOf(PRESSURE_COMMAND & "=") + (PRESSURE_COMMAND & "=").Length)
-                        mobjGrout.SetValue = Convert.ToSingle(strValue)
+                        mobjGrout.SetValue = Convert.ToSingle(strValue, Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
             End If
@@ -831,9 +831,9 @@ Public Class K2
                     If strValue.Contains("DIST=") Then
                         strValue = strValue.Substring(strValue.IndexOf("DIST=") + "DIST=".Length)
                         ' SetLocation raises LocationChanged only when the number differs, and
-                        ' never writes back to the device. Convert.ToSingle parses with the
-                        ' current culture's number format.
-                        SetLocation = Convert.ToSingle(strValue)
+                        ' never writes back to the device. The device's number has a point
+                        ' decimal, whatever the machine's culture.
+                        SetLocation = Convert.ToSingle(strValue, Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
 
@@ -853,7 +853,7 @@ Public Class K2
                         strValue = System.Text.Encoding.Unicode.GetString(bytCommand.Skip(3).Take(bytCommand.Length - 4).ToArray)
                         If strValue.Contains(ANGLE_COMMAND & "=") Then
                             strValue = strValue.Substring(strValue.IndexOf(ANGLE_COMMAND & "=") + (ANGLE_COMMAND & "=").Length)
-                            mobjInclination.SetValue = Convert.ToSingle(strValue)
+                            mobjInclination.SetValue = Convert.ToSingle(strValue, Globalization.CultureInfo.InvariantCulture)
                         End If
                     End If
                 End If
@@ -874,7 +874,7 @@ Public Class K2
                         strValue = System.Text.Encoding.Unicode.GetString(bytCommand.Skip(3).Take(bytCommand.Length - 4).ToArray)
                         If strValue.Contains(PRESSURE_COMMAND & "=") Then
                             strValue = strValue.Substring(strValue.IndexOf(PRESSURE_COMMAND & "=") + (PRESSURE_COMMAND & "=").Length)
-                            mobjGrout.SetValue = Convert.ToSingle(strValue)
+                            mobjGrout.SetValue = Convert.ToSingle(strValue, Globalization.CultureInfo.InvariantCulture)
                         End If
                     End If
                 End If
@@ -989,7 +989,7 @@ Public Class K2
                 Dim strData As String = ""
 
                 ' Start out by setting the location of the display
-                Dim bytOption() = System.Text.Encoding.Unicode.GetBytes(DIST_COMMAND & "=" & Value.ToString("000.000"))
+                Dim bytOption() = System.Text.Encoding.Unicode.GetBytes(DIST_COMMAND & "=" & Value.ToString("000.000", Globalization.CultureInfo.InvariantCulture))
                 Dim bytLength() As Byte = BitConverter.GetBytes(UInt16.Parse(bytOption.Length))
                 Dim bytData() As Byte
                 ReDim bytData(bytOption.Length + 3)
