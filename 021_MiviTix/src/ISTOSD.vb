@@ -247,9 +247,9 @@ Public Class ISTOSD
                     If value >= 0 Then
                         ' The preset is always sign, four digits, point and three decimals.
                         ' For example, 12.5 is sent as "+0012.500" and -12.5 as "-0012.500".
-                        strLocation = "+" + Format(value, "0000.000")
+                        strLocation = "+" + value.ToString("0000.000", Globalization.CultureInfo.InvariantCulture)
                     Else
-                        strLocation = Format(value, "0000.000")
+                        strLocation = value.ToString("0000.000", Globalization.CultureInfo.InvariantCulture)
                     End If
                     Call SendCommand(MULTICMD & PRESETCOUNTER & strLocation, 1, False)
                     RaiseEvent LocationChanged()
