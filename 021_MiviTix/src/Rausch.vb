@@ -608,7 +608,7 @@ Public Class Rausch
 
                 ' When the reply does not parse as a number, the last known location stays as
                 ' it was and no event fires.
-                If Single.TryParse(strSerialPortData, sngLocation) Then
+                If Single.TryParse(strSerialPortData, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, sngLocation) Then
                     ' If the location is different (but not the same) as the system time
                     ' then update so that if you go over a crosswalk repeatedly you have
                     ' some sort of indication.
@@ -929,27 +929,29 @@ Public Class Rausch
                 End Select
 
                 If intCol < 0 Then intCol = 0
+                Dim intStartCol As Integer = intCol, intStartLine As Integer = intLine
 
                 intPrintRow = 0
                 For Each strWord In strPaddedValue.Split(vbCrLf)
-                    If intCol > 0 Then
+                    If intStartCol > 0 Then
                         Select Case (mobjTitle.Position And ITitle.TextPosition.Center) = ITitle.TextPosition.Center
                             Case True
-                                intCol = intCol - strWord.Length / 2
-                                ' intLine grows by intPrintRow + 2 on each word. Starting from
-                                ' 9, the first line goes to row 11 and the second to row 14.
-                                intLine = (intLine + intPrintRow) + 2
+                                intCol = intStartCol - strWord.Length / 2
+                                ' Each line goes intPrintRow + 2 rows below the start line.
+                                ' Starting from 9, the first line goes to row 11 and the second
+                                ' to row 12.
+                                intLine = (intStartLine + intPrintRow) + 2
                             Case False
                                 If (mobjTitle.Position And ITitle.TextPosition.Right) = ITitle.TextPosition.Right Then
-                                    intCol = intCol - strWord.Length
-                                    intLine = (intLine + intPrintRow) + 2
+                                    intCol = intStartCol - strWord.Length
+                                    intLine = (intStartLine + intPrintRow) + 2
                                 Else
-                                    intLine = (intLine + intPrintRow) + 2
+                                    intLine = (intStartLine + intPrintRow) + 2
                                 End If
                         End Select
                     Else
                         intCol = 0
-                        intLine = (intLine + intPrintRow) + 2
+                        intLine = (intStartLine + intPrintRow) + 2
                     End If
                     SendData(RC_WRITE_TXT, intLine, intCol + 1, strWord)
                     ' Re-sends the colour codes at the cell just after the word.
