@@ -131,6 +131,37 @@ Public Class OverlayUnitJobTests
             End Sub)
     End Sub
 
+    ' On a machine whose culture writes a comma decimal, the units still speak with a point.
+    <Fact>
+    Public Sub Counter_is_preset_and_read_on_a_comma_decimal_machine()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Dim culture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = Thread.CurrentThread.CurrentCulture
+        Try
+            ForEachUnit(
+                Sub(name, type, version, feet)
+                    Using u As OverlayUnit = Unit(name, "COM59")
+                        Dim overlay As IGOB = Detect("COM59", type)
+                        Try
+                            u.Moving = False
+                            overlay.Location = 12.5F
+                            Until(Function() Math.Abs(u.Counter - 12.5) < 0.05)
+                            Assert.Equal(12.5, u.Counter, 1)
+                            u.Counter = 20.5
+                            Until(Function() Math.Abs(overlay.Location - 20.5F) < 0.05)
+                            Assert.Equal(20.5, overlay.Location, 1)
+                        Finally
+                            overlay.ReleaseObject()
+                        End Try
+                    End Using
+                End Sub, "RAUSCH", "K2", "PRODATA", "ISTOSD")
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Pressure_and_inclination_follow_the_unit()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
