@@ -106,6 +106,29 @@ Public Class OverlayUnitJobTests
     End Sub
 
     <Fact>
+    Public Sub Rausch_centres_each_line_of_a_title_under_the_one_before()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Using u As OverlayUnit = Unit("RAUSCH", "COM60")
+            Dim overlay As IGOB = Detect("COM60", IGOB.OverlayTypes.Rausch)
+            Try
+                overlay.TitleInfo.Text = "MH-12 to MH-13" & vbCrLf & "Main St"
+                overlay.TitleInfo.Position = ITitle.TextPosition.Top Or ITitle.TextPosition.Center
+                overlay.Style = IGOB.OverlayStyle.TitleOnly
+                overlay.Refresh(IDataRow.ValueType.Normal, True)
+                Until(Function() u.ScreenText.Contains("Main St"))
+                Dim rows As Integer() = u.Screen.Keys.ToArray()
+                Dim lines As String() = u.Screen.Values.ToArray()
+                Assert.Equal(2, rows.Length)
+                Assert.Equal(rows(0) + 1, rows(1))
+                ' Each line is centred on the same middle column (to a column).
+                Assert.InRange(lines(0).IndexOf("MH-12") + 7 - (lines(1).IndexOf("Main") + 3.5), -1, 1)
+            Finally
+                overlay.ReleaseObject()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Counter_is_preset_and_follows_each_unit()
         If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
         ForEachUnit(
