@@ -425,10 +425,13 @@ Imports MiviTix.IGOB.OverlayFonts
                     Dim strLocation As String = ""
                     Dim strBuffer As String
                     ' Leftover input is drained first so stale bytes cannot be mixed into the
-                    ' next reply.
-                    Do
-                        strBuffer = mobjPort.ReadExisting
-                    Loop While mobjPort.BytesToRead > 0
+                    ' next reply. The drain takes SendCommand's lock, so it never takes the
+                    ' reply of a command another thread is waiting for.
+                    SyncLock objLocationQueryThread
+                        Do
+                            strBuffer = mobjPort.ReadExisting
+                        Loop While mobjPort.BytesToRead > 0
+                    End SyncLock
 
                     ' This takes the same lock as LateralValueChanged, so the counter is never
                     ' read while the lateral mode is switching.
@@ -514,7 +517,9 @@ Imports MiviTix.IGOB.OverlayFonts
                         End If
                         ' Bytes left after the tilt reply are thrown away, so the next cycle
                         ' starts from an empty buffer.
-                        Dim strTrash As String = mobjPort.ReadExisting
+                        SyncLock objLocationQueryThread
+                            Dim strTrash As String = mobjPort.ReadExisting
+                        End SyncLock
                         mobjPort.BaseStream.Flush()
                         Thread.Sleep(100)
                     End If
