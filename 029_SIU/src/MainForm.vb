@@ -106,9 +106,9 @@ Public Class MainForm
                 ' DiscardNull (False) and ReceivedBytesThreshold (1) keep their defaults: Mono's SerialPort
                 ' throws NotImplementedException on setting them.
                 .DtrEnable = True
-                ' Under XOn/XOff the bytes 0x11 and 0x13 act as flow control, which matters for
-                ' the binary compensation and checksum bytes.
-                .Handshake = IO.Ports.Handshake.XOnXOff
+                ' No XOn/XOff: the compensation travels as raw bytes, and a 0x11 or 0x13 among
+                ' them would be taken as flow control.
+                .Handshake = IO.Ports.Handshake.None
                 .Parity = IO.Ports.Parity.None
                 .ReadBufferSize = 1024
                 .ReadTimeout = 1500
