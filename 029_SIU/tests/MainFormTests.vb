@@ -123,6 +123,17 @@ Public Class MainFormTests
         Assert.Equal("Compensation value has not changed", frm.stsProgress.Text)
     End Sub
 
+    ' Values whose raw bytes hold XON or XOFF: 0.57 is 3F 11 EB 85, 0.575 is 3F 13 33 33.
+    <Fact>
+    Public Sub CompensationHoldingFlowControlBytesIsReadAndWritten()
+        If SerialLine.RerunPrepared(MethodBase.GetCurrentMethod()) Then Return
+        Dim frm = StartWithSentinel(Sub(s) s.MainCompensation = 0.57F)
+        Assert.Equal("0.57000000000", frm.txtComp.Text)
+        frm.SetCompensation(0.575F)
+        Assert.Equal(0.575F, mobjSentinel.MainCompensation)
+        Assert.Equal(0.575F, frm.TestCompensation())
+    End Sub
+
     ' Edited in the box, then a second double-click answered Yes writes the edited value and locks the box.
     <Fact>
     Public Sub CompensationEditedAndConfirmedByDoubleClickIsWritten()
