@@ -198,8 +198,9 @@ Public Class frmOptions
     End Function
 
     ''' <summary>
-    ''' ADOX overload for file libraries. Any primary key sets mbPrimaryKeyDefined. If that key is
-    ''' exactly one stock ID column, the flag is cleared and the stored list is used instead.
+    ''' ADOX overload for file libraries. The flag is cleared first, then any primary key sets
+    ''' mbPrimaryKeyDefined. If that key is exactly one stock ID column, the flag is cleared and the
+    ''' stored list is used instead.
     ''' Example: a key on (RunID) gives the stored list with the flag False. A key on (Street, Date)
     ''' gives both names with the flag True.
     ''' </summary>
@@ -208,6 +209,7 @@ Public Class frmOptions
         Dim col As ADOX.Column
         Dim Buffer As New Specialized.StringCollection
 
+        mbPrimaryKeyDefined = False
         For Each key In keys
             If key.Type = ADOX.KeyTypeEnum.adKeyPrimary Then
                 mbPrimaryKeyDefined = True
