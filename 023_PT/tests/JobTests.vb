@@ -421,6 +421,29 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub Options_TypeWithoutPrimaryKeyListsItsFieldsAfterATypeWithOne()
+        Dim root As String = NewRoot()
+        Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
+        Exec(libFile, "DROP TABLE Runs")
+        Exec(libFile, "CREATE TABLE Runs (RunID INTEGER, Upstream_MH TEXT(50), Downstream_MH TEXT(50), Street TEXT(64), PRIMARY KEY (Upstream_MH, Downstream_MH))")
+        Exec(libFile, "DROP TABLE Manholes")
+        Exec(libFile, "CREATE TABLE Manholes (MHID INTEGER, Manhole_Number TEXT(50), Street TEXT(64))")
+        Dim f As frmMain = NewForm(libFile, Path.Combine(root, "Archive"), Nothing)
+        Try
+            Using o As New frmOptions()
+                o.Show()
+                Application.DoEvents()
+                Assert.False(o.lvwFields.Enabled)
+                o.cboInspectionType.SelectedIndex = 1
+                Assert.True(o.lvwFields.Enabled)
+                Assert.Equal({"Manhole_Number", "Street"}, o.lvwFields.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(x) x).ToArray())
+            End Using
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Options_MySQLTestReachesServer()
         Global.My.MySettings.Default.MySQLServer = MySqlServer
         Global.My.MySettings.Default.MySQLDatabase = MySqlDatabase
