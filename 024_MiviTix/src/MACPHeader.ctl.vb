@@ -74,7 +74,11 @@ Partial Public Class MACPHeader
 						' A new row is added only when no MHID is held. Otherwise the row
 						' chosen by the MHID query is edited in place.
 						If Me.mlngMHID <= 0 Then .AddNew()
-						.Fields("Video_File").Value = Me.mstrMPEGPath
+						Try
+							.Fields("Video_File").Value = Me.mstrMPEGPath
+						Catch ex As Exception
+							' Video_File field may not exist in old databases
+						End Try
 						Try
 							' IsImperial is the inverse of the metric flag. Any failure
 							' setting it is ignored, so the rest of the record is still saved.
