@@ -118,6 +118,17 @@ Public Class MACPHeaderTests
         Assert.Equal(1, mctl.MHID)
     End Sub
 
+    ' A file from before the Video_File column loads its record and saves an edit to it.
+    <Fact>
+    Public Sub FileWithoutVideoFileLoadsAndSaves()
+        Execute("ALTER TABLE Manholes DROP COLUMN Video_File")
+        Load()
+        Assert.Equal("Elm Street", Ctl(Of TextBox)("txtStreet").Text)
+        mctl.Fields("City").Data = "Shelbyville"
+        Assert.True(mctl.Save())
+        Assert.Equal("Shelbyville", ReadBack(1, "City"))
+    End Sub
+
     ' Load first on a header left at a new record loads the first record; an id set after it loads that id.
     <Fact>
     Public Sub LoadFirstFromANewRecordThenAnIDLoadsThatID()
