@@ -503,11 +503,12 @@ Partial Public Class RenviDexCtl
     End Sub
 
     Private Sub NavigateToLocation()
-        If Not mobjRenviDex.NavigationItems Is Nothing AndAlso mobjRenviDex.NavigationItems.Count > 0 Then
+        ' A zero AverageFrameRate (no video open) has no frame to map, so the location is left
+        ' unchanged.
+        If Not mobjRenviDex.NavigationItems Is Nothing AndAlso mobjRenviDex.NavigationItems.Count > 0 AndAlso mobjPTPlayback.Rendering.AverageFrameRate > 0 Then
             Dim TimeInVideo As Long
             ' This is the inverse of NavigateToFrame. Frame 75 at 30 fps gives 75 / 30 ×
-            ' 10,000,000 = 25,000,000. A zero AverageFrameRate makes the quotient non-finite, and
-            ' the Long.Parse then throws.
+            ' 10,000,000 = 25,000,000.
             TimeInVideo = Long.Parse(Math.Round(Double.Parse(mobjPTPlayback.CurrentFrame) / mobjPTPlayback.Rendering.AverageFrameRate * TimeSpan.TicksPerSecond, 0))
             Dim NavItem As PanomorphNavigationItem
             ' This uses the same rule as NavigateToFrame, applied to time: the last item, in list
