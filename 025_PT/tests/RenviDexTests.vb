@@ -52,6 +52,10 @@ Public Class RenviDexTests
             Assert.Equal(Positions, ctl.PipeData)
             Assert.Equal(0.5F, ctl.StartLocation)
             Assert.Equal(1.5F, ctl.EndLocation)
+            ' With no video open, showing the pipe image keeps its location.
+            ctl.PanomorphLocation = 1.0F
+            ctl.ShowPanomorph()
+            Assert.Equal(1.0F, ctl.PanomorphLocation)
             ctl.SetCurrentClockPosition(9)
             Assert.Equal(9, ctl.GetCurrentClockPosition())
             Dim snapshot As String = TempPath("control.bmp")
