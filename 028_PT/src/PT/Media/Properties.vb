@@ -707,8 +707,9 @@ Public Class Properties
                             cboAudioMode.Enabled = True
                             cboAudioFormats.Enabled = False
                             cboAudioSubFormats.Enabled = False
+                            ' Vitec audio is also MPEG-2 video's audio, so MPEG-2 stays selected.
                             For Each c As IVideoCodec In cboVideoCodecs.Items
-                                If TypeOf (c) Is PT.Media.VitecMPEG1Video Then
+                                If TypeOf (c) Is PT.Media.VitecMPEG1Video AndAlso Not TypeOf cboVideoCodecs.SelectedItem Is PT.Media.VitecMPEG2Video Then
                                     cboVideoCodecs.SelectedItem = c
                                     Exit For
                                 End If
