@@ -149,16 +149,19 @@ Public Class MediaTests
         End Using
     End Sub
 
-    ' MJPEG video picked in the dialog stays picked (its WAV audio does not switch it to AVI).
+    ' MJPEG or MPEG-2 video picked in the dialog stays picked (their WAV and Vitec audio do not
+    ' switch them to AVI or MPEG-1).
     <Fact>
-    Public Sub Properties_PickingMJPEGVideoKeepsIt()
-        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
+    Public Sub Properties_PickingMJPEGOrMPEG2VideoKeepsIt()
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}, mpeg2 As Object = Nothing
         AddHandler tmr.Tick, Sub()
                                  Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
                                  If dlg Is Nothing Then Exit Sub
                                  tmr.Stop()
                                  dlg.BeginInvoke(New MethodInvoker(Sub()
                                                                        Dim codecs As ComboBox = dlg.Controls.Find("cboVideoCodecs", True)(0)
+                                                                       codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is VitecMPEG2Video)
+                                                                       mpeg2 = codecs.SelectedItem
                                                                        codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is MJPEGVideo)
                                                                        DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
                                                                    End Sub))
@@ -168,6 +171,7 @@ Public Class MediaTests
             tmr.Start()
             live.ShowProperties()
             tmr.Dispose()
+            Assert.IsType(Of VitecMPEG2Video)(mpeg2)
             Assert.IsType(Of MJPEGVideo)(live.VideoCodec)
             Assert.IsType(Of WavAudio)(live.AudioCodec)
         End Using
