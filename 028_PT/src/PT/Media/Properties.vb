@@ -1448,7 +1448,8 @@ Public Class Properties
     ''' <summary>
     ''' Loads the four picture sliders from Conditioning. When Conditioning is Nothing, they are
     ''' reset to their minimum and disabled. A slider whose adjustment is unsupported is reset and
-    ''' disabled. Supported sliders get their range, value and step from the device info.
+    ''' disabled. Supported sliders get their range, value and step from the device info, and are
+    ''' enabled again.
     ''' </summary>
     Private Sub ReadConditioning(ByVal Conditioning As IPTProcAmp)
         Try
@@ -1520,6 +1521,7 @@ Public Class Properties
                     Catch ex As Exception
                         'Trackbar. smallchange property doesn't use floating point
                     End Try
+                    trkBrightness.Enabled = True
                 Else
                     'Disable
                     trkBrightness.Value = trkBrightness.Minimum
@@ -1564,6 +1566,7 @@ Public Class Properties
                     Catch ex As Exception
                         'Trackbar. smallchange property doesn't use floating point
                     End Try
+                    trkContrast.Enabled = True
                 Else
                     'Disable
                     trkContrast.Value = trkContrast.Minimum
@@ -1608,6 +1611,7 @@ Public Class Properties
                     Catch ex As Exception
                         'Trackbar. smallchange property doesn't use floating point
                     End Try
+                    trkHue.Enabled = True
                 Else
                     'Disable
                     trkHue.Value = trkHue.Minimum
@@ -1652,6 +1656,7 @@ Public Class Properties
                     Catch ex As Exception
                         'Trackbar. smallchange property doesn't use floating point
                     End Try
+                    trkSaturation.Enabled = True
                 Else
                     'Disable
                     trkSaturation.Value = trkSaturation.Minimum
