@@ -177,6 +177,39 @@ Public Class MediaTests
         End Using
     End Sub
 
+    ' After a recording (its source graph stays), the picture sliders, disabled while no video
+    ' device is chosen, come back when the camera is chosen again.
+    <Fact>
+    Public Sub Properties_PictureSlidersComeBackWithTheCamera()
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}, without As Boolean = True, withCamera As Boolean = False
+        AddHandler tmr.Tick, Sub()
+                                 Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
+                                 If dlg Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 dlg.BeginInvoke(New MethodInvoker(Sub()
+                                                                       Dim devices As ComboBox = dlg.Controls.Find("cboVideoDevices", True)(0), brightness As Control = dlg.Controls.Find("trkBrightness", True)(0)
+                                                                       devices.SelectedIndex = 0
+                                                                       without = brightness.Enabled
+                                                                       devices.SelectedIndex = 1
+                                                                       withCamera = brightness.Enabled
+                                                                       DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                   End Sub))
+                             End Sub
+        Using live As New PTLive
+            live.CurrentVideoDevice = PTLive.VideoDevices(0)
+            live.CurrentAudioDevice = PTLive.AudioDevices(0)
+            live.VideoCodec = New AVIVideo
+            live.RecordingPath = Path.Combine(Path.GetTempPath(), "ptmedia_test_sliders.avi")
+            Assert.True(live.StartRecording())
+            Assert.True(live.StopRecording())
+            tmr.Start()
+            live.ShowProperties()
+            tmr.Dispose()
+            Assert.False(without)
+            Assert.True(withCamera)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MediaType_StringRoundTrip()
         Dim mt As New MediaType(MediaType.DSMediaSubType.YUY2, 640, 480, MediaType.DSAnalogVideoStandard.NTSC_M, 15, 30)
