@@ -156,7 +156,8 @@ Friend Class SampleGrabberCallback
         Try
             SyncLock Me
                 ' Cloned before drawing so LastBitmapImage holds the frame without the overlay.
-                ' The caller's image is changed in place.
+                ' The caller's image is changed in place. The previous frame's clones are disposed.
+                If Not mbmpLastImage Is Nothing Then mbmpLastImage.Dispose()
                 mbmpLastImage = image.Clone
 
                 If mbmpOverlayImage Is Nothing Then
@@ -173,6 +174,7 @@ Friend Class SampleGrabberCallback
 
                 image.RotateFlip(RotateFlipType.RotateNoneFlipY)
 
+                If Not mbmpLastOverlayedImage Is Nothing Then mbmpLastOverlayedImage.Dispose()
                 mbmpLastOverlayedImage = image.Clone
             End SyncLock
         Catch ex As Exception
