@@ -64,10 +64,10 @@ Public Module DatabaseHelpers
   Public Function SaveData(ByVal drs() As DataRow, ByVal dt As DataTable, ByVal conn As DbConnection,
                            Optional ByVal trans As DbTransaction = Nothing,
                            Optional ByRef [Error] As Exception = Nothing) As Boolean
-    ' Returns False without setting [Error] when the row array is empty, an argument is missing,
-    ' the connection is not open, or building the commands fails. One such failure is a table
-    ' without a primary key, for which the command builder cannot generate update or delete
-    ' commands.
+    ' Returns False without setting [Error] when the row array is empty, an argument is missing
+    ' or the connection is not open. When building the commands fails, [Error] holds the
+    ' exception. One such failure is a table without a primary key, for which the command builder
+    ' cannot generate update or delete commands.
     Try
       'Check to see if the DataRow can be saved.
       If drs Is Nothing OrElse drs.Length <= 0 OrElse dt Is Nothing OrElse
@@ -164,6 +164,7 @@ Public Module DatabaseHelpers
       End Using
       Return False
     Catch ex As Exception
+      [Error] = ex
       Return False
     End Try
   End Function
@@ -262,6 +263,7 @@ Public Module DatabaseHelpers
       End Using
       Return False
     Catch ex As Exception
+      [Error] = ex
       Return False
     End Try
   End Function
