@@ -333,6 +333,12 @@ Public Class InspectionJobTests
                 Dim db = w.slblStagingPath.Text
                 Dim name = CStr(Scalar(db, "SELECT Filename FROM Attachments WHERE DetailID = " & w.ctlDetail.DetailID))
                 Assert.True(IO.File.Exists(Path.Combine(Path.GetDirectoryName(db), name)), name)
+                WithDialogs(Sub(f)
+                                shown.Add(Member(Of String)(f, "msgbox_text"))
+                                f.Close()
+                            End Sub, Sub() w.ctlDetail.Save())
+                Assert.True(shown.Count = 0, String.Join("|", shown))
+                Assert.Equal(1, CInt(Scalar(db, "SELECT COUNT(*) FROM Attachments WHERE DetailID = " & w.ctlDetail.DetailID)))
             End Using
         Finally
             DropLibrary("PrismaAttach")
