@@ -669,13 +669,16 @@ ErrorHandler:
 
                         If Not IsDBNull(mrsPTRuns.Fields("Reverse_Setup_ID").Value) Then
 
-                            ' A positive Reverse_Setup_ID is replaced with the linked run's ID and
-                            ' saved. A zero or negative value is cleared to null.
+                            ' A positive Reverse_Setup_ID holds the partner's exchange InspectionID;
+                            ' when that inspection was imported too, it is replaced with the
+                            ' partner's RunID and saved. A zero or negative value is cleared to null.
                             If CLng(mrsPTRuns.Fields("Reverse_Setup_ID").Value) > 0 Then
 
-                                mrsPTRuns.Fields("Reverse_Setup_ID").Value = pos.Value
+                                If mcolIDLink.ContainsKey("PACPID" & mrsPTRuns.Fields("Reverse_Setup_ID").Value.ToString) Then
+                                    mrsPTRuns.Fields("Reverse_Setup_ID").Value = mcolIDLink("PACPID" & mrsPTRuns.Fields("Reverse_Setup_ID").Value.ToString)
 
-                                mrsPTRuns.Update()
+                                    mrsPTRuns.Update()
+                                End If
 
                             Else
 
