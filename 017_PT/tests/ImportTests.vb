@@ -54,6 +54,17 @@ Public Class ImportTests
         Assert.Equal(#12/30/1899 9:15:00 AM#, Scalar(ptl, "SELECT [Time] FROM Runs WHERE Upstream_MH = 'MH1'"))
     End Sub
 
+    ' A pipe marked as the reverse setup of another is linked to that pipe's run, not to itself.
+    <Fact>
+    Public Sub A_reverse_setup_is_linked_to_its_partner_run()
+        Dim dir = NewFolder("importreverse")
+        Dim mdb = ExchangeFile(dir, False)
+        Exec(mdb, "UPDATE Inspections SET Reverse_Setup = (SELECT InspectionID FROM Inspections WHERE Upstream_MH = 'MH1') WHERE Upstream_MH = 'MH2'")
+        Dim ptl = NewLibrary(dir)
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        Assert.Equal(1L, CLng(Scalar(ptl, "SELECT COUNT(*) FROM Runs r JOIN Runs p ON p.RunID = r.Reverse_Setup_ID WHERE r.Upstream_MH = 'MH2' AND p.Upstream_MH = 'MH1'")))
+    End Sub
+
     ' The lateral keeps its place on its pipe (RunsConns) and is one connection, which the lateral
     ' pass fills with its conditions rather than finding it as a duplicate.
     <Fact>
