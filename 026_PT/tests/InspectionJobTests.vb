@@ -325,18 +325,16 @@ Public Class InspectionJobTests
                 WithDialogs(Sub(f) PickFile(f, film, shown), Sub() item.PerformClick())
                 Invoke(w, "TagObservation")
                 w.ctlDetail.iCode = "CL"
-                WithDialogs(Sub(f)
-                                shown.Add(Member(Of String)(f, "msgbox_text"))
-                                f.Close()
-                            End Sub, Sub() w.ctlDetail.Save())
+                Dim noteBox = Sub(f As Form)
+                                  shown.Add(Member(Of String)(f, "msgbox_text"))
+                                  f.Close()
+                              End Sub
+                WithDialogs(noteBox, Sub() w.ctlDetail.Save())
                 Assert.True(shown.Count = 0, String.Join("|", shown))
                 Dim db = w.slblStagingPath.Text
                 Dim name = CStr(Scalar(db, "SELECT Filename FROM Attachments WHERE DetailID = " & w.ctlDetail.DetailID))
                 Assert.True(IO.File.Exists(Path.Combine(Path.GetDirectoryName(db), name)), name)
-                WithDialogs(Sub(f)
-                                shown.Add(Member(Of String)(f, "msgbox_text"))
-                                f.Close()
-                            End Sub, Sub() w.ctlDetail.Save())
+                WithDialogs(noteBox, Sub() w.ctlDetail.Save())
                 Assert.True(shown.Count = 0, String.Join("|", shown))
                 Assert.Equal(1, CInt(Scalar(db, "SELECT COUNT(*) FROM Attachments WHERE DetailID = " & w.ctlDetail.DetailID)))
             End Using

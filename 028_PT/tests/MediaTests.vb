@@ -153,24 +153,15 @@ Public Class MediaTests
     ' switch them to AVI or MPEG-1).
     <Fact>
     Public Sub Properties_PickingMJPEGOrMPEG2VideoKeepsIt()
-        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}, mpeg2 As Object = Nothing
-        AddHandler tmr.Tick, Sub()
-                                 Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
-                                 If dlg Is Nothing Then Exit Sub
-                                 tmr.Stop()
-                                 dlg.BeginInvoke(New MethodInvoker(Sub()
-                                                                       Dim codecs As ComboBox = dlg.Controls.Find("cboVideoCodecs", True)(0)
-                                                                       codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is VitecMPEG2Video)
-                                                                       mpeg2 = codecs.SelectedItem
-                                                                       codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is MJPEGVideo)
-                                                                       DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                                                                   End Sub))
-                             End Sub
+        Dim mpeg2 As Object = Nothing
         Using live As New PTLive
             live.CurrentVideoDevice = PTLive.VideoDevices(0)
-            tmr.Start()
-            live.ShowProperties()
-            tmr.Dispose()
+            ChooseInProperties(live, Sub(dlg)
+                                         Dim codecs As ComboBox = dlg.Controls.Find("cboVideoCodecs", True)(0)
+                                         codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is VitecMPEG2Video)
+                                         mpeg2 = codecs.SelectedItem
+                                         codecs.SelectedItem = codecs.Items.Cast(Of IVideoCodec).First(Function(c) TypeOf c Is MJPEGVideo)
+                                     End Sub)
             Assert.IsType(Of VitecMPEG2Video)(mpeg2)
             Assert.IsType(Of MJPEGVideo)(live.VideoCodec)
             Assert.IsType(Of WavAudio)(live.AudioCodec)
@@ -181,20 +172,7 @@ Public Class MediaTests
     ' device is chosen, come back when the camera is chosen again.
     <Fact>
     Public Sub Properties_PictureSlidersComeBackWithTheCamera()
-        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}, without As Boolean = True, withCamera As Boolean = False
-        AddHandler tmr.Tick, Sub()
-                                 Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
-                                 If dlg Is Nothing Then Exit Sub
-                                 tmr.Stop()
-                                 dlg.BeginInvoke(New MethodInvoker(Sub()
-                                                                       Dim devices As ComboBox = dlg.Controls.Find("cboVideoDevices", True)(0), brightness As Control = dlg.Controls.Find("trkBrightness", True)(0)
-                                                                       devices.SelectedIndex = 0
-                                                                       without = brightness.Enabled
-                                                                       devices.SelectedIndex = 1
-                                                                       withCamera = brightness.Enabled
-                                                                       DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                                                                   End Sub))
-                             End Sub
+        Dim without As Boolean = True, withCamera As Boolean = False
         Using live As New PTLive
             live.CurrentVideoDevice = PTLive.VideoDevices(0)
             live.CurrentAudioDevice = PTLive.AudioDevices(0)
@@ -202,12 +180,34 @@ Public Class MediaTests
             live.RecordingPath = Path.Combine(Path.GetTempPath(), "ptmedia_test_sliders.avi")
             Assert.True(live.StartRecording())
             Assert.True(live.StopRecording())
-            tmr.Start()
-            live.ShowProperties()
-            tmr.Dispose()
+            ChooseInProperties(live, Sub(dlg)
+                                         Dim devices As ComboBox = dlg.Controls.Find("cboVideoDevices", True)(0), brightness As Control = dlg.Controls.Find("trkBrightness", True)(0)
+                                         devices.SelectedIndex = 0
+                                         without = brightness.Enabled
+                                         devices.SelectedIndex = 1
+                                         withCamera = brightness.Enabled
+                                     End Sub)
             Assert.False(without)
             Assert.True(withCamera)
         End Using
+    End Sub
+
+    ' Shows the PTLive's Properties dialog, makes the choice in it once it is open (posted, as a
+    ' user's clicks come) and presses OK.
+    Private Shared Sub ChooseInProperties(live As PTLive, choose As Action(Of Form))
+        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tmr.Tick, Sub()
+                                 Dim dlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Media Properties")
+                                 If dlg Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 dlg.BeginInvoke(New MethodInvoker(Sub()
+                                                                       choose(dlg)
+                                                                       DirectCast(dlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                   End Sub))
+                             End Sub
+        tmr.Start()
+        live.ShowProperties()
+        tmr.Dispose()
     End Sub
 
     <Fact>
