@@ -936,7 +936,7 @@ Friend Class GISMap
                                 ' as that type. Otherwise the field is skipped, so a text search
                                 ' never touches them.
                                 Case ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDate
-                                    If IsDate(txtSearch.Text) Then qf.WhereClause = strFieldName & " = " & txtSearch.Text
+                                    If IsDate(txtSearch.Text) Then qf.WhereClause = strFieldName & " = #" & CDate(txtSearch.Text).ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#"
                                 Case ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeRaster
                                     'do nothing
                                 Case Else
