@@ -273,6 +273,11 @@ Public Class PTGISMapTests
         Assert.Equal({"Selected Item 1"}, Search(map, "Manholes", "Manholes.MHID (Manhole ID)", "MH-103"))
         ' A quote stays inside the literal.
         Assert.Empty(Search(map, "Pipes", "<All Fields>", "it's", exact:=True))
+        ' A date, on a map whose pipes have a date field.
+        Dim dated As String = Path.Combine(Path.GetDirectoryName(Mxd), customer & ".mxd")
+        File.WriteAllText(dated, File.ReadAllText(Mxd).Replace("<Field name=""DIAMETER""", "<Field name=""INSPECTED"" type=""Date""/><Field name=""DIAMETER""").Replace("DIAMETER=""300""", "INSPECTED=""2023-05-17"" DIAMETER=""300"""))
+        maps(0).MXDFile = dated
+        Assert.Equal({"Selected Item 1"}, Search(map, "Pipes", "<All Fields>", "2023-05-17"))
     End Sub
 
     ' A shapefile numbers its features from 0: the first one is listed with the others.
