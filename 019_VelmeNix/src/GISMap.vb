@@ -940,7 +940,7 @@ Friend Class GISMap
                                 Case ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeRaster
                                     'do nothing
                                 Case Else
-                                    If IsNumeric(txtSearch.Text) Then qf.WhereClause = strFieldName & " = " & txtSearch.Text
+                                    If IsNumeric(txtSearch.Text) Then qf.WhereClause = strFieldName & " = " & CDbl(txtSearch.Text).ToString(Globalization.CultureInfo.InvariantCulture)
                             End Select
                             If Not String.IsNullOrEmpty(qf.WhereClause) Then
                                 ' After the map selection is cleared, the first query that finds
