@@ -278,6 +278,15 @@ Public Class PTGISMapTests
         File.WriteAllText(dated, File.ReadAllText(Mxd).Replace("<Field name=""DIAMETER""", "<Field name=""INSPECTED"" type=""Date""/><Field name=""DIAMETER""").Replace("DIAMETER=""300""", "INSPECTED=""2023-05-17"" DIAMETER=""300"""))
         maps(0).MXDFile = dated
         Assert.Equal({"Selected Item 1"}, Search(map, "Pipes", "<All Fields>", "2023-05-17"))
+        ' A number as a comma-decimal machine writes it.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal({"Selected Item 1"}, Search(map, "Manholes", "<All Fields>", "2,4"))
+            Assert.Equal("Manhole ID = MH-101", Value(map, 0, "Manhole ID"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     ' A shapefile numbers its features from 0: the first one is listed with the others.
