@@ -7,8 +7,9 @@ Partial Public Class NASSCOExchange
 
     ''' <summary>
     ''' For each LACP lateral under the given PACP inspection, updates the matching lateral or adds
-    ''' a new one, then links it to the current main run. Any error ends the loop silently, so the
-    ''' remaining laterals for that manhole are skipped.
+    ''' a new one, then links it to the current main run. A lateral whose save fails is logged and
+    ''' skipped; any other error ends the loop silently, so the remaining laterals for that manhole
+    ''' are skipped.
     ''' </summary>
     Private Sub ImportRelatedLatInspection(ByVal PACPInspectionID As Long)
         '******************************************************************************************************
@@ -99,10 +100,14 @@ Partial Public Class NASSCOExchange
                 Call PLACPInspectionImagesImport(mbolRelativePaths, True, lrs.Fields("InspectionID").Value)
 
                 Try
-                    ' A failed Update is ignored, and the junction below is still written for this
-                    ' ConnectionID.
+                    ' A failed Update is logged and its pending edit dropped; this lateral then gets
+                    ' no junction and no link, and the loop goes on to the next lateral.
                     Call mrsPTLatInspections.Update()
                 Catch ex As Exception
+                    mImportLog.WriteLine(ex.Message)
+                    mrsPTLatInspections.CancelUpdate()
+                    lrs.MoveNext()
+                    Continue While
                 End Try
 
                 'code for adding data to MainLaterals (the Junctures table.)
