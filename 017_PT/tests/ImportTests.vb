@@ -78,6 +78,25 @@ Public Class ImportTests
         Assert.Equal("1|2", Scalar(ptl, "SELECT COUNT(DISTINCT c.ConnectionID) || '|' || COUNT(d.DetailID) FROM Connections c LEFT JOIN Details d ON d.ConnectionID = c.ConnectionID"))
     End Sub
 
+    ' A second inspection of a lateral, which the library refuses (its reference is indexed without
+    ' duplicates), gets no place on the pipe; the lateral pass asks about it again (Abort skips it).
+    <Fact>
+    Public Sub A_refused_lateral_gets_no_place_on_its_pipe()
+        Dim dir = NewFolder("importrefused")
+        Dim mdb = ExchangeFile(dir, False)
+        Exec(mdb, "CREATE TEMP TABLE t AS SELECT * FROM LACP_Inspections; UPDATE t SET InspectionID = InspectionID + 100, [Date] = datetime([Date], '+30 days');" &
+                  "INSERT INTO LACP_Inspections SELECT * FROM t")
+        Dim ptl = NewLibrary(dir)
+        Exec(ptl, "CREATE UNIQUE INDEX LatRef ON Connections (Lateral_Segment_Reference)")
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(d) d.Visible).SelectMany(Function(d) AllButtons(d)) _
+                                     .FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Abort")?.PerformClick()
+        t.Start()
+        Import(ptl, mdb, False, NASSCOExchange.DuplicateBehaviorConstants.dupeImport)
+        t.Dispose()
+        Assert.Equal("1|1|2", Scalar(ptl, "SELECT (SELECT COUNT(*) FROM RunsConns) || '|' || (SELECT COUNT(*) FROM Connections) || '|' || (SELECT COUNT(*) FROM Details WHERE ConnectionID IS NOT NULL)"))
+    End Sub
+
     ' With ImportFrames on, a lateral condition without a Counter gets no frame, not the one
     ' of the condition before it (10 s at 29.97 frames a second).
     <Fact>
