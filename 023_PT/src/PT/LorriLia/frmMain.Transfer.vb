@@ -334,6 +334,8 @@ Partial Public Class frmMain
             DatabaseCompact(strPTFile)
         Catch e
             NETLog.LogFlow(e.Message, NETLog.enuCommonEvent.ceNA, 0)
+            ' Passed on, so that the caller does not take the unstripped copy as the library.
+            Throw
         End Try
 
     End Sub
