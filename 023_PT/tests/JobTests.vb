@@ -265,6 +265,22 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub CreateLibraryFromStaging_NoLibraryWhenTheStripFails()
+        ' The inspection file lacks AdditionalData, a table the strip empties.
+        Dim root As String = NewRoot()
+        Exec(MakeInspection(root, "MH1_MH2", "MH1", "MH2", 1), "DROP TABLE AdditionalData")
+        Dim libFile As String = Path.Combine(root, "New.ptl")
+        Dim f As frmMain = NewForm(libFile, Path.Combine(root, "Archive"), Path.Combine(root, "Staging"))
+        Try
+            Find(f)
+            Assert.Equal("", CStr(Invoke(f, "MakeLibraryFromStaging", False)))
+            Assert.False(File.Exists(libFile))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Merge_AddsOnlyMissingInspections()
         Dim root As String = NewRoot()
         Dim libFile As String = MakeLibrary(Path.Combine(root, "Lib.ptl"))
