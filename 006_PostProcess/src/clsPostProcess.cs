@@ -285,9 +285,13 @@ public class clsPostProcess
     {
         while (true)
         {
-            // Consume blocks until a strip is queued. The loop never ends on its own, so
-            // MatchingJob aborts this thread once the queue is empty.
+            // Consume blocks until a strip is queued. The loop ends at the end mark (null) that
+            // MatchingJob queues behind the last strip.
             clsPPOutputImageObject obj = (clsPPOutputImageObject)m_queueSS.Consume();
+            if (obj == null)
+            {
+                return;
+            }
             // The flag stays false while a strip is being written. MatchingJob treats true plus an
             // empty queue as idle.
             m_killSSwriteJob = false;
@@ -418,13 +422,13 @@ public class clsPostProcess
             }
 
         }
-        // The writer is aborted only after it is idle and its queue is empty, so the last strips
-        // are not cut off. If no strip file was produced, it is aborted without waiting.
+        // The writer ends at the end mark queued behind the last strip, so the queue is empty again
+        // only once every strip is written. Without any strip file there is nothing to wait for.
+        m_queueSS.Produce(null);
         while (((!m_killSSwriteJob) || (m_queueSS.Lenght != 0)) && MatchingArray.atleastoneSSfile)
         {
             Thread.Sleep(1);
         }
-        m_SSwritethread.Abort();
     }
     #endregion
 
